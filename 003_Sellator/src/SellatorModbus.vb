@@ -1,0 +1,874 @@
+Imports SellatorBase
+
+Public Class SellatorModbus
+
+
+#Region "Variable Declarations"
+
+    '****VARIABLE DECLARATIONS FOR OBJECTS CREATED IN THIS CLASS****
+    Dim m_FrmMain As frmMain
+
+#End Region
+
+
+#Region "Constructors"
+
+
+    '****CONSTRUCTOR OF CLASS****
+    Public Sub New(ByVal frmMain1 As frmMain)
+        m_FrmMain = frmMain1
+    End Sub
+
+
+#End Region
+
+#Region "Public - MethodsProperties"
+
+    Friend Sub HandleSellatorModbusProtocol(ByRef Req As DeviceRequest)
+        Dim ZoneRequest As ZoneRequest
+        Dim isCommandValid As Boolean
+        Dim GroupKey As String
+
+        For Each ZoneRequest In Req.ZoneRequests
+            GroupKey = ""
+            isCommandValid = True
+
+            Select Case ZoneRequest.ParameterTyp
+                'Zone Commands
+                Case 1 To 99
+                    'Number of Zone valid
+                    If ZoneRequest.ZoneNo < 1 Or ZoneRequest.ZoneNo > clsMain.Base.Tools.ActiveTool.Zones.Count Then isCommandValid = False
+                Case 101 To 199
+                    'Number of Group valid
+                    If ZoneRequest.ZoneNo < 1 Or ZoneRequest.ZoneNo > 10 Then
+                        isCommandValid = False
+                    Else
+                        'Parameters for Groups (ZoneNo contains groupID)
+                        GroupKey = clsMain.Base.Tools.ActiveTool.Groups.ModbusTCPGroupIDToKey(ZoneRequest.ZoneNo)
+                    End If
+                Case 201 To 299
+                    'Diverse Commands/Parameter
+                    If ZoneRequest.ZoneNo <> 0 Then isCommandValid = False
+                Case 301 To 399
+                    'Tool Settings
+                    If ZoneRequest.ZoneNo <> 0 Then isCommandValid = False
+
+                Case 10134, 10135
+                    'OPCUA Heatup
+
+                    If ZoneRequest.ZoneNo < 1 Or ZoneRequest.ZoneNo > clsMain.Base.Tools.ActiveTool.Zones.Count Then isCommandValid = False
+            End Select
+
+
+            If isCommandValid Then
+                Select Case ZoneRequest.RequestTyp
+                    Case ZoneRequest.eRequestTyp.eReadValueFromDevice
+                        Select Case ZoneRequest.ParameterTyp
+                            Case ZoneRequest.eParameterTyp.Temp_actual_value
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disconnected Or clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disabled Then
+                                    ZoneRequest.Value = 0
+                                Else
+                                    ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempActualValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Temp_Setpoint
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False)
+                            Case ZoneRequest.eParameterTyp.RateLevel
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelActual
+                            Case ZoneRequest.eParameterTyp.RateLevelManualSetpoint
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelManual
+                            Case ZoneRequest.eParameterTyp.Leakage_control_rate_level
+                                ZoneRequest.Value = (clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).LeckargeControlRateLevelAvg)
+                            Case ZoneRequest.eParameterTyp.Current_Channel_actual_value
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentActualValue
+                            Case ZoneRequest.eParameterTyp.Current_Channel_setpoint
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentSetPoint
+                            Case ZoneRequest.eParameterTyp.WarningState
+                                Dim tmp As Integer = 0
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isTempWarning Then tmp += 1 'Byt0
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isCurrentWarning Then tmp += 2 'Byt1
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disconnected Then tmp += 4 'Byt2
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disabled Then tmp += 8 'Byt3
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isLeakDetected Then tmp += 16 'Byt4
+                                ZoneRequest.Value = tmp
+                            Case ZoneRequest.eParameterTyp.Zone_ON_OFF
+                                If Not clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv Then
+                                    ZoneRequest.Value = 0
+                                ElseIf clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual Then
+                                    ZoneRequest.Value = 2
+                                Else
+                                    ZoneRequest.Value = 1
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_Auto_Tune
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdaptionInProcess(False) Then
+                                    ZoneRequest.Value = 1
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_Parameter_P
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_P
+                            Case ZoneRequest.eParameterTyp.Zone_Parameter_I
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_I
+                            Case ZoneRequest.eParameterTyp.Zone_Parameter_D
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_D
+                            Case ZoneRequest.eParameterTyp.Zone_Group_ID
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ModbusTCPGroupID
+                            Case ZoneRequest.eParameterTyp.Zone_Tempreduction
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempReduction
+                            Case ZoneRequest.eParameterTyp.Zone_TempBoost
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempBoost
+
+                            Case 10105
+                                'Zone Parallel Zone Number
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer
+                            Case 10106
+                                'Triac Error
+                                ZoneRequest.Value = CDbl(IIf(Convert.ToBoolean(clsMain.Base.SystemState.isTRIACError), 1, 0))
+                            Case 10107
+                                'SensorState
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasSensorError, 1, 0))
+                            Case 10108
+                                'Over Temperature
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isOverTemperature, 1, 0))
+                            Case 10109
+                                'Under Temperature
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isUnderTemperature, 1, 0))
+
+
+                            Case 10124
+                                'Diagnosemode
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.SystemState.isDiagnosticMode, 1, 0))
+
+                            Case 10110
+                                'Bei Warnung Strom über SP Warnung (0/1)
+                                ZoneRequest.Value = 0
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isCurrentWarning Then
+                                    If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentActualValue > clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentSetPoint Then
+                                        ZoneRequest.Value = 1
+                                    End If
+                                End If
+                            Case 10111
+                                'Bei Warnung Strom unter SP Warnung (0/1)
+                                ZoneRequest.Value = 0
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isCurrentWarning Then
+                                    If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentActualValue < clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentSetPoint Then
+                                        ZoneRequest.Value = 1
+                                    End If
+                                End If
+                            Case 10112
+                                'Leakdetection
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isLeakDetected, 1, 0))
+                            Case 10113
+                                'Temperaturbrings oberer und unterer Wert und Sollwert
+                            Case 10104
+                                'Lower Leval
+
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel
+                            Case 10103
+                                'Upper Leval
+
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel
+
+                            Case 10131
+                                'Lower Leval from SP
+                                ZoneRequest.Value = (clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) - clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel)
+                            Case 10132
+                                'Uppper Leval from SP
+                                ZoneRequest.Value = (clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) + clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel)
+
+                            Case 10119
+                                'Sensor Error
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disabled, 1, 0))
+                            Case 10121
+                                'Has Parallel Zone
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasParallelZone, 1, 0))
+                            Case 10122
+                                'RateLevelBorder
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelBorder
+                            Case 10123
+                                'has adaptionRequestFlag
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasAdaptionRequestFlag(False) Then
+                                    ZoneRequest.Value = 1
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case 10125
+                                '10125 = manual = true; auto = false(OPC-UA)
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual, 1, 0))
+                            Case 10126
+                                '10126 = on =true; off =false(OPC-UA)
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv, 1, 0))
+                            Case 10127
+                                '10127 = closed loop(OPC-UA)
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ClosedLoopMode, 1, 0))
+                            Case 10129
+                                'Versiontimestring
+                                ZoneRequest.StringValue = DateTime.Now.ToString(System.Globalization.CultureInfo.InvariantCulture)
+                            Case 10130
+                                'Stings für Protokoll und IP
+
+
+                                ZoneRequest.StringValue = clsMain.Base.SystemSettings.ProtocolSettingsEthernet
+                            Case 10134
+                                'Zonen-Heatup Modus
+
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OPCUAEvenHeatUp, 1, 0))
+                            Case 10135
+                                'Zonen-Heatup OPC-UA Gruppe
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OpcuaEvenHeatUpGroup
+                        End Select
+
+                        Dim thisGroup As Group = clsMain.Base.Tools.ActiveTool.GetGroupByKey(GroupKey)
+                        Select Case ZoneRequest.ParameterTyp
+                            Case ZoneRequest.eParameterTyp.Group_Leakage_control_rate_level
+                                If thisGroup.isLeakControlled Then
+                                    ZoneRequest.Value = (thisGroup.LeckargeControlRateLevelAvg)
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case ZoneRequest.eParameterTyp.Group_RateLevel
+                                If thisGroup.isLeakControlled Then
+                                    ZoneRequest.Value = thisGroup.RateLevel
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case ZoneRequest.eParameterTyp.IsControlled
+                                'Controll State
+                                If thisGroup.isLeakControlled Then
+                                    ZoneRequest.Value = 1
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case ZoneRequest.eParameterTyp.HeatupForwardLevel
+                                'Heatup Forwardlevel
+                                ZoneRequest.Value = thisGroup.HeatupForwardLevel
+                        End Select
+
+
+                        Select Case ZoneRequest.ParameterTyp
+                            Case ZoneRequest.eParameterTyp.TotalNumberOfZones
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones.Count
+                            Case ZoneRequest.eParameterTyp.StartupTimeMinutes
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.StartupTimeMinutes
+                            Case ZoneRequest.eParameterTyp.MinTemp
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.MinTemp
+                            Case ZoneRequest.eParameterTyp.MaxTemp
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.MaxTemp
+                            Case ZoneRequest.eParameterTyp.TempLowerLevel
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.TempLowerLevel
+                            Case ZoneRequest.eParameterTyp.TempUpperLevel
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.TempUpperLevel
+                            Case ZoneRequest.eParameterTyp.CurrentAlarmBand
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.HeatCurrentAlarmBand
+                            Case ZoneRequest.eParameterTyp.BoostTime
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.BoostTime
+                            Case ZoneRequest.eParameterTyp.ReductionTime
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.ReductionTime
+                            Case ZoneRequest.eParameterTyp.HeatupType
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.HeatupType
+                            Case 10009
+                                'HeatThroughingTimeSeconds
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.HeatThroughingTimeSeconds
+                            Case 10010
+                                'StartupimeSeconds
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.StartupTimeSeconds
+                        End Select
+
+
+
+                        Select Case ZoneRequest.ParameterTyp
+                            Case ZoneRequest.eParameterTyp.DeviceState
+                                Dim state As Integer = 0
+                                If clsMain.Base.SystemState.isAlarm1ContactCondition Then state += 1
+                                If clsMain.Base.SystemState.BoostState = eBoostState.BoostRunning Or clsMain.Base.SystemState.BoostState = eBoostState.BoostActive Then state += 2
+                                If clsMain.Base.SystemState.ReductionState = eReductionState.ReductionActive Or clsMain.Base.SystemState.ReductionState = eReductionState.ReductionRunning Then state += 4
+                                If clsMain.Base.Tools.ActiveTool.isLeakDetected Then state += 8
+                                If clsMain.Base.Tools.ActiveTool.isTRIACError Then state += 16
+                                ZoneRequest.Value = state
+                            Case ZoneRequest.eParameterTyp.OperationModeState
+                                If clsMain.Base.Tools.ActiveTool.isTRIACError Then
+                                    'temporary solution because no possibility to send Warning
+                                    ZoneRequest.Value = 5
+                                Else
+                                    Select Case clsMain.Base.SystemState.SystemRegulationMode
+                                        Case eSystemRegulationMode.Automatic
+                                            ZoneRequest.Value = 0
+                                        Case eSystemRegulationMode.Heat_Currentsetpoint
+                                            ZoneRequest.Value = 1
+                                        Case eSystemRegulationMode.Heat_ParallelLeakController
+                                            ZoneRequest.Value = 2
+                                        Case eSystemRegulationMode.Heat_ParallelLeakController Or eSystemRegulationMode.Heat_Currentsetpoint
+                                            ZoneRequest.Value = 3
+                                        Case eSystemRegulationMode.Heat_LeakControlSingleGroups Or eSystemRegulationMode.Heat_Currentsetpoint
+                                            ZoneRequest.Value = 4
+                                    End Select
+                                End If
+
+                            Case ZoneRequest.eParameterTyp.ActualToolNumber
+                                ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Number
+                            Case ZoneRequest.eParameterTyp.ActualToolNumberHigh
+                                Dim nDiv As Integer
+                                nDiv = clsMain.Base.Tools.ActiveTool.Number
+                                If nDiv Then
+                                    ZoneRequest.Value = (nDiv - (nDiv Mod 65535)) / 65535
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case ZoneRequest.eParameterTyp.ActualToolNumberLow
+                                Dim nDivReminder As Integer
+                                nDivReminder = clsMain.Base.Tools.ActiveTool.Number
+                                If nDivReminder Then
+                                    ZoneRequest.Value = (nDivReminder Mod 65535)
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case ZoneRequest.eParameterTyp.OperationModeAutomatik_Manual
+                                If clsMain.Base.SystemState.SystemRegulationMode = eSystemRegulationMode.Automatic Then
+                                    ZoneRequest.Value = 0
+                                Else
+                                    ZoneRequest.Value = 1
+                                End If
+                            Case ZoneRequest.eParameterTyp.TotalNumberOfActiveZones
+                                ZoneRequest.Value = clsMain.Base.SystemSettings.DeviceZoneCount
+
+
+
+                                'Firmware Version for modbus Chip
+                            Case ZoneRequest.eParameterTyp.FirmwareVersionMainModul
+                                ZoneRequest.Value = Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major + (Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor) / 100
+                            Case ZoneRequest.eParameterTyp.SerialNumberMainModul
+                                Try
+                                    If clsMain.Base.SystemSettings.SerialNumber.Trim().Length = 8 Then
+                                        ZoneRequest.Value = CLng(clsMain.Base.SystemSettings.SerialNumber.Substring(4, 4))
+                                    ElseIf clsMain.Base.SystemSettings.SerialNumber.Trim().Length = 9 Then
+                                        ZoneRequest.Value = CLng(clsMain.Base.SystemSettings.SerialNumber.Substring(4, 5))
+                                    Else
+                                        ZoneRequest.Value = CLng(clsMain.Base.SystemSettings.SerialNumber)
+                                    End If
+                                Catch ex As Exception
+                                    ZoneRequest.Value = 9999
+                                End Try
+
+                            Case ZoneRequest.eParameterTyp.BoostRequest
+                                If clsMain.Base.SystemState.BoostInProcess Then
+                                    ZoneRequest.Value = 1
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+                            Case ZoneRequest.eParameterTyp.ReductionRequest
+                                If clsMain.Base.SystemState.ReductionInProcess Then
+                                    ZoneRequest.Value = 1
+                                Else
+                                    ZoneRequest.Value = 0
+                                End If
+
+                            Case ZoneRequest.eParameterTyp.CreateNewTool
+                                ZoneRequest.Value = 0
+                            Case 10101
+                                'Zone Name
+                                ZoneRequest.StringValue = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Name
+                            Case 10133
+                                'Version of start
+                                ZoneRequest.StringValue = clsMain.Base.VersionString
+                            Case 10007
+                                'Device Number
+                                ZoneRequest.UInt32Value = clsMain.Base.SystemSettings.DeviceMappingNumber
+                            Case 10001
+                                'Serial Number
+                                ZoneRequest.StringValue = clsMain.Base.SystemSettings.SerialNumber
+                            Case 10003
+                                'Device Number 2
+                                ZoneRequest.StringValue = clsMain.Base.SystemSettings.UserMachineName
+                            Case 10004
+                                'Location
+                                ZoneRequest.StringValue = clsMain.Base.SystemSettings.LocationName
+                            Case 10114
+                                'IP und Subnet
+                                ZoneRequest.StringValue = clsMain.Base.SystemSettings.SerialOPCUA_IP & ";" & clsMain.Base.SystemSettings.SerialOPCUA_Subnet
+                            Case 10117
+                                'DMS Alarm
+                                ZoneRequest.Value = CDbl(IIf(clsMain.isDMSAlarmCondition(), 1, 0))
+                            Case 10118
+                                'NVS
+                                ZoneRequest.Value = CDbl(IIf(clsMain.isNVSAlarmCondition(), 1, 0))
+                            Case 10120
+                                'Workingmode
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun, 1, 0))
+                        End Select
+
+                    Case ZoneRequest.eRequestTyp.eWriteValueToDevice, ZoneRequest.eRequestTyp.eWriteValueToDevice_OnlyCmd
+                        'Set retuerncode in  case of invalid request
+                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+
+                        Select Case ZoneRequest.ParameterTyp
+                            Case ZoneRequest.eParameterTyp.Temp_Setpoint
+                                'Temperature setpoint
+                                If ZoneRequest.Value < 0 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = False
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ElseIf (ZoneRequest.Value >= clsMain.Base.Tools.ActiveTool.MinTemp) And (ZoneRequest.Value <= clsMain.Base.Tools.ActiveTool.MaxTemp) Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) = ZoneRequest.Value
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.RateLevelManualSetpoint
+                                'Rate Level
+                                If (ZoneRequest.Value >= 0) And (ZoneRequest.Value <= 100) Then
+                                    If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual Then
+                                        clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelManual = ZoneRequest.Value
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Else
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Failed
+                                    End If
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.RateLevel
+                                'Rate Level
+                                If (ZoneRequest.Value >= 0) And (ZoneRequest.Value <= 100) Then
+                                    If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual Then
+                                        clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelManual = ZoneRequest.Value
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Else
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Failed
+                                    End If
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Current_Channel_setpoint
+                                'Current Channel Setpoint
+                                If (ZoneRequest.Value >= 0) And (ZoneRequest.Value <= 16) Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentSetPoint = ZoneRequest.Value
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_ON_OFF
+                                'Zone On/Off
+                                If ZoneRequest.Value = 0 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = False
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ElseIf ZoneRequest.Value = 1 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = True
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual = False
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ElseIf ZoneRequest.Value = 2 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = True
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual = True
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_Auto_Tune, 10123
+                                'Zone Auto Tune
+                                If ZoneRequest.Value = 0 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasAdaptionRequestFlag(Req.IsOpcua) = False
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ElseIf ZoneRequest.Value = 1 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasAdaptionRequestFlag(Req.IsOpcua) = True
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_Parameter_P, ZoneRequest.eParameterTyp.Zone_Parameter_I, ZoneRequest.eParameterTyp.Zone_Parameter_D
+                                'Zone Parameter PID
+                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= IIf(ZoneRequest.ParameterTyp = ZoneRequest.eParameterTyp.Zone_Parameter_P, 100, 10000) Then
+                                    If ZoneRequest.Value < 1 Then ZoneRequest.Value = 1
+                                    Select Case ZoneRequest.ParameterTyp
+                                        Case ZoneRequest.eParameterTyp.Zone_Parameter_P
+                                            clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_P = ZoneRequest.Value
+                                        Case ZoneRequest.eParameterTyp.Zone_Parameter_I
+                                            clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_I = ZoneRequest.Value
+                                        Case ZoneRequest.eParameterTyp.Zone_Parameter_D
+                                            clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_D = ZoneRequest.Value
+                                    End Select
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_Group_ID
+                                'Zone Group
+                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 10 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).GroupKey = clsMain.Base.Tools.ActiveTool.Groups.ModbusTCPGroupIDToKey(ZoneRequest.Value)
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_Tempreduction
+                                'Zone Temp reduction
+                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= clsMain.Base.Tools.ActiveTool.MaxTemp Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempReduction = ZoneRequest.Value
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.Zone_TempBoost
+                                'Zone TempBoost
+                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 9999 Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempBoost = ZoneRequest.Value
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case 10101
+                                'Zone Name
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Name = ZoneRequest.StringValue
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10105
+                                'Zone Parallel Zone Number
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer = ZoneRequest.Value
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasParallelZone Then
+                                    clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNo = Convert.ToInt32(ZoneRequest.Value)
+                                End If
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10007
+                                'Identification
+                                clsMain.Base.SystemSettings.DeviceMappingNumber = ZoneRequest.UInt32Value
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10010
+                                'Setup Startup time
+                                clsMain.Base.Tools.ActiveTool.StartupTimeSeconds = ZoneRequest.Value
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10009
+                                'Setup Heat troughing time
+                                clsMain.Base.Tools.ActiveTool.HeatThroughingTimeSeconds = ZoneRequest.Value
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10003
+                                'User Machine Name
+                                clsMain.Base.SystemSettings.UserMachineName = ZoneRequest.StringValue
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10004
+                                'Location Name
+                                clsMain.Base.SystemSettings.LocationName = ZoneRequest.StringValue
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+
+                            Case 10114
+                                'IP
+                                clsMain.Base.SystemSettings.SerialOPCUA_IP = ZoneRequest.StringValue
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10115
+                                'Subnet
+
+                                clsMain.Base.SystemSettings.SerialOPCUA_Subnet = ZoneRequest.StringValue
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10006
+                                'Set Time and Date
+                                Try
+                                    Dim dt As DateTime = DateTime.Parse(ZoneRequest.StringValue, System.Globalization.CultureInfo.InvariantCulture)
+                                    Today = dt
+                                    TimeOfDay = dt
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Catch ex As Exception
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End Try
+
+                            Case 10005
+                                'Set Timeserver
+                                'IPAdress für zeitsynchronisierung
+
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10008
+                                'Flash-Button
+                                m_FrmMain.StartIdentify()
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+
+
+                            Case 10121
+                                'Has Parallel Zone
+                                If ZoneRequest.Value = 1 Then
+                                    Dim tmpPrtNo As Integer = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer
+                                    If tmpPrtNo >= 1 And tmpPrtNo <= clsMain.Base.Tools.ActiveTool.Zones.Count Then
+                                        If clsMain.Base.Tools.ActiveTool.Zones(tmpPrtNo - 1).hasParallelZone = False Then
+                                            clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNo = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer
+                                        End If
+                                    End If
+                                End If
+
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10122
+                                'RateLevelBorder
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelBorder = ZoneRequest.Value
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10103
+                                'Setup Upper Leval
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel = ZoneRequest.Value
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10104
+                                'Setup Lower Leval
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel = ZoneRequest.Value
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10131
+                                'Setup Lower Leval
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) - ZoneRequest.Value
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10132
+                                'Setup Upper Leval
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel = (ZoneRequest.Value - clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False))
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10125
+                                'Manutell oder Automatik (wichtig für zoneanstellen
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual = (ZoneRequest.Value <> 0)
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10126
+                                'on =true; off =false
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = (ZoneRequest.Value <> 0)
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10127
+                                'closed loop=true
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ClosedLoopMode = (ZoneRequest.Value <> 0)
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10128
+                                'OPCUA Client swich (-1(emergency mode) to 100
+                                clsMain.Base.SystemState.OPCUAClientCount = Convert.ToInt32(ZoneRequest.Value)
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10134
+                                'Zonen-Heatup Modus
+
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OPCUAEvenHeatUp = (ZoneRequest.Value <> 0)
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                            Case 10135
+                                'Zonen-Heatup OPC-UA Gruppe
+
+                                clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OpcuaEvenHeatUpGroup = Convert.ToInt32(ZoneRequest.Value)
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                        End Select
+
+                        Dim thisGroup As Group = clsMain.Base.Tools.ActiveTool.GetGroupByKey(GroupKey)
+                        Select Case ZoneRequest.ParameterTyp
+                            Case ZoneRequest.eParameterTyp.Group_RateLevel
+                                'Rate Level
+                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 100 Then
+                                    thisGroup.RateLevel = ZoneRequest.Value
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.IsControlled
+                                'Controll State
+                                Select Case ZoneRequest.Value
+                                    Case 0
+                                        thisGroup.isLeakControlled = False
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Case 1
+                                        thisGroup.isLeakControlled = True
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Case Else
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End Select
+                            Case ZoneRequest.eParameterTyp.HeatupForwardLevel
+                                'Heatup Forwardlevel
+                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 10 Then
+                                    thisGroup.HeatupForwardLevel = ZoneRequest.Value
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                        End Select
+
+                        Select Case ZoneRequest.ParameterTyp
+                            Case ZoneRequest.eParameterTyp.ActualToolNumber
+                                'Tool Selection
+                                If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then
+                                    If ZoneRequest.Value = 0 Then
+                                        clsMain.Base.Tools.ActiveTool = clsMain.Base.Tools.GetLocalToolByFilename(clsMain.Base.Tools.DeviceDefaultToolFileName)
+                                        m_FrmMain.HandleToolSwitch()
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Else
+                                        Dim newTool As Tool = clsMain.Base.Tools.GetLocalToolByFilename(ZoneRequest.Value.ToString() & ".FTF")
+                                        If newTool IsNot Nothing Then
+                                            clsMain.Base.Tools.ActiveTool = newTool
+                                            m_FrmMain.HandleToolSwitch()
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    End If
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                            Case ZoneRequest.eParameterTyp.OperationModeAutomatik_Manual
+                                'Operationmode 0=Auto 1=Manual
+                                Select Case ZoneRequest.Value
+                                    Case 0 'Automatik
+                                        If clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun Then m_FrmMain.HandleActions(m_FrmMain.btnZoneStart, Nothing)
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Case 1 'Manuell
+                                        If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then m_FrmMain.HandleActions(m_FrmMain.btnZoneStart, Nothing)
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Case Else
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End Select
+                            Case ZoneRequest.eParameterTyp.BoostRequest
+                                'Boost Request
+                                If clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun Then
+                                    If Not clsMain.Base.SystemState.ReductionInProcess Then
+                                        If ZoneRequest.Value = 1 Then
+                                            m_FrmMain.m_SystemState.EnableBoost(False)
+                                        Else
+                                            m_FrmMain.m_SystemState.DisableBoost()
+                                        End If
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Else
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                    End If
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                End If
+                            Case ZoneRequest.eParameterTyp.ReductionRequest
+                                'Reduction Request
+                                If clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun Then
+                                    If Not clsMain.Base.SystemState.BoostInProcess Then
+                                        If ZoneRequest.Value = 1 Then
+                                            m_FrmMain.m_SystemState.EnableReduction(False)
+                                        Else
+                                            m_FrmMain.m_SystemState.DisableReduction()
+                                        End If
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Else
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                    End If
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                End If
+                            Case ZoneRequest.eParameterTyp.CreateNewTool
+                                If ZoneRequest.Value > 0 Then
+                                    If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then
+                                        If ZoneRequest.Value.ToString() <> clsMain.Base.Tools.ActiveTool.Name Then
+                                            For Each item As ToolFileItem In clsMain.Base.Tools.GetToolFileItems(eToolLocation.Local, "")
+                                                If item.Toolname = ZoneRequest.Value.ToString() Then
+                                                    item.Delete()
+                                                    Exit For
+                                                End If
+                                            Next
+                                            If clsMain.Base.Tools.CreateNewTool(ZoneRequest.Value.ToString(), False) Then
+                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            Else
+                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Failed
+                                            End If
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Else
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    End If
+                                Else
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                End If
+                        End Select
+
+                        If ZoneRequest.ParameterTyp >= 301 And ZoneRequest.ParameterTyp <= 400 Then
+                            If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then
+                                Select Case ZoneRequest.ParameterTyp
+                                    Case ZoneRequest.eParameterTyp.TotalNumberOfZones
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                    Case ZoneRequest.eParameterTyp.StartupTimeMinutes
+                                        'Heatup Time in Minutes
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 60 Then
+                                            clsMain.Base.Tools.ActiveTool.StartupTimeMinutes = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.MinTemp
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= clsPlattformDependent.Hardware.MaxSensorTemp(clsMain.Base.SystemSettings.SensorType) Then
+                                            clsMain.Base.Tools.ActiveTool.MinTemp = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+
+                                            If clsMain.Base.Tools.ActiveTool.MinTemp > clsMain.Base.Tools.ActiveTool.MaxTemp Then
+                                                Dim temp As Integer
+                                                temp = clsMain.Base.Tools.ActiveTool.MinTemp
+                                                clsMain.Base.Tools.ActiveTool.MinTemp = clsMain.Base.Tools.ActiveTool.MaxTemp
+                                                clsMain.Base.Tools.ActiveTool.MaxTemp = temp
+                                            End If
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.MaxTemp
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= clsPlattformDependent.Hardware.MaxSensorTemp(clsMain.Base.SystemSettings.SensorType) Then
+                                            clsMain.Base.Tools.ActiveTool.MaxTemp = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+
+                                            If clsMain.Base.Tools.ActiveTool.MinTemp > clsMain.Base.Tools.ActiveTool.MaxTemp Then
+                                                Dim temp As Integer
+                                                temp = clsMain.Base.Tools.ActiveTool.MinTemp
+                                                clsMain.Base.Tools.ActiveTool.MinTemp = clsMain.Base.Tools.ActiveTool.MaxTemp
+                                                clsMain.Base.Tools.ActiveTool.MaxTemp = temp
+                                            End If
+
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.TempLowerLevel
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 25 Then
+                                            clsMain.Base.Tools.ActiveTool.TempLowerLevel = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.TempUpperLevel
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 25 Then
+                                            clsMain.Base.Tools.ActiveTool.TempUpperLevel = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.CurrentAlarmBand
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 50 Then
+                                            clsMain.Base.Tools.ActiveTool.HeatCurrentAlarmBand = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.BoostTime
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 15 Then
+                                            clsMain.Base.Tools.ActiveTool.BoostTime = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.ReductionTime
+                                        If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 60 Then
+                                            clsMain.Base.Tools.ActiveTool.ReductionTime = ZoneRequest.Value
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Else
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End If
+                                    Case ZoneRequest.eParameterTyp.HeatupType
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        Select Case ZoneRequest.Value
+                                            Case 0
+                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Actual
+                                            Case 1
+                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Requestet
+                                            Case 2
+                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Automatic
+                                            Case Else
+                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        End Select
+                                End Select
+                            Else
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                            End If
+                        End If
+                End Select
+            Else
+                'Zone no or parametertype not valid
+                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterNo
+            End If
+        Next
+    End Sub
+
+
+#End Region
+
+
+End Class
