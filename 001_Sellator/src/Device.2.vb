@@ -109,7 +109,7 @@ Public Class DeviceZone
         m_Values = New CANBusValues
 
         For i = 0 To clsMain.GetItemCountForValueTypeEnum - 1
-            Dim CANBusValue As New CANBusValue(i, No)
+            Dim CANBusValue As New CANBusValue(CType(i, CANBusValue.eValueType), No)
             m_Values.AddValue(CANBusValue)
         Next
     End Sub
