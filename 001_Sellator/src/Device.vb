@@ -520,6 +520,20 @@ Public MustInherit Class Device
         Typ_TRM = 1
         Typ_R2200 = 2
         Typ_TR16 = 3
+        OldController = 4
+        SerialCPU = 5
+        UC3 = 6
+        DR301 = 7
+        DR302 = 8
+        DR303 = 9
+        DR306 = 10
+        ' The generations of the zones' PID parameters (a tool keeps both, v1 under the suffix _V1).
+        v1 = 11
+        v2 = 12
+        v2_1 = 13
+        v2_2 = 14
+        ' The TR4-CB1 boards name no controller of their own and regulate with the v2 parameters.
+        NoController = v2
     End Enum
 
     Public Enum eSensorType

@@ -27,6 +27,8 @@ Public Class DiscoveryData
         OPCUA_Active = 128
         VarioMasterSearching = 256
         VarioSlaveSearching = 512
+        ' The sender asks every searching panel to answer at once.
+        DiscoverResponse = 1024
     End Enum
     ''' <summary>
     ''' Before encoding, Version is refreshed from the running base and the active tool name is

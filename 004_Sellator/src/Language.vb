@@ -461,10 +461,10 @@ Public Class DiagInformations
 
     Do While (lIdx <= 30)
       ZoneDiagStatus = lIdx
-      Filename = clsMain.Base.GetZoneDiagLanguage(ZoneDiagStatus)
+      Filename = clsMain.Base.DiagInfoFilename(ZoneDiagStatus)
       If System.IO.File.Exists(Filename) = False Then
         ' If the first file is missing, the file returned for the True argument is tried.
-        Filename = clsMain.Base.GetZoneDiagLanguage(ZoneDiagStatus, True)
+        Filename = clsMain.Base.DiagInfoFilename(ZoneDiagStatus, True)
       End If
 
       If System.IO.File.Exists(Filename) Then

@@ -325,6 +325,12 @@ Public Class SellatorBase
     End Property
 
 
+    Public ReadOnly Property isBZTInstallation() As Boolean
+        Get
+            Return clsMain.OEMInfo.DefaultToolName.ToUpper = "BZT"
+        End Get
+    End Property
+
     Public ReadOnly Property isEVNEVEXInstallation() As Boolean
         Get
             Return clsMain.OEMInfo.DefaultToolName.ToUpper = "EVNEVEX"

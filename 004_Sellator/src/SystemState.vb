@@ -216,7 +216,7 @@ Public Class SystemState
 
             ' Hardware diagnostic runs only in DiagnoseStopped and is stopped on every other mode
             ' change, including regulation modes.
-            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Availible Then
+            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
                 If m_OperationMode = eOperationMode.DiagnoseStopped Then
                     clsMain.Base.Hardware.StartHardwareDiagnostic()
                 Else
@@ -607,7 +607,7 @@ Public Class SystemState
             End If
 
             'der Eingang für die Sperrzeit SGM muss aktiv sein
-            If clsMain.Base.Hardware.CheckInputContact(Device.eInputContact.InputDKewOnOff, False) Then
+            If clsMain.Base.Hardware.CheckInputContact(Device.eInputContact.ExternalReserve, False) Then
                 m_LastSGMReadyTime = Now
                 Return False
             End If

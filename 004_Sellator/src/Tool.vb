@@ -1232,7 +1232,7 @@ Public Class Tool
         Try
             For Each Z As Zone In Me.Zones
                 If Z.isActiv = True And Z.Connector(Connector) = True Then
-                    If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Availible And clsMain.Base.SystemState.SystemDiagMode <> eSystemDiagMode.DiagnoseInProccess Then
+                    If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available And clsMain.Base.SystemState.SystemDiagMode <> eSystemDiagMode.DiagnoseInProccess Then
                         If Z.DiagnosticCurrent < 100.0 Then Current += Z.DiagnosticCurrent
                     Else
                         Current += Z.CurrentInstalledValue
@@ -1842,7 +1842,7 @@ Public Class Tool
     Public ReadOnly Property isAdaptionInProcess() As Boolean
         Get
             For Each z As Zone In Me.Zones
-                If z.isActiv = True AndAlso z.isAdaption = True Then
+                If z.isActiv = True AndAlso z.isAdaptionInProcess = True Then
                     isAdaptionInProcess = True
                     Exit Property
                 End If

@@ -218,7 +218,7 @@ Public Class ToolClient
         m_SendToServerResult = eSendToServerResult.Undefined
         Try
             Dim server As String = clsMain.Base.UdpDiscovery.GetToolServerIP
-            CentralLog.Log(CentralLog.eSeverity.ldInfo, CentralLog.eCategory.lcSystem, "Send tool to: " & server)
+            CentralLog.Log(CentralLog.eSeverity.Low, CentralLog.eCategory.Operation, "Send tool to: " & server)
 
             If server = "" Then Return
             m_ServerIP = server
@@ -255,7 +255,7 @@ Public Class ToolClient
         Catch ex As Exception
             m_worked = False
 
-            CentralLog.Log(CentralLog.eSeverity.ldFailure, CentralLog.eCategory.lcSystem, "Sending tool failed: " & ex.ToString)
+            CentralLog.Log(CentralLog.eSeverity.High, CentralLog.eCategory.Operation, "Sending tool failed: " & ex.ToString)
         Finally
             RaiseEvent ToolClientEvent(0)
         End Try

@@ -31,6 +31,18 @@ Public Class UDPDiscovery
 
     Private m_BroadcastEndpoint As EndPoint
 
+    ''' <summary>
+    ''' Listens on the port, announces this panel with its zone count and serial number to the
+    ''' broadcast address of that port, and ages the list on a one-second timer.
+    ''' </summary>
+    Public Sub New(ByVal Port As Integer)
+        m_UPDPort = Port
+        m_Discoverd = New List(Of DiscoveryData)
+        m_MyDiscoveryData = New DiscoveryData() With {.Identifier = RequestString, .ZoneCount = clsMain.Base.SystemSettings.DeviceZoneCount, .SerialNumber = clsMain.Base.SystemSettings.SerialNumber}
+        m_BroadcastEndpoint = New IPEndPoint(IPAddress.Broadcast, Port)
+        m_Timer = New System.Windows.Forms.Timer With {.Interval = 1000, .Enabled = True}
+    End Sub
+
 #Region "Properties"
 
     Public ReadOnly Property Discoverd() As List(Of DiscoveryData)
@@ -89,7 +101,7 @@ Public Class UDPDiscovery
             m_Thread.Start()
         Catch ex As Exception
             ' If binding or starting fails, the error is only logged and no receive thread runs.
-            CentralLog.Log(CentralLog.eSeverity.Error, CentralLog.eCategory.Network, "DiscoveryStartCrash " + ex.Message)
+            CentralLog.Log(CentralLog.eSeverity.High, CentralLog.eCategory.ExternalInterface, "DiscoveryStartCrash " + ex.Message)
         End Try
     End Sub
 
@@ -114,7 +126,7 @@ Public Class UDPDiscovery
                 End If
             End While
         Catch ex As Exception
-            CentralLog.Log(CentralLog.eSeverity.Error, CentralLog.eCategory.Network, "Discovery crashed: " + ex.Message)
+            CentralLog.Log(CentralLog.eSeverity.High, CentralLog.eCategory.ExternalInterface, "Discovery crashed: " + ex.Message)
         End Try
         ' Whichever way the loop ends, the sockets are closed here.
         Try
@@ -149,7 +161,7 @@ Public Class UDPDiscovery
         Dim recievedString As String = Encoding.ASCII.GetString(recievedBytes, 0, recievedBytes.Length)
 
         Dim recievedDiscoveryData As New DiscoveryData(recievedString, RemoteEndpoint.Address.ToString)
-        CentralLog.Log(CentralLog.eSeverity.Info, CentralLog.eCategory.Network, recievedDiscoveryData.IpAddress & " " & recievedDiscoveryData.ToString)
+        CentralLog.Log(CentralLog.eSeverity.Low, CentralLog.eCategory.ExternalInterface, recievedDiscoveryData.IpAddress & " " & recievedDiscoveryData.ToString)
 
         If m_IsServer Then
 
@@ -176,7 +188,7 @@ Public Class UDPDiscovery
 
         ' Reply only when this side is searching and the sender asked for a response. A non-zero
         ' And of the flags counts as True.
-        If m_MyDiscoveryData.SelectedFeatures And DiscoveryData.Features.Searching Then
+        If m_MyDiscoveryData.SelectedFeatures And (DiscoveryData.Features.MasterSearching Or DiscoveryData.Features.SlaveSearching) Then
             If recievedDiscoveryData.SelectedFeatures And DiscoveryData.Features.DiscoverResponse Then
                 m_UDPSender.Send(m_MyDiscoveryData.ToSendBytes, m_MyDiscoveryData.ToSendBytes.Length, m_BroadcastEndpoint)
             End If
@@ -227,7 +239,7 @@ Public Class UDPDiscovery
             For Each DiscoveryData As DiscoveryData In m_Discoverd
                 ' This returns the first match in list order. Refreshed entries move to the end,
                 ' so this favours units that have not answered again since.
-                If DiscoveryData.SelectedFeatures And DiscoveryData.Features.HasToolServer Then
+                If DiscoveryData.SelectedFeatures And DiscoveryData.Features.ToolServer Then
                     Return DiscoveryData.IpAddress
                 End If
             Next

@@ -950,7 +950,7 @@ Public Class Zone
     ''' </summary>
     Public ReadOnly Property DiagnosticOhmicResistor() As Double
         Get
-            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Yes Then
+            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
                 If m_DiagnosticRawCurrent < 0.05 Then Return 0
                 If m_DiagnosticRawCurrent <> 0 Then
                     Dim Resistor As Double = 40 / (m_DiagnosticRawCurrent / 10 * 1.414214) - 18
@@ -968,7 +968,7 @@ Public Class Zone
     ''' </summary>
     Public ReadOnly Property DiagnosticCurrent() As Double
         Get
-            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Yes Then
+            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
                 If DiagnosticOhmicResistor = 0 Then Return 0
                 Return clsMain.Base.SystemSettings.MainsVoltage / DiagnosticOhmicResistor
             End If
@@ -978,7 +978,7 @@ Public Class Zone
 
     Public ReadOnly Property DiagnosticWorkActualValue() As Double
         Get
-            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Yes Then
+            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
                 If DiagnosticOhmicResistor = 0 Then Return 0
                 Return DiagnosticCurrent * clsMain.Base.SystemSettings.MainsVoltage
             End If

@@ -58,7 +58,7 @@ Public Class clsMain
         Dim di As New DirectoryInfo("\")
         Dim diD As DirectoryInfo
         For Each diD In di.GetDirectories()
-            If diD.FullName.Length >= 10 AndAlso diD.FullName.Substring(0, 10).ToUpper() = "\HARD DISK" Then
+            If diD.FullName.Length >= 10 AndAlso diD.FullName.Substring(0, 10).ToUpper().Replace("/", "\") = "\HARD DISK" Then
                 result = diD.FullName
                 Exit For
             End If
@@ -78,7 +78,7 @@ Public Class clsMain
     Friend Shared Function isPicoMOD_A9_installed() As Boolean
         If Not isPicoMOD_Modell_AlreadyDetected Then
             Dim rkOpenSubKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(
-            "\drivers\builtin\Serial1", True)
+            "drivers\builtin\Serial1", True)
             If rkOpenSubKey IsNot Nothing Then
                 isPicoMOD_A9 = False
             Else
