@@ -26,7 +26,7 @@ Public Class frmMain
     Private m_OEMInfo As iOEM
 
     Friend Declare Function FindWindowW Lib "coredll.dll" _
-             (ByVal lpClassName As String, ByVal lpWindowName As String) _
+             (ByVal lpClassName As String, ByVal lpWindowName As IntPtr) _
              As IntPtr
     Friend Declare Function ShowWindow Lib "coredll.dll" _
             (ByVal hWnd As IntPtr, ByVal Command As UShort) As Integer
@@ -80,7 +80,7 @@ Public Class frmMain
 
         End Try
 
-        m_WorkingDir = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().GetName().CodeBase)
+        m_WorkingDir = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location)
 
         MyAssembly = Assembly.LoadFrom(System.IO.Path.Combine(m_WorkingDir, "OEM.DLL"))
         m_OEMInfo = CType(MyAssembly.CreateInstance("Sellator.OEM"), iOEM)
@@ -230,7 +230,7 @@ Public Class frmMain
 
                     m_AppStartInProcess = True
 
-                    pApp.StartInfo = New ProcessStartInfo(System.IO.Path.Combine(m_WorkingDir, "telrozo.exe"), CStr(IIf(m_InitDone = True, "", m_SerialNumber + " " + m_DeviceCount)))
+                    pApp.StartInfo = New ProcessStartInfo(System.IO.Path.Combine(m_WorkingDir, "TelroZo.exe"), CStr(IIf(m_InitDone = True, "", m_SerialNumber + " " + m_DeviceCount)))
                     pApp.Start()
                     m_RunningState = eRunningState.AppStarted
                 Catch ex As Exception
@@ -353,7 +353,7 @@ Public Class frmMain
         Dim scDirName As String = ""
         For Each scDirInfo As DirectoryInfo In rootdir.GetDirectories
             If scDirInfo.FullName.Length >= 10 Then
-                If scDirInfo.FullName.Substring(0, 10).ToUpper = "\HARD DISK" Then
+                If scDirInfo.FullName.Substring(0, 10).ToUpper = "/HARD DISK" Then
                     usbdir = scDirInfo.FullName
                     Exit For
                 End If
@@ -401,7 +401,7 @@ Public Class frmMain
         Dim filename As String = ""
         If isUSBDriveAvailable() Then
             Dim vncfile As String = ""
-            vncfile = Path.Combine(GetUSBDirName(), "Key\Master.Key")
+            vncfile = Path.Combine(GetUSBDirName(), "Key/Master.Key")
             If File.Exists(vncfile) Then
                 filename = vncfile
             End If
