@@ -1458,14 +1458,14 @@ Public Class SystemSettings
         Dim vfi As String
         vfi = System.Reflection.Assembly.GetExecutingAssembly().GetName.CodeBase
 
-        Dim BackupPath As String = Path.Combine(Path.GetDirectoryName(vfi), "System")
+        Dim BackupPath As String = Path.Combine(clsMain.Base.ApplicationPath, "System")
         BackupPath = Path.Combine(BackupPath, "Backup")
         Dim LastBackupPath As String = Path.Combine(BackupPath, "Velrafen-" & "5")
         For count As Integer = 1 To 5
             If File.Exists(Path.Combine(BackupPath, "Velrafen-" & count)) = True Then
                 LastBackupPath = Path.Combine(BackupPath, "Velrafen-" & count)
             Else
-                If LastBackupPath <> "" Then
+                If File.Exists(LastBackupPath) Then
                     If ReadXMLFile(LastBackupPath) = True Then
                         'File is now read
                         Exit Sub
@@ -1473,6 +1473,7 @@ Public Class SystemSettings
                         'Delete corrupt File
                         File.Delete(LastBackupPath)
                         Me.ReadBackup()
+                        Exit Sub
                     End If
                 End If
             End If
