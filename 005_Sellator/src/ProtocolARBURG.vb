@@ -63,7 +63,7 @@ Public Class ProtocolARBURG
         Dim FileName As String = Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
         ' CodeBase is a URI. Stripping the scheme leaves a local path that GetDirectoryName can
         ' use.
-        If FileName.StartsWith("file:///") Then FileName = FileName.Substring("file:///".Length)
+        If FileName.StartsWith("file:///") Then FileName = FileName.Substring("file://".Length)
         ' The flag depends only on whether TTYToverRS232.TXT exists next to the assembly.
         m_isRS232overTTY = File.Exists(IO.Path.Combine(Path.GetDirectoryName(FileName), "TTYToverRS232.TXT"))
     End Sub
@@ -318,7 +318,7 @@ Public Class ProtocolARBURG
                                     Case 115
                                         DeviceRequest.AddZoneRequest(i, ZoneRequest.eParameterTyp.ptArburgRateLevel, ZoneRequest.eRequestTyp.rtWriteParameter, Value)
                                     Case 97
-                                        DeviceRequest.AddZoneRequest(i, ZoneRequest.eParameterTyp.ptArburgZoneIsActiv, ZoneRequest.eRequestTyp.rtWriteParameter, Nothing)
+                                        DeviceRequest.AddZoneRequest(i, ZoneRequest.eParameterTyp.ptArburgZoneIsActiv, ZoneRequest.eRequestTyp.rtWriteParameter)
                                 End Select
                             Next
 
@@ -331,7 +331,7 @@ Public Class ProtocolARBURG
                                 Dim i As Integer
                                 For i = ZoneCount + 1 To m_DeviceZoneCount
                                     'Hier wär ZoneINACTIVE viel besser, ist aber bei diesem Protokoll nicht vorgesehen!
-                                    DeviceRequest.AddZoneRequest(i, ZoneRequest.eParameterTyp.ptArburgZoneIsActiv, ZoneRequest.eRequestTyp.rtWriteParameter, Nothing)
+                                    DeviceRequest.AddZoneRequest(i, ZoneRequest.eParameterTyp.ptArburgZoneIsActiv, ZoneRequest.eRequestTyp.rtWriteParameter)
                                 Next
                                 ZoneCount = m_DeviceZoneCount
                             End If

@@ -23,7 +23,7 @@ Public Class ProtocolEloTech
     Public Event LogMoxaConnection As IProtocol.LogMoxaConnectionEventHandler Implements IProtocol.LogMoxaConnection
     Public Event DebugInfo As IProtocol.DebugInfoEventHandler Implements IProtocol.DebugInfo
     Public Event LogEntry As IProtocol.LogEntryEventHandler Implements IProtocol.LogEntry
-    Public Event DataError As IProtocol.DataErrorEventHandler
+    Public Event DataError As IProtocol.DataErrorEventHandler Implements IProtocol.DataError
     Public Event DataReceived As IProtocol.DataReceivedEventHandler Implements IProtocol.DataReceived
     Public Event DataSend As IProtocol.DataSendEventHandler Implements IProtocol.DataSend
 

@@ -23,7 +23,7 @@ Public Class ProtocolEngelTCP
     Public Event LogMoxaConnection(ByVal connected As Boolean) Implements IProtocol.LogMoxaConnection
     Public Event DebugInfo(ByVal Status As String) Implements IProtocol.DebugInfo
     Public Event LogEntry(ByVal LogText As String) Implements IProtocol.LogEntry
-    Public Event DataError As IProtocol.DataErrorEventHandler
+    Public Event DataError As IProtocol.DataErrorEventHandler Implements IProtocol.DataError
     Public Event DataReceived(ByVal DataHexStr As String) Implements IProtocol.DataReceived
     Public Event DataSend(ByVal DataHexStr As String) Implements IProtocol.DataSend
 #End Region 'Events

@@ -55,7 +55,7 @@ Public Class ProtocolFanuc
     Public Event LogMoxaConnection As IProtocol.LogMoxaConnectionEventHandler Implements IProtocol.LogMoxaConnection
     Public Event DebugInfo As IProtocol.DebugInfoEventHandler Implements IProtocol.DebugInfo
     Public Event LogEntry As IProtocol.LogEntryEventHandler Implements IProtocol.LogEntry
-    Private Event DataDiscarded As IProtocol.DataErrorEventHandler
+    Private Event DataDiscarded As IProtocol.DataErrorEventHandler Implements IProtocol.DataError
     Public Event DataReceived As IProtocol.DataReceivedEventHandler Implements IProtocol.DataReceived
     Public Event DataSend As IProtocol.DataSendEventHandler Implements IProtocol.DataSend
     Private Event ParameterRequest As IProtocol.RequestFromDeviceEventHandler Implements IProtocol.RequestFromDevice
@@ -323,7 +323,7 @@ Public Class ProtocolFanuc
                                     If ReceiveArray(4) = 255 And ReceiveArray(5) = 236 Then
                                         ValueReceive = -2
                                     End If
-                                    ZoneReq.AddZoneRequest(DestinationID, StartAddress, ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ValueReceive)
+                                    ZoneReq.AddZoneRequest(DestinationID, CType(StartAddress, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ValueReceive)
                                 Case Else
                                     FanucError = eFanucError.errIllegalParameter
                             End Select
@@ -341,7 +341,7 @@ Public Class ProtocolFanuc
                                 End If
                                 Select Case CType(LoopCtr, ZoneRequest.eParameterTyp)
                                     Case ZoneRequest.eParameterTyp.ptFanucAdaption, ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eParameterTyp.ptFanucLimitValueHigh, ZoneRequest.eParameterTyp.ptFanucTempUnit, ZoneRequest.eParameterTyp.ptElotechSensor
-                                        ZoneReq.AddZoneRequest(DestinationID, LoopCtr, ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ValueReceive)
+                                        ZoneReq.AddZoneRequest(DestinationID, CType(LoopCtr, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ValueReceive)
                                     Case Else
                                         FanucError = eFanucError.errIllegalParameter
                                 End Select

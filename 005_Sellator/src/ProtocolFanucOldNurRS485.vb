@@ -31,7 +31,7 @@ Public Class ProtocolFanucOldNurRS485
     Public Event DebugInfo As IProtocol.DebugInfoEventHandler Implements IProtocol.DebugInfo
     'Normal Hinweise
     Public Event LogEntry As IProtocol.LogEntryEventHandler Implements IProtocol.LogEntry
-    Public Event DataDiscarded As IProtocol.DataErrorEventHandler
+    Public Event DataDiscarded As IProtocol.DataErrorEventHandler Implements IProtocol.DataError
     Public Event DataReceived As IProtocol.DataReceivedEventHandler Implements IProtocol.DataReceived
     Public Event DataSend As IProtocol.DataSendEventHandler Implements IProtocol.DataSend
 

@@ -117,11 +117,11 @@ Public Class ProtocolModbus
 
         ' FTPServerConnected writes FTP_Transfer.FTF into this folder, so it must exist. Tool
         ' files are stored next to the assembly in Tools as "<tool number>.FTF".
-        m_FTP_Local_Directory = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase), "FTP")
+        m_FTP_Local_Directory = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "FTP")
         If Not Directory.Exists(m_FTP_Local_Directory) Then
             Directory.CreateDirectory(m_FTP_Local_Directory)
         End If
-        m_Tools_Directory = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase), "Tools")
+        m_Tools_Directory = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "Tools")
 
         Try
             ' Only the TCP interface is supported. Other interface types return False without
@@ -354,7 +354,7 @@ Public Class ProtocolModbus
                             Buffer.BlockCopy(Command.Data, 0, StringByte, 0, Math.Min(Command.Data.Length * 2, 200))
                             Dim StringText As String = System.Text.Encoding.Unicode.GetString(StringByte, 0, StringByte.Length)
                             StringText = StringText.Trim(ControlChars.NullChar)
-                            Request.AddZoneRequest(Command.Unit, Parameter, ZoneRequest.eRequestTyp.rtWriteParameterPermanent, StringText)
+                            Request.AddZoneRequest(Command.Unit, CType(Parameter, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, StringText)
                             ' Moves the loop past the registers the string occupied, so they
                             ' are not written as separate parameters.
                             Parameter += Command.Data.Length
@@ -367,12 +367,12 @@ Public Class ProtocolModbus
                             Dim UInt32_Value As UInt32
                             ' Two registers, high word first: 1 and 2 give 65538.
                             UInt32_Value = Command.Data(0) * 65536 + Command.Data(1)
-                            Request.AddZoneRequest(Command.Unit, Parameter, ZoneRequest.eRequestTyp.rtWriteParameterPermanent, UInt32_Value)
+                            Request.AddZoneRequest(Command.Unit, CType(Parameter, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, UInt32_Value)
                             Parameter += Command.Data.Length
                             Continue For
                     End Select
 
-                    Request.AddZoneRequest(Command.Unit, Parameter, ZoneRequest.eRequestTyp.rtWriteParameterPermanent, Value)
+                    Request.AddZoneRequest(Command.Unit, CType(Parameter, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, Value)
                     Index += 1
                 Next
             Case 3           'Read holding register
@@ -478,7 +478,7 @@ Public Class ProtocolModbus
                                 Value /= 100
                             Case ZoneRequest.eParameterTyp.ptModbusName
                         End Select
-                        Request.AddZoneRequest(Command.Unit, Parameter, ZoneRequest.eRequestTyp.rtSendParameter, Value)
+                        Request.AddZoneRequest(Command.Unit, CType(Parameter, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtSendParameter, Value)
                         Select Case CType(Parameter, ZoneRequest.eParameterTyp)
                             Case ZoneRequest.eParameterTyp.ptModbusName, ZoneRequest.eParameterTyp.ptModbusDeviceMappingNumber, ZoneRequest.eParameterTyp.ptModbusSerialNumber, ZoneRequest.eParameterTyp.ptModbusUserMachineName, ZoneRequest.eParameterTyp.ptModbusLocationName, ZoneRequest.eParameterTyp.ptModbusSerialIP, ZoneRequest.eParameterTyp.ptModbusOPCUA_Variant, ZoneRequest.eParameterTyp.ptModbusVersionString
                                 ' These parameters are requested once, and the next 49

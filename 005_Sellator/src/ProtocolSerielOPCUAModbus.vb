@@ -28,7 +28,7 @@ Public Class ProtocolSerielOPCUAModbus
     Public Event LogMoxaConnection(ByVal connected As Boolean) Implements IProtocol.LogMoxaConnection
     Public Event DebugInfo(ByVal Info As String) Implements IProtocol.DebugInfo
     Public Event LogEntry(ByVal Zustand As String) Implements IProtocol.LogEntry
-    Private Event DataDiscarded As IProtocol.DataErrorEventHandler
+    Private Event DataDiscarded As IProtocol.DataErrorEventHandler Implements IProtocol.DataError
     Public Event DataReceived(ByVal ReceivedString As String) Implements IProtocol.DataReceived
     Public Event DataSend(ByVal SendeString As String) Implements IProtocol.DataSend
     Dim m_ModbusServer As OPCOverSerial

@@ -29,7 +29,7 @@ Friend Class clsMain
     ''' </summary>
     Friend Shared Function isPicoMOD_A9_installed() As Boolean
         If Not (isPicoMOD_Modell_AlreadyDetected) Then
-            Dim PicoRegistry As RegistryKey = Registry.LocalMachine.OpenSubKey("\drivers\builtin\Serial1", True)
+            Dim PicoRegistry As RegistryKey = Registry.LocalMachine.OpenSubKey("drivers\builtin\Serial1", True)
             If Not (PicoRegistry Is Nothing) Then
                 isPicoMOD_A9 = False
             Else
@@ -67,6 +67,10 @@ Public Class DeviceRequest
     ''' Each overload stores the value in a different field of ZoneRequest; the reader has to use
     ''' the matching property.
     ''' </summary>
+    Friend Sub AddZoneRequest(ByVal ZoneNo As Integer, ByVal ParaTyp As ZoneRequest.eParameterTyp, ByVal ParaRequest As ZoneRequest.eRequestTyp)
+        m_ZoneRequests.Add(New ZoneRequest(ZoneNo, ParaTyp, ParaRequest))
+    End Sub
+
     Friend Sub AddZoneRequest(ByVal ZoneNo As Integer, ByVal ParaTyp As ZoneRequest.eParameterTyp, ByVal ParaRequest As ZoneRequest.eRequestTyp, ByVal Value As Double)
         m_ZoneRequests.Add(New ZoneRequest(ZoneNo, ParaTyp, ParaRequest, Value))
     End Sub
@@ -155,6 +159,7 @@ Public Class ZoneRequest
         ptElotechDeviceID = 1
         ptElotechSoftwareVersion = 2
         ptElotechClampsTemp = 3
+        ptElotechReserved = 4
         ptElotechTempOffset = 24
         ptElotechSensor = 26
         ptElotechCurrentRest = 18

@@ -1,0 +1,167 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports Sellator
+Imports Xunit
+
+Friend Module Wire
+    ' Protocols lists the TCP protocols in this order; the program picks them by this index.
+    Public Const FanucTcp As Integer = 1, ModbusTcp As Integer = 2, EloTechMoxa As Integer = 3
+
+    Public Function Start(Index As Integer, Setting As String, Answer As DeviceRequestAnswer) As IProtocol
+        Dim Prot As IProtocol = New Sellator.Protocols().GetEthernetProtocolByIndex(Index)
+        AddHandler Prot.RequestFromDevice, AddressOf Answer.OnRequest
+        Assert.True(Prot.Init(1, 4, "", Setting, 1))
+        Return Prot
+    End Function
+
+    Public Function ReadBytes(Stream As NetworkStream, Count As Integer) As Byte()
+        Dim Buffer(Count - 1) As Byte
+        Dim Done As Integer = 0
+        While Done < Count
+            Dim n As Integer = Stream.Read(Buffer, Done, Count - Done)
+            If n = 0 Then Throw New Exception("connection closed")
+            Done += n
+        End While
+        Return Buffer
+    End Function
+
+    ' The protocols start listening on their own thread after Init returns.
+    Public Function Connect(Port As Integer) As TcpClient
+        For Try_ As Integer = 1 To 50
+            Try
+                Return New TcpClient("127.0.0.1", Port) With {.ReceiveTimeout = 10000}
+            Catch ex As SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Return New TcpClient("127.0.0.1", Port)
+    End Function
+
+    Public Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+    End Function
+End Module
+
+''' <summary>Answers every zone request the way the main program does, and records it.</summary>
+Public Class DeviceRequestAnswer
+    Public Seen As New List(Of ZoneRequest)
+    Public Answer As Action(Of ZoneRequest)
+    Public Sub OnRequest(ByRef Req As DeviceRequest)
+        For Each z As ZoneRequest In Req.ZoneRequests
+            Seen.Add(z)
+            z.RequestResult = ZoneRequest.eRequestResult.rrNoError
+            If Answer IsNot Nothing Then Answer(z)
+        Next
+    End Sub
+End Class
+
+Public Class ModbusServerFixture
+    Implements IDisposable
+    Public ReadOnly Answer As New DeviceRequestAnswer
+    Public ReadOnly Prot As IProtocol
+    Private ReadOnly Client As TcpClient
+
+    Public Sub New()
+        ' ProtocolModbus always listens on the Modbus TCP port 502.
+        Prot = Start(ModbusTcp, "", Answer)
+        Client = Connect(502)
+    End Sub
+
+    Public Function Exchange(ParamArray Frame As Byte()) As Byte()
+        Answer.Seen.Clear()
+        Client.GetStream().Write(Frame, 0, Frame.Length)
+        Dim Head As Byte() = ReadBytes(Client.GetStream(), 6)
+        Return Head.Concat(ReadBytes(Client.GetStream(), Head(4) * 256 + Head(5))).ToArray()
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Client.Close()
+        Prot.Close()
+    End Sub
+End Class
+
+Public Class ModbusTcpTests
+    Implements IClassFixture(Of ModbusServerFixture)
+    Private ReadOnly F As ModbusServerFixture
+
+    Public Sub New(Fixture As ModbusServerFixture)
+        F = Fixture
+    End Sub
+
+    <Fact>
+    Public Sub ReadHoldingRegistersAnswersZoneValuesInTenths()
+        F.Answer.Answer = Sub(z) z.Value = If(z.ParameterTyp = ZoneRequest.eParameterTyp.ptModbusTCPZoneTempActual, 230.5, 240)
+        ' unit 1 = zone 1, registers 1 (actual temperature) and 2 (setpoint)
+        Dim Reply = F.Exchange(0, 7, 0, 0, 0, 6, 1, 3, 0, 1, 0, 2)
+        Assert.Equal(New Byte() {0, 7, 0, 0, 0, 7, 1, 3, 4, &H9, &H1, &H9, &H60}, Reply)
+        Assert.Equal(2, F.Answer.Seen.Count)
+        Assert.All(F.Answer.Seen, Sub(z) Assert.Equal(ZoneRequest.eRequestTyp.rtSendParameter, z.RequestTyp))
+        Assert.Equal(1, F.Answer.Seen(1).ZoneNo)
+    End Sub
+
+    <Fact>
+    Public Sub WriteSingleRegisterIsPassedOnAndARefusedValueAnswersException3()
+        F.Answer.Answer = Nothing
+        ' setpoint of zone 1 := 245.0
+        Dim Reply = F.Exchange(0, 8, 0, 0, 0, 6, 1, 6, 0, 2, &H9, &H92)
+        Assert.Equal(New Byte() {0, 8, 0, 0, 0, 6, 1, 6, 0, 2, &H9, &H92}, Reply)
+        Dim z0 = Assert.Single(F.Answer.Seen)
+        Assert.Equal(ZoneRequest.eParameterTyp.ptModbusTCPZoneTempSetPoint, z0.ParameterTyp)
+        Assert.Equal(ZoneRequest.eRequestTyp.rtWriteParameterPermanent, z0.RequestTyp)
+        Assert.Equal(245.0, z0.Value)
+
+        F.Answer.Answer = Sub(z) z.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
+        Reply = F.Exchange(0, 9, 0, 0, 0, 6, 1, 6, 0, 2, &HFF, &HFF)
+        Assert.Equal(New Byte() {0, 9, 0, 0, 0, 3, 1, &H86, 3}, Reply)
+    End Sub
+End Class
+
+Public Class FrameCheckTests
+
+    <Fact>
+    Public Sub FanucTcpAnswersOnlyAFrameWithAGoodCrcAndSignsItsReply()
+        Dim Answer As New DeviceRequestAnswer With {.Answer = Sub(z) z.Value = 230.5}
+        Dim Port As Integer = FreePort()
+        Dim Prot = Start(FanucTcp, Port.ToString, Answer)
+        Try
+            Using Client As TcpClient = Connect(Port)
+                ' zone 2 with a wrong CRC, then zone 1 read of register 2 (setpoint) with its CRC
+                Dim Frames As Byte() = {2, 3, 0, 2, 0, 1, 0, 0, 1, 3, 0, 2, 0, 1, &H25, &HCA}
+                Client.GetStream().Write(Frames, 0, Frames.Length)
+                Assert.Equal(New Byte() {1, 3, 2, &H9, &H1, &H7F, &HD4}, ReadBytes(Client.GetStream(), 7))
+            End Using
+            Assert.Equal(1, Assert.Single(Answer.Seen).ZoneNo)
+        Finally
+            Prot.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EloTechOverMoxaRefusesABadChecksumAndSumsItsAnswer()
+        Dim Answer As New DeviceRequestAnswer With {.Answer = Sub(z) z.Value = 230.5}
+        ' The test is the Moxa gateway the protocol connects to.
+        Dim Moxa As New TcpListener(IPAddress.Loopback, 0)
+        Moxa.Start()
+        Dim Prot = Start(EloTechMoxa, "127.0.0.1," & CType(Moxa.LocalEndpoint, IPEndPoint).Port, Answer)
+        Try
+            Dim Accept = Moxa.AcceptTcpClientAsync()
+            Assert.True(Accept.Wait(10000))
+            Using Client As TcpClient = Accept.Result
+                Client.ReceiveTimeout = 10000
+                ' device 1: read parameter 10h (actual temperature) of zone 3 with a wrong checksum, then of zone 2
+                Dim Frames As Byte() = Encoding.ASCII.GetBytes(vbLf & "01031010DD" & vbCr & vbLf & "01021010DD" & vbCr)
+                Client.GetStream().Write(Frames, 0, Frames.Length)
+                Assert.Equal(vbLf & "01031002", Encoding.ASCII.GetString(ReadBytes(Client.GetStream(), 12), 0, 9))
+                Assert.Equal(vbLf & "010210100901FFD4" & vbCr, Encoding.ASCII.GetString(ReadBytes(Client.GetStream(), 18)))
+            End Using
+            Assert.Equal(2, Assert.Single(Answer.Seen).ZoneNo)
+        Finally
+            Prot.Close()
+            Moxa.Stop()
+        End Try
+    End Sub
+End Class
