@@ -35,7 +35,7 @@ Public MustInherit Class Device
     Public MustOverride ReadOnly Property isReadyForFirmwareUpdate() As Boolean
     Public MustOverride Function StartFirmwareUpdate() As Boolean
 
-    Public MustOverride Sub SystemBeat(ByVal ZonesOn As Boolean)
+    Public MustOverride Sub SystemBeat(ByVal enableAllZonesOutput As Boolean)
     Public MustOverride Property SensorType() As eSensorType
     Public MustOverride Property Frequency() As eFrequency
     Public MustOverride ReadOnly Property DeviceReady() As Boolean
@@ -566,6 +566,8 @@ Public MustInherit Class Device
         '<-- Die Reihnhfolgen dürfen nicht geändert werden ==> Indexregister 25.03.2010
         Frequency50Hz = 0
         Frequency60Hz = 1
+        ' Not yet set on the boards.
+        Unknown = -1
     End Enum
 
     ''' <summary>
@@ -588,6 +590,26 @@ Public MustInherit Class Device
         GoToNormalModeReady
         GoToDiagnostic
         GoToDiagnosticReady
+    End Enum
+
+    ''' <summary>
+    ''' Byte 0 of a frame that writes a value (CANBusValue.GetWriteCmd): &amp;H2x asks the board to keep
+    ''' bytes 4-7 (2B a 16-bit value, 23 four bytes, 2F one byte); the board answers &amp;H60.
+    ''' </summary>
+    Public Enum eCANBusCommand As Byte
+        ValueUp = &H2B
+        Write = &H23
+        ConfigOnlyNoPolling = &H2F
+        Read = &H40
+    End Enum
+
+    ''' <summary>
+    ''' Byte 0 of a frame that reads a value (CANBusValue.GetReadCmd): &amp;H40 asks the board for it,
+    ''' the board answers &amp;H43 with the value in bytes 4-7. 0 for a value that is only written.
+    ''' </summary>
+    Public Enum eWorkingMode As Byte
+        EnableGetValueFromCanBus = &H40
+        StartStandby = 0
     End Enum
 #End Region
 

@@ -18,7 +18,7 @@ Public Class DRV_TR4_CB1
     Inherits Device
 
     Private m_InitDone As Boolean
-    Private m_SensorTyp As eSensorType = eSensorType.Ceramic
+    Private m_SensorTyp As eSensorType = eSensorType.Typ_J
     Private m_Frequency As eFrequency = eFrequency.Unknown
     Private m_TR4CB1Driver As New TR4CB1Driver
 
@@ -32,7 +32,7 @@ Public Class DRV_TR4_CB1
 
     Public Sub New(ByVal slaveIp As String)
         MyBase.New(4, eControllerType.NoController, slaveIp)
-        m_SensorTyp = eSensorType.Ceramic
+        m_SensorTyp = eSensorType.Typ_J
 
         ' Shared field: the last constructed device sets the address seen by all instances.
         clsMain.SlaveIP = slaveIp
@@ -126,7 +126,7 @@ Public Class DRV_TR4_CB1
 
     Public Overrides ReadOnly Property SupportsHardwareDiagnostic() As DeviceBase.Device.eHardwareDiagnosticAvailible
         Get
-            Return eHardwareDiagnosticAvailible.NONE
+            Return eHardwareDiagnosticAvailible.NotAvailable
         End Get
     End Property
 
@@ -163,11 +163,11 @@ Public Class DRV_TR4_CB1
                 Return m_OverwriteSensorDic.Item(SensorType)
             Else
                 Select Case SensorType
-                    Case eSensorType.Ceramic
+                    Case eSensorType.Typ_J
                         Return 650
-                    Case eSensorType.ColdiSens
+                    Case eSensorType.Typ_K
                         Return 950
-                    Case eSensorType.KTY81
+                    Case eSensorType.Typ_L
                         Return 500
                     Case Else
                         Return 500
@@ -199,11 +199,11 @@ Public Class DRV_TR4_CB1
     Public Overrides ReadOnly Property SupportsSensorType(ByVal SensorType As DeviceBase.Device.eSensorType) As Boolean
         Get
             Select Case SensorType
-                Case Device.eSensorType.Ceramic
+                Case Device.eSensorType.Typ_J
                     Return True
-                Case Device.eSensorType.ColdiSens
+                Case Device.eSensorType.Typ_K
                     Return True
-                Case Device.eSensorType.KTY81
+                Case Device.eSensorType.Typ_L
                     ' This stays False until the version read has finished. Any type not listed
                     ' falls out of the Select and returns False.
                     Return m_SupportsSensorTyp_L
@@ -232,11 +232,11 @@ Public Class DRV_TR4_CB1
             Dim SetSensorType As Integer = CType(m_SensorTyp, Integer)
 
             Select Case value
-                Case eSensorType.Ceramic
+                Case eSensorType.Typ_J
                     SetSensorType = 6
-                Case eSensorType.ColdiSens
+                Case eSensorType.Typ_K
                     SetSensorType = 7
-                Case eSensorType.KTY81
+                Case eSensorType.Typ_L
                     SetSensorType = 8
             End Select
 
@@ -270,7 +270,7 @@ Public Class DRV_TR4_CB1
 
     Public Overrides ReadOnly Property FirmwareUpdateStatus() As DeviceBase.Device.eFWUpdateStatus
         Get
-            Return eFWUpdateStatus.Init
+            Return eFWUpdateStatus.NoSet
         End Get
     End Property
 
@@ -300,11 +300,11 @@ Public Class DRV_TR4_CB1
 
             DefineCANBusIdentifier(CANBusValue.eValueType.vtErrorCode, CANBusValue.eCANBusIdentifier.ID_ERROR_ACTUAL_TEMPERATURE, eCANBusCommand.ValueUp, &H0, True, 10)
 
-            DefineCANBusIdentifier(CANBusValue.eValueType.vtZoneRuntimeStatusWord2, CANBusValue.eCANBusIdentifier.ID_ERROR_REFERENCE_TEMP, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 10)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtZoneRuntimeStatusWord2, CANBusValue.eCANBusIdentifier.ID_ERROR_REFERENCE_TEMP, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
 
             DefineCANBusIdentifier(CANBusValue.eValueType.vtZoneRuntimeStatusWord, CANBusValue.eCANBusIdentifier.ID_ERROR_CURRENT_TEMPERATURE, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 10)
 
-            DefineCANBusIdentifier(CANBusValue.eValueType.vtZoneReferenceTemp, CANBusValue.eCANBusIdentifier.ID_ERROR_LOAD, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 100)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtTempSetpoint, CANBusValue.eCANBusIdentifier.ID_ERROR_LOAD, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 100)
 
             DefineCANBusIdentifier(CANBusValue.eValueType.vtZoneCurrentTempValue, CANBusValue.eCANBusIdentifier.ID_ERROR_SWITCH_ON_LIMIT_EXCEEDED, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
 
@@ -327,6 +327,7 @@ Public Class DRV_TR4_CB1
             DefineCANBusIdentifier(CANBusValue.eValueType.vtBootLoaderVersion, CANBusValue.eCANBusIdentifier.ID_BOOT_LOADER_VERSION_REQUEST, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
 
             DefineCANBusIdentifier(CANBusValue.eValueType.vtSoftwareVersion, CANBusValue.eCANBusIdentifier.ID_SOFTWARE_VERSION_REQUEST, eCANBusCommand.Read, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtHardwareVersion, CANBusValue.eCANBusIdentifier.ID_HARDWARE_VERSION_REQUEST, eCANBusCommand.Read, eWorkingMode.EnableGetValueFromCanBus, True, 1)
 
             CreateZonesDriverValue(CANBusValue.eValueType.vtErrorReset.ToString)
             DefineCANBusIdentifier(CANBusValue.eValueType.vtErrorReset.ToString, CANBusValue.eCANBusIdentifier.ID_RESET_ERROR, eCANBusCommand.ValueUp, eWorkingMode.StartStandby, True, 1)
@@ -363,22 +364,22 @@ Public Class DRV_TR4_CB1
 
     Public Overrides Sub SetOutputContact(ByVal Contact As DeviceBase.Device.eOutputContact, ByVal Status As Boolean)
         Select Case Contact
-            Case eOutputContact.OutputContact1
+            Case eOutputContact.Alarm1
 
                 'BitNo2 für Kontakt eins
                 m_TR4CB1Driver.SetOutputContact(2, 64, &HFFBF%, Status)
 
-            Case eOutputContact.OutputContact4
+            Case eOutputContact.Alarm2
 
                 'Kontakt 3neu
                 m_TR4CB1Driver.SetOutputContact(2, 128, &HFF7F%, Status)
 
-            Case eOutputContact.OutputContact2
+            Case eOutputContact.MainContractor
 
                 'BitNo3 Kontakt 2
                 m_TR4CB1Driver.SetOutputContact(3, 4, &HFFFB%, Status)
 
-            Case eOutputContact.OutputContact3
+            Case eOutputContact.PowerOff
 
                 'BitNo1 Kontakt 3
                 m_TR4CB1Driver.SetOutputContact(3, 2, &HFFFD%, Status)
@@ -388,13 +389,13 @@ Public Class DRV_TR4_CB1
 
     Public Overrides Function SupportsOutputContact(ByVal Contact As DeviceBase.Device.eOutputContact) As Boolean
         Select Case Contact
-            Case eOutputContact.OutputContact1
+            Case eOutputContact.Alarm1
                 Return True
-            Case eOutputContact.OutputContact2
+            Case eOutputContact.MainContractor
                 Return True
-            Case eOutputContact.OutputContact3
+            Case eOutputContact.PowerOff
                 Return True
-            Case eOutputContact.OutputContact4
+            Case eOutputContact.Alarm2
                 Return True
             Case Else
                 Return True
@@ -412,6 +413,114 @@ Public Class DRV_TR4_CB1
         End Select
     End Function
 
+    ' A request goes to a board on &H600 + its controller number, the answer comes back on &H580 +
+    ' that number with the request's object and sub-index (bytes 1-3); &H60 in byte 0 answers a
+    ' write, any other answer carries the value read.
+    Private Const CAN_ID_REQUEST As Integer = &H600
+    Private Const CAN_ANSWER_WRITE As Byte = &H60
+    Private m_SentRequests As New Dictionary(Of Long, CANBusValue)
+
+    ''' <summary>
+    ''' One beat: the version reads, the polls of the zones' actual temperature and status word, the
+    ''' zones' operation modes (Off unless enableAllZonesOutput and the zone is enabled), then every
+    ''' pending read and write goes out, the answers confirm their values, and the zones take the
+    ''' values read. The watchdog goes out once a second.
+    ''' </summary>
+    Public Overrides Sub SystemBeat(ByVal enableAllZonesOutput As Boolean)
+        If Not m_InitDone Then Exit Sub
+
+        HandleVersionStateMachine()
+
+        For Each Zone As DeviceZone In Zones
+            For Each Typ As CANBusValue.eValueType In {CANBusValue.eValueType.vtZoneCurrentTempValue, CANBusValue.eValueType.vtZoneRuntimeStatusWord2}
+                If Zone.Values.GetPublicValue(Typ).ValueRequestState = CANBusValue.eValueRequestState.rsReady Then
+                    Zone.Values.GetPublicValue(Typ).SendReadRequest()
+                End If
+            Next
+
+            Dim Mode As DeviceZone.eOperationMode = DeviceZone.eOperationMode.Off
+            If enableAllZonesOutput And Zone.IsEnabled Then Mode = Zone.OperationMode
+            Dim ModeValue As CANBusValue = Zone.Values.GetDriverValue(CANBusValue.eValueType.vtZoneMode.ToString)
+            If ModeValue.Value(False) <> Mode Then ModeValue.SendWriteRequest(Mode)
+        Next
+
+        For Each Ctrl As DeviceController In Controller
+            Dim CtrlValues As New List(Of CANBusValue)(Ctrl.Values)
+            For Each Zone As DeviceZone In Ctrl.Zones
+                CtrlValues.AddRange(Zone.Values)
+            Next
+
+            For Each Value As CANBusValue In CtrlValues
+                Dim Cmd As Byte() = Nothing
+                Select Case Value.ValueRequestState
+                    Case CANBusValue.eValueRequestState.rsToBeRead
+                        Cmd = Value.GetReadCmd()
+                    Case CANBusValue.eValueRequestState.rsToBeWritten
+                        Cmd = Value.GetWriteCmd()
+                End Select
+
+                If Cmd IsNot Nothing Then
+                    m_SentRequests(RequestKey(Ctrl.No, Cmd)) = Value
+                    Value.ValueRequestState = CANBusValue.eValueRequestState.rsTransmitted
+                    m_TR4CB1Driver.CanBus.WriteTransmitData(CanTransmitFormat.eSTANDART, CAN_ID_REQUEST + Ctrl.No, 0, Cmd)
+                End If
+            Next
+        Next
+
+        Dim ev As New CanEvent
+        While m_TR4CB1Driver.CanBus.ReadEventData(ev) = 0
+            Dim Value As CANBusValue = Nothing
+            If ev.event_type = CanEventFlags.CAN_EVENT_RX AndAlso m_SentRequests.TryGetValue(RequestKey(ev.data.id Mod 128, ev.data.msg), Value) Then
+                If Value.ValueRequestState = CANBusValue.eValueRequestState.rsTransmitted Then
+                    If ev.data.msg(0) = CAN_ANSWER_WRITE Then
+                        Value.ConfirmWrite()
+                    Else
+                        Value.ConfirmRead(ev.data.msg)
+                    End If
+                End If
+            End If
+        End While
+
+        For Each Zone As DeviceZone In Zones
+            Dim Temp As CANBusValue = Zone.Values.GetPublicValue(CANBusValue.eValueType.vtZoneCurrentTempValue)
+            If Temp.ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
+                UpdateZoneRuntimeValueTemperatur(Zone, Temp.Value)
+            End If
+
+            Dim Status As CANBusValue = Zone.Values.GetPublicValue(CANBusValue.eValueType.vtZoneRuntimeStatusWord2)
+            If Status.ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
+                UpdateZoneRuntimeValueStatusWort2(Zone, CInt(Status.Value))
+                UpdateSetZoneError(Zone, DeviceZone.eZoneError.TRIACFailed, CheckZoneError(Zone, eTR4ZoneErrorFlag.zeTRIAC))
+                UpdateSetZoneError(Zone, DeviceZone.eZoneError.SensorBreak, CheckZoneError(Zone, eTR4ZoneErrorFlag.zeSensorBreak))
+                UpdateSetZoneError(Zone, DeviceZone.eZoneError.POL, CheckZoneError(Zone, eTR4ZoneErrorFlag.zeSensorSwitch))
+                UpdateSetZoneError(Zone, DeviceZone.eZoneError.CableBreak, CheckZoneError(Zone, eTR4ZoneErrorFlag.zeCableBreak))
+                UpdateSetZoneError(Zone, DeviceZone.eZoneError.WatchDogFailed, CheckZoneError(Zone, eTR4ZoneErrorFlag.zeWatchDogFailed))
+                If CheckZoneError(Zone, eTR4ZoneErrorFlag.zeAdaptionError) Then
+                    UpdateRuntimeValueLastAdaptionResult(Zone, DeviceZone.eAdaptionResult.Failed)
+                End If
+
+                If CheckZoneError(Zone, eTR4ZoneErrorFlag.zeSensorBreak) Then
+                    UpdateZoneRuntimeValueSensorState(Zone, DeviceZone.eSensorState.SensorBreak)
+                ElseIf CheckZoneError(Zone, eTR4ZoneErrorFlag.zeSensorSwitch) Then
+                    UpdateZoneRuntimeValueSensorState(Zone, DeviceZone.eSensorState.SensorReverse)
+                Else
+                    UpdateZoneRuntimeValueSensorState(Zone, DeviceZone.eSensorState.SensorOK)
+                End If
+            End If
+        Next
+
+        If DateDiff(DateInterval.Second, m_WatchDogSendTime, Now) >= 1 Then
+            SendWatchDogCmd()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Controller number, object (bytes 1-2) and sub-index (byte 3) of a request or its answer.
+    ''' </summary>
+    Private Function RequestKey(ByVal CtrlNo As Integer, ByVal Frame As Byte()) As Long
+        Return (CLng(CtrlNo) << 24) Or (CLng(Frame(2)) << 16) Or (CLng(Frame(1)) << 8) Or Frame(3)
+    End Function
+
     Private Sub SendWatchDogCmd()
         Dim sendata As Byte() = {1, 0, 0, 0, 0, 0, 0, 0}
         Dim Ret = m_TR4CB1Driver.CanBus.WriteTransmitData(CanTransmitFormat.eSTANDART, 0, 0, sendata)
@@ -420,7 +529,7 @@ Public Class DRV_TR4_CB1
 
     ''' <summary>
     ''' Each stage sends one read request to every controller. It then stays in its state on later
-    ''' calls until every controller reports ReadValueOK. Only then does it request the next
+    ''' calls until every controller reports rsConfirmed. Only then does it request the next
     ''' version, so the reads always run bootloader, then software, then hardware.
     ''' </summary>
     Private Sub HandleVersionStateMachine()
@@ -439,7 +548,7 @@ Public Class DRV_TR4_CB1
             Case eVersionReadStatus.ReadBootLoaderVersion
                 Dim Finished As Boolean = True
                 For Each Ctrl As DeviceController In Controller
-                    If Ctrl.BootloaderVersionValue.ValueRequestState <> CANBusValue.eValueRequestState.ReadValueOK Then
+                    If Ctrl.BootloaderVersionValue.ValueRequestState <> CANBusValue.eValueRequestState.rsConfirmed Then
                         Finished = False
                     End If
                 Next
@@ -455,7 +564,7 @@ Public Class DRV_TR4_CB1
                 Dim Finished As Boolean = True
 
                 For Each Ctrl As DeviceController In Controller
-                    If Ctrl.SoftwareVersionValue.ValueRequestState <> CANBusValue.eValueRequestState.ReadValueOK Then
+                    If Ctrl.SoftwareVersionValue.ValueRequestState <> CANBusValue.eValueRequestState.rsConfirmed Then
                         Finished = False
                     End If
                 Next
@@ -471,7 +580,7 @@ Public Class DRV_TR4_CB1
                 Dim Finished As Boolean = True
 
                 For Each Ctrl As DeviceController In Controller
-                    If Ctrl.HardwareVersionValue.ValueRequestState <> CANBusValue.eValueRequestState.ReadValueOK Then
+                    If Ctrl.HardwareVersionValue.ValueRequestState <> CANBusValue.eValueRequestState.rsConfirmed Then
                         Finished = False
                     End If
                 Next

@@ -23,15 +23,15 @@ Friend Class TR4CB1Driver
 
         Select Case Contact
 
-            Case Device.eInputContact.START
+            Case Device.eInputContact.ExternalBoost
                 CurState = GetInputState(1, &H40)
-            Case Device.eInputContact.DOOR_OPEN
+            Case Device.eInputContact.ExternalReduction
                 CurState = GetInputState(2, &H8)
-            Case Device.eInputContact.DOOR_CLOSE
+            Case Device.eInputContact.ExternalPowerOff
                 CurState = GetInputState(2, &H4)
-            Case Device.eInputContact.STOP
+            Case Device.eInputContact.ExternalReserve
                 CurState = GetInputState(2, &H10)
-            Case Device.eInputContact.LEFT_FREE
+            Case Device.eInputContact.ExternalTR4
                 CurState = GetInputState(2, &H20)
         End Select
 
