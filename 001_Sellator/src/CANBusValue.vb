@@ -45,6 +45,7 @@ Partial Public Class CANBusValue
         vtErrorReset
         vtZoneMode
         vtDeviceDiagnostics
+        DeviceErrorReading
     End Enum
 
     ''' <summary>

@@ -12,7 +12,7 @@ Friend Class clsMain
 
 
     ''' <summary>
-    ''' Every enum member is a public static field, so this counts the members: 39 at present.
+    ''' Every enum member is a public static field, so this counts the members: 40 at present.
     ''' </summary>
     Public Shared Function GetItemCountForValueTypeEnum() As Integer
         Dim t As Type

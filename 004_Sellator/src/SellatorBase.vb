@@ -677,6 +677,10 @@ Public Class SellatorBase
         SGMReadyTimeCountDown
         SGMReadyTimeOverstepped
         InitStartupProcess
+        ' Flags of the Modbus operation mode state, above the states of the regulation
+        Heat_Currentsetpoint = &H100
+        Heat_ParallelLeakController = &H200
+        Heat_LeakControlSingleGroups = &H400
     End Enum
     Public Enum eUserLevel
         ulLevelZero
@@ -759,9 +763,15 @@ Public Class SellatorBase
         DiagnoseFinished
     End Enum
 
+    ''' <summary>Modbus TCP group ids of a zone's groups; 0 is no group.</summary>
+    Public Enum eGroupKeys
+        None = 0
+    End Enum
+
     Public Enum eZoneTyp
         ztRegulation
         ztMonitoring
+        none = 2
     End Enum
 
     Public Enum eZoneRunMode
@@ -879,6 +889,7 @@ Public Class SellatorBase
     Public Enum eMainFrequency
         Hz50
         Hz60
+        NotSet = -1
     End Enum
 
     Public Enum eColumnType
@@ -901,6 +912,8 @@ Public Class SellatorBase
         ctTempLowerLevel
         ctTempUpperLevel
         ctTempOffset
+        tcHysteresis
+        ctStatus
     End Enum
 
     Public Enum eForceToolServer

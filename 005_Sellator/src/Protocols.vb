@@ -13,6 +13,12 @@ Public Class Protocols
         itRS485
         itTCP
     End Enum
+    ''' <summary>Indexes of the serial protocols in frmSystem's list that ask for more settings.</summary>
+    Public Enum eProtocols
+        Koax = 2
+        ModbusRTU = 3
+    End Enum
+
     Public Enum eProtocolTyp
         ptNone
         ptEltotech
