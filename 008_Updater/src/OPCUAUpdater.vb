@@ -26,7 +26,7 @@ Public Class OPCUAUpdater
     Dim isUpdateMode As Boolean
 
     Dim m_UpdaterThread As Thread
-    Dim m_SourceDir As New DirectoryInfo(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase))
+    Dim m_SourceDir As New DirectoryInfo(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location))
     Dim FolderList As List(Of String) = New List(Of String)
     Dim FileList As List(Of String) = New List(Of String)
     Public Progress As Integer

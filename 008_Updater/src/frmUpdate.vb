@@ -40,7 +40,7 @@ Public Class frmUpdate
         ' The source is the folder this updater runs from, and the destination is its parent, so
         ' the updater must sit in a subfolder of the install folder. At a drive root, Parent is
         ' Nothing and this line throws.
-        m_SourceDir = New DirectoryInfo(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase))
+        m_SourceDir = New DirectoryInfo(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location))
         m_DestDir = New DirectoryInfo(m_SourceDir.Parent.FullName)
 
         labDestinationPath.Text = m_DestDir.FullName
@@ -165,7 +165,7 @@ Public Class frmUpdate
         Dim oFInfo As FileInfo
 
         ' update all dll
-        For Each oFInfo In New DirectoryInfo(m_SourceDir.FullName).GetFiles("*.DLL")
+        For Each oFInfo In New DirectoryInfo(m_SourceDir.FullName).GetFiles().Where(Function(f) f.Extension.ToUpper() = ".DLL")
             sourceFile = New FileInfo(Path.Combine(m_SourceDir.FullName, oFInfo.Name))
             CopyFile(sourceFile, m_DestDir)
         Next
