@@ -255,10 +255,10 @@ Public Class Language
       If Ctrl.GetType() Is GetType(System.Windows.Forms.Button) Or _
          Ctrl.GetType() Is GetType(System.Windows.Forms.Label) Or _
          Ctrl.GetType() Is GetType(System.Windows.Forms.CheckBox) Or _
-         Ctrl.GetType().Name.ToUpper() = "FIEGEBUTTON" Or _
-         Ctrl.GetType().Name.ToUpper() = "FIEGEHEADER" Or _
+         Ctrl.GetType().Name.ToUpper() = "SELLATORBUTTON" Or _
+         Ctrl.GetType().Name.ToUpper() = "SELLATORHEADER" Or _
          Ctrl.GetType() Is GetType(System.Windows.Forms.RadioButton) Or _
-         Ctrl.GetType().Name.ToUpper() = "FIEGELABEL" Then
+         Ctrl.GetType().Name.ToUpper() = "SELLATORLABEL" Then
 
         Ctrl.Text = GetText(T, Ctrl.Text)
         If Ctrl.Text Is Nothing Then Ctrl.Text = ""

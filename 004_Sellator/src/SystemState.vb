@@ -298,6 +298,45 @@ Public Class SystemState
         RaiseEvent OperationModeChanged()
     End Sub
 
+    ''' <summary>
+    ''' The GUI's one-second tick of the boost, reduction and switch-off timers (times in minutes):
+    ''' a boost starts once every active zone reaches its boost temperature and ends after BoostTime;
+    ''' an external reduction takes effect after ReductionTime and switches the device off after
+    ''' SwitchOffDelay.
+    ''' </summary>
+    Public Sub GUISystemBeat()
+        Dim Tool As Tool = clsMain.Base.Tools.ActiveTool
+        If m_BoostState = eBoostState.asWaitForBoostSetPoint Then
+            Dim Reached As Boolean = True
+            For Each z As Zone In Tool.Zones
+                If z.isActiv AndAlso Not z.isBoostTempReached Then Reached = False
+            Next
+            If Reached Then
+                m_BoostStartTime = Now
+                m_BoostState = If(m_BoostReductionExternalActivated, eBoostState.asEnabledExtern, eBoostState.asEnabledIntern)
+                RaiseEvent OperationModeChanged()
+            End If
+        ElseIf BoostInProcess AndAlso Tool.BoostTimerEnabled Then
+            m_RemainingTime = TimeSpan.FromMinutes(Tool.BoostTime) - (Now - m_BoostStartTime)
+            If m_RemainingTime <= TimeSpan.Zero Then DisableBoost()
+        End If
+        If m_ReductionState = eReductionState.asTimerStarted Then
+            m_RemainingTime = TimeSpan.FromMinutes(Tool.ReductionTime) - (Now - m_ReductionActivationTime)
+            If m_RemainingTime <= TimeSpan.Zero Then SetReductionTimeToZero()
+        ElseIf m_ReductionState = eReductionState.asEnabledExternal AndAlso isSwitchOffDelayEnabled Then
+            m_SwitchOffRemainingTime = TimeSpan.FromMinutes(Tool.SwitchOffDelay) - (Now - m_SwitchOffActivationTime)
+            If m_SwitchOffRemainingTime <= TimeSpan.Zero Then m_AutoSwitchOffActivated = True
+        End If
+    End Sub
+
+    ''' <summary>Ends the external reduction's countdown: the reduction takes effect now.</summary>
+    Public Sub SetReductionTimeToZero()
+        m_RemainingTime = TimeSpan.Zero
+        m_ReductionState = eReductionState.asEnabledExternal
+        m_SwitchOffActivationTime = Now
+        RaiseEvent OperationModeChanged()
+    End Sub
+
     Public Sub ConfirmReduction()
         m_ReductionState = eReductionState.asExternalConfirmed
         RaiseEvent OperationModeChanged()

@@ -729,6 +729,13 @@ Public Class Zone
     End Property
 
 
+    ''' <summary>What the CAN processing of this zone is told to ignore (set when a Mould Doctor diagnosis is left unfinished).</summary>
+    Public Class CanProcessFlags
+        Public IgnoreAbnormalShortCircuitOnStrippingNetwork As Boolean
+        Public IgnoreTemperatureSensorError As Boolean
+    End Class
+    Public ReadOnly Property CanProcess As New CanProcessFlags
+
     ' Gibt an ob die Boost Temp erreicht wurde
     Public ReadOnly Property isBoostTempReached() As Boolean
         Get
