@@ -86,7 +86,7 @@ Class CANProcess
         If m_Tool.isStartupEnabled Then
             Dim allFinished As Boolean = True
             For Each CurrentZone As Zone In m_Tool.Zones
-                If CurrentZone.isActiv And Not CurrentZone.isAdjusterModeSummary And Not (CurrentZone.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                If CurrentZone.isActiv And Not CurrentZone.isAdjusterModeSummary And Not (CurrentZone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                     If Not CurrentZone.isTempReadyForStartup Then
                         Result = False
                         Exit For
@@ -105,7 +105,7 @@ Class CANProcess
         If m_Tool Is Nothing Then Exit Sub
 
         If m_Hardware.SupportsCurrentMeasurement Then
-            If Not m_LastStateZonesON And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Running Then
+            If Not m_LastStateZonesON And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn Then
                 'alle Zonen wurden angeschlatet
                 If Not m_CurrentMeasurementStarted Then
                     m_Hardware.StartCurrentMeasurement()
@@ -120,7 +120,7 @@ Class CANProcess
                         Exit Sub
                     End If
                 End If
-            ElseIf m_LastStateZonesON And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Off Then
+            ElseIf m_LastStateZonesON And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff Then
                 'alle Zonen wurden ausgeschalten
                 m_Hardware.SetLeakCurrentBorder(387)
                 ' Running-to-Off edge. The leak-current border is set and the flag is cleared
@@ -131,12 +131,12 @@ Class CANProcess
 
         ' Only Running counts as "on" for the edge detection above. Diagnostic, Off and every
         ' other mode count as off.
-        m_LastStateZonesON = clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Running
+        m_LastStateZonesON = clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn
 
         ' Outputs are enabled in Running and Diagnostic on this beat. The beats at the end of the
         ' pass enable them only in Running.
-        m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Running Or _
-                              clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Diagnostic)
+        m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn Or _
+                              clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.DiagnoseStarted)
         ' This is the first pass after InitTool. It forces every tool zone's channel into Control,
         ' writes its effective setpoint and disables the unused channels. No zone processing or
         ' state machine runs on this pass.
@@ -147,8 +147,8 @@ Class CANProcess
 
                 'Init RateLevelBorder and TempSetPoint and TempAlarmBorder
                 With CurrentZone
-                    m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Control
-                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.TempSetPoint).SendWriteRequest(.TempSetPointEffectiv)
+                    m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Off
+                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtTempSetpoint).SendWriteRequest(.TempSetPointEffectiv)
 
                 End With
 
@@ -158,12 +158,12 @@ Class CANProcess
             ' zones on an 8-zone device disable channels 6 and 7. If the tool has as many zones as
             ' the device, or more, the loop does not run.
             For i = m_Tool.Zones.Count To m_DeviceZoneCount - 1
-                m_Hardware.Zones(i).OperationMode = DeviceZone.eOperationMode.Control
+                m_Hardware.Zones(i).OperationMode = DeviceZone.eOperationMode.Off
                 m_Hardware.Zones(i).IsEnabled = False
             Next i
 
 
-            m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Running)
+            m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn)
             ' Set only after the init beat, so the next pass goes straight to the state machine
             ' and zone processing.
             m_ToolInitDone = True
@@ -173,22 +173,22 @@ Class CANProcess
             With clsMain.Base.SystemState
 
                 Select Case .OperationMode
-                    Case SellatorBase.eOperationMode.Diagnostic
+                    Case SellatorBase.eOperationMode.DiagnoseStarted
 
                         Select Case .SystemDiagMode
                             ' Resetting the counter here makes each diagnostic run count from
                             ' zero.
-                            Case SellatorBase.eSystemDiagMode.WaitForStart
+                            Case SellatorBase.eSystemDiagMode.DiagnoseStopped
                                 'auf Start vom TransportDiag warten
                                 WaitForContractSecundes = 0
                             ' WaitForContractSecundes goes up by one per pass in this state, and
                             ' only when hardware diagnostics are unavailable or already finished.
                             ' The thresholds below therefore count passes.
-                            Case SellatorBase.eSystemDiagMode.WaitforContact
+                            Case SellatorBase.eSystemDiagMode.DiagnoseStarted
                                 'auf das kontaktieren der FingerHaende warten
                                 'die RawCurrent wird in der AD Routine angefahren und kontinuierlich überwacht
-                                If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.DiagModeNotAvailable OrElse _
-                                   clsMain.Base.Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.DiagModeFinished Then
+                                If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.NotAvailable OrElse _
+                                   clsMain.Base.Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.NormalModeRunning Then
                                     'nur die eingebaute Hardware Diag unterstützen dieses Feature
                                     'wenn die Hardware Diag fertig ist, diese beachten
                                     WaitForContractSecundes += 1
@@ -240,11 +240,11 @@ Class CANProcess
                                         'Liste Sortieren
                                         .DiagZonesSortedByCurrent.Sort()
 
-                                        .SystemDiagMode = SellatorBase.eSystemDiagMode.ZoneDiag
+                                        .SystemDiagMode = SellatorBase.eSystemDiagMode.DiagnoseInProccess
                                     End If
                                 End If
 
-                            Case SellatorBase.eSystemDiagMode.ZoneDiag
+                            Case SellatorBase.eSystemDiagMode.DiagnoseInProccess
                                 'die Zonen wie sie im Array 
                                 'SystemState.DiagZonesSortedByCurrent
                                 'sortiert sind einzeln durchlaufen und bewerten
@@ -293,20 +293,20 @@ Class CANProcess
                                             ' as CorrespondZone. Two or more rising zones give
                                             ' UnknownError1.
                                             If ActiveZones.Count = 0 And CurrentZone.Diagnostic.ActualStep = CurrentZone.Diagnostic.DiagStepsCount Then
-                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.NoChangeOccured
+                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.zde21
                                             ElseIf ActiveZones.Count = 0 And CurrentZone.Diagnostic.ActualStep < CurrentZone.Diagnostic.DiagStepsCount Then
                                                 CurrentZone.Diagnostic.ActualStep += 1
                                             ElseIf ActiveZones.Count = 1 And ActiveZones(0).No = CurrentZone.No Then
                                                 'Zone ist Parallel und beheizt sich selbst
-                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.ParallelSelfHeatZone
+                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.zdePart2NoError
                                             ElseIf ActiveZones.Count = 1 And Not ActiveZones(0).No = CurrentZone.No Then
                                                 'fehler zone knnte angeschlossen werden
 
                                                 CurrentZone.Diagnostic.CorrespondZone = ActiveZones(0)
-                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.MatchingSensorErrorZoneFound
+                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.zde22
                                             Else
                                                 'es gibt mehr als eine aktive Zone
-                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.UnknownError1
+                                                CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.zde23
                                             End If
                                             'die Heizenden Zonen melden
                                             For Each activeZone In ActiveZones
@@ -326,37 +326,37 @@ Class CANProcess
                                         'Statemachine runde bearbeitet
                                     Else
                                         'zone ist nicht mehr aktiv
-                                        CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.ParallelSelfHeatZone
+                                        CurrentZone.Diagnostic.Status = SellatorBase.eZoneDiagStatus.zdePart2NoError
                                     End If
                                 End If
 
                                 ' InProcess means this zone is still stepping. Any other status
                                 ' ends it. The last index in the list moves the whole diagnostic
                                 ' to SummaryDiag.
-                                If CurrentZone.Diagnostic.Status <> SellatorBase.eZoneDiagStatus.InProcess Then
+                                If CurrentZone.Diagnostic.Status <> SellatorBase.eZoneDiagStatus.zdePart1NoError Then
                                     'zone fertig
                                     If .DiagZoneIdx < .DiagZonesSortedByCurrent.Count - 1 Then
                                         'aktuelle Zone ist fertig, wechsle zur naechsten Zone 
                                         .DiagZoneIdx += 1
                                     Else
                                         'sind alle bearbeitet, wechsle in die Abschlussphase
-                                        .SystemDiagMode = SellatorBase.eSystemDiagMode.SummaryDiag
+                                        .SystemDiagMode = SellatorBase.eSystemDiagMode.DiagnoseFinished
                                     End If
                                 End If
-                            Case SellatorBase.eSystemDiagMode.SummaryDiag
+                            Case SellatorBase.eSystemDiagMode.DiagnoseFinished
 
                                 'Summary - generiert ersetzt durch Bestätigung
                                 'wird von der SPS gemacht
 
                                 'Systemzustand erneuern
-                                .OperationMode = SellatorBase.eOperationMode.TransportDiagGenerated
+                                .OperationMode = SellatorBase.eOperationMode.DiagnoseStopped
                                 ' OperationMode is already TransportDiagGenerated when handlers
                                 ' run, so the Diagnostic branch does not run again on the next
                                 ' pass.
                                 RaiseEvent DiagFinished()
                         End Select
 
-                    Case SellatorBase.eOperationMode.Running
+                    Case SellatorBase.eOperationMode.RegulationZonesOn
 
                         Select Case .SystemRegulationMode
 
@@ -364,12 +364,12 @@ Class CANProcess
                             ' flags lets the startup wait and the heat-through phase run again.
                             ' InitHeatUp(ForStartup) is called on every pass while the hardware is
                             ' not yet ready.
-                            Case SellatorBase.eSystemRegulationMode.StopHardware
+                            Case SellatorBase.eSystemRegulationMode.ZonesSwitchedOn
                                 m_HeatThroughDone = False
                                 m_StartupProcessDone = False
                                 'Heatup
                                 'zonen setzten
-                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
 
                                 ' The system stays in StopHardware until the hardware reports its
                                 ' diagnostic zones ready for normal operation.
@@ -379,19 +379,19 @@ Class CANProcess
                                     ' from the reduction state. Other startup modes use
                                     ' ForceStartupHeatup only when a startup is still needed, and
                                     ' otherwise go straight to the adaption check.
-                                    If m_Tool.StartupMode = SellatorBase.eStartupMode.AllZonesAtOnce Then
+                                    If m_Tool.StartupMode = SellatorBase.eStartupMode.smStartupReduction Then
                                         'der HeatUpMode wird anhand des Reduzierungsstatus bestimmt
                                         If clsMain.Base.SystemState.ReductionInProcess Then
-                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForReduction)
+                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmReduction)
                                         Else
-                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
                                         End If
-                                        clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForStartTempNewSetPoints
+                                        clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartUpInProcess
                                     ElseIf isStartupProcessNessassary() Then
 
-                                        clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.ForceStartupHeatup
+                                        clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.InitStartupProcess
                                     Else
-                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary
+                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled
                                     End If
                                 End If
 
@@ -415,12 +415,12 @@ Class CANProcess
 
                                 'Wechsel des Boost Status ermitteln
                                 If m_LastBoostState = eLastState.lsNotSet Then
-                                    m_LastBoostState = CType(IIf(Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.Off, eLastState.lsEnabled, eLastState.lsDisabled), eLastState)
+                                    m_LastBoostState = CType(IIf(Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.asDisabled, eLastState.lsEnabled, eLastState.lsDisabled), eLastState)
                                     m_BoostStateChanged = True
-                                ElseIf (m_LastBoostState = eLastState.lsEnabled And clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.Off) Or
-                                    (m_LastBoostState = eLastState.lsDisabled And Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.Off) Then
+                                ElseIf (m_LastBoostState = eLastState.lsEnabled And clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.asDisabled) Or
+                                    (m_LastBoostState = eLastState.lsDisabled And Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.asDisabled) Then
                                     m_BoostStateChanged = True
-                                    m_LastBoostState = CType(IIf(Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.Off, eLastState.lsEnabled, eLastState.lsDisabled), eLastState)
+                                    m_LastBoostState = CType(IIf(Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.asDisabled, eLastState.lsEnabled, eLastState.lsDisabled), eLastState)
                                 Else
                                     m_BoostStateChanged = False
                                 End If
@@ -432,75 +432,75 @@ Class CANProcess
                                 ' needed, or the reduction target if not.
                                 If m_ReductionStateChanged And clsMain.Base.SystemState.ReductionInProcess Then
                                     'Reduzierung wurde eingeschaltet
-                                    If m_Tool.StartupMode = SellatorBase.eStartupMode.AllZonesAtOnce Then
+                                    If m_Tool.StartupMode = SellatorBase.eStartupMode.smStartupReduction Then
                                         If Not m_StartupProcessDone Then
-                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForReduction)
-                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForStartTempNewSetPoints
+                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmReduction)
+                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartUpInProcess
                                         Else
-                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary
+                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled
                                         End If
                                     ElseIf isStartupProcessNessassary() Then
-                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForReductionStartup)
-                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatUp
+                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmStartup)
+                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatupInProcess
                                     Else
-                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForReduction)
-                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatUp
+                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmReduction)
+                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatupInProcess
                                     End If
-                                ElseIf m_ReductionStateChanged And Not clsMain.Base.SystemState.ReductionInProcess And clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.Off Then
+                                ElseIf m_ReductionStateChanged And Not clsMain.Base.SystemState.ReductionInProcess And clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.asDisabled Then
                                     'Reduzierung wurde ausgeschaltet
-                                    If m_Tool.StartupMode = SellatorBase.eStartupMode.AllZonesAtOnce Then
+                                    If m_Tool.StartupMode = SellatorBase.eStartupMode.smStartupReduction Then
                                         ' Reduction switched off. This branch acts only while
                                         ' boost is Off; with boost on, the boost branch below
                                         ' decides.
                                         If Not m_StartupProcessDone Then
-                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
-                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForStartTempNewSetPoints
+                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
+                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartUpInProcess
                                         Else
-                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary
+                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled
                                         End If
                                     Else
-                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.ForceStartupHeatup
+                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.InitStartupProcess
                                     End If
                                 End If
 
                                 ' This check runs after the reduction handling, so a boost
                                 ' switched on in the same pass overrides any mode set above. It
                                 ' applies only while no reduction is in process.
-                                If Not clsMain.Base.SystemState.ReductionInProcess AndAlso (m_BoostStateChanged And Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.Off) Then
+                                If Not clsMain.Base.SystemState.ReductionInProcess AndAlso (m_BoostStateChanged And Not clsMain.Base.SystemState.BoostState = SellatorBase.eBoostState.asDisabled) Then
                                     'Boost wurde eingeschaltet
-                                    .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime
-                                    m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                    .SystemRegulationMode = SellatorBase.eSystemRegulationMode.Regulating
+                                    m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
                                 End If
 
                                 ' This Select reads the mode that may have just been set above, so
                                 ' a transition is acted on in the same pass.
                                 Select Case .SystemRegulationMode
 
-                                    Case SellatorBase.eSystemRegulationMode.ForceStartupHeatup
-                                        If m_Tool.StartupMode = SellatorBase.eStartupMode.AllZonesAtOnce Then
+                                    Case SellatorBase.eSystemRegulationMode.InitStartupProcess
+                                        If m_Tool.StartupMode = SellatorBase.eStartupMode.smStartupReduction Then
                                             If Not m_StartupProcessDone Then
                                                 'der HeatUpMode wird anhand des Reduzierungsstatus bestimmt
                                                 If clsMain.Base.SystemState.ReductionInProcess Then
-                                                    m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForReduction)
+                                                    m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmReduction)
                                                 Else
-                                                    m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                                    m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
                                                 End If
-                                                clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForStartTempNewSetPoints
+                                                clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartUpInProcess
                                             Else
-                                                clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary
+                                                clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled
                                             End If
                                         ElseIf isStartupProcessNessassary() Then
-                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForReductionStartup)
-                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatUp
+                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmStartup)
+                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatupInProcess
                                         Else
-                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary
+                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled
                                         End If
 
-                                    Case SellatorBase.eSystemRegulationMode.getTempSettings
+                                    Case SellatorBase.eSystemRegulationMode.WaitingForStartupProcess
                                     ' m_StartupProcessDone becomes True only here, and only
                                     ' StopHardware clears it. This keeps later reduction changes
                                     ' from repeating the startup wait.
-                                    Case SellatorBase.eSystemRegulationMode.WaitForStartTempNewSetPoints
+                                    Case SellatorBase.eSystemRegulationMode.StartUpInProcess
                                         'Testzeit ablaufen lassen, wenn NewSetpointWaite >=0 ist
 
                                         If clsMain.Base.SystemState.isStartupWaitingTimeElapse Then
@@ -509,10 +509,10 @@ Class CANProcess
                                             m_StartupProcessDone = True
 
                                             If clsMain.Base.SystemState.ReductionInProcess Then
-                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForReduction)
-                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatUp
+                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmReduction)
+                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatupInProcess
                                             Else
-                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary
+                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled
                                                 'weiter nach CheckAdaptionNesassary
                                             End If
                                         End If
@@ -522,17 +522,17 @@ Class CANProcess
                                     ' ForStartup. The system then waits in WaitForAdaptionEnds,
                                     ' and zones in INIT start adaption only in that mode or in
                                     ' WaitForSGMReadyTime.
-                                    Case SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary
+                                    Case SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled
                                         'Adaptionsvariable Abprüfen
                                         If clsMain.Base.Tools.ActiveTool.isAutomaticAdaptionNesassary Then
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess
                                             'Variable für Adaption wird zurückgesetzt
                                             'Adaption soll erst stattfinden nachdem der Startup Prozess bzw. die Reduzierungs Heizphase durchgelaufen ist
-                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
                                         Else
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.getTempStartUp
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionFinishedOrNotNecessaryOrInitHeatUp
                                         End If
-                                    Case SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds
+                                    Case SellatorBase.eSystemRegulationMode.AdaptionInProcess
 
                                         'warten bis alle Zonen ihre Adaption beendet haben
                                         If clsMain.Base.Tools.ActiveTool.isAdaptionInProcess Then
@@ -540,69 +540,69 @@ Class CANProcess
                                             'diesem State bis alle ADA Zonen fertig sind
                                         Else
                                             'Alle ADA Zonen sind fertig beende die State bereich
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.getTempStartUp
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionFinishedOrNotNecessaryOrInitHeatUp
                                         End If
 
-                                    Case SellatorBase.eSystemRegulationMode.getTempStartUp
+                                    Case SellatorBase.eSystemRegulationMode.AdaptionFinishedOrNotNecessaryOrInitHeatUp
                                         'set Temp Values to MinReduction Value betweend Tool Mininum Temp and Tool On Temp
 
                                         'Heatup
                                         'zonen setzten
-                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
 
-                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatUp
+                                        .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatupInProcess
 
                                     ' A False result from RunHeatUp is treated as heat-up
                                     ' finished, and the next mode depends on HeatUpMode. Any other
                                     ' HeatUpMode leaves the mode unchanged.
-                                    Case SellatorBase.eSystemRegulationMode.HeatUp
+                                    Case SellatorBase.eSystemRegulationMode.HeatupInProcess
                                         'heatup Routine
                                         If Not m_Tool.RunHeatUp Then
                                             Select Case m_Tool.HeatUpMode
-                                                Case SellatorBase.eHeatUpMode.ForStartup
-                                                    clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatThrough
-                                                Case SellatorBase.eHeatUpMode.ForReductionStartup
-                                                    clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForStartTempNewSetPoints
-                                                Case SellatorBase.eHeatUpMode.ForReduction
-                                                    clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime
+                                                Case SellatorBase.eHeatUpMode.hmNormalSetPoint
+                                                    clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatupFinishedOrDisabled
+                                                Case SellatorBase.eHeatUpMode.hmStartup
+                                                    clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartUpInProcess
+                                                Case SellatorBase.eHeatUpMode.hmReduction
+                                                    clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.Regulating
                                             End Select
                                         Else
                                             'der Start up Prozess wurde unterbrochen durch einen Adaption CyCLE
                                             'nach Adaption Cycle den HeatUp Prozess wieder anstoben
                                             If clsMain.Base.Tools.ActiveTool.isAdaptionNesassary And
-                                                Not m_Tool.HeatUpMode = SellatorBase.eHeatUpMode.ForReductionStartup Then
+                                                Not m_Tool.HeatUpMode = SellatorBase.eHeatUpMode.hmStartup Then
                                                 'wenn der Startup Prozess bereits durchgelaufen ist
                                                 'soll der In diesem Zustand noch auftretende Adaptionscycle
                                                 'nicht mehr angestoben werden
                                                 'Variable für Adaption wird zurückgesetzt
                                                 'Adaption soll erst stattfinden nachdem der Startup Prozess durchgelaufen ist,
                                                 'da sonst Probleme mit dem auslesen der TempActualValues entstehen (Nullwerte)
-                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
                                                 ' Needed adaption interrupts the heat-up, except in
                                                 ' ForReductionStartup, which finishes first.
-                                                clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds
+                                                clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess
                                             End If
                                         End If
 
-                                    Case SellatorBase.eSystemRegulationMode.HeatThrough
+                                    Case SellatorBase.eSystemRegulationMode.HeatupFinishedOrDisabled
                                         'initialsiere CurrentSetPoint of all active Zones with
                                         'Tool.TempStartup() or TooTempOn() wenn zeit ist 0
 
                                         'Heatup
                                         'zonen setzten
-                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                        m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
 
                                         ' A heat-through time of zero, or a heat-through already
                                         ' done since the last StopHardware, skips straight to
                                         ' WaitForSGMReadyTime. Reduction cycles therefore do not
                                         ' repeat it.
                                         If Not clsMain.Base.Tools.ActiveTool.HeatThroughingTimeSeconds = 0 And Not m_HeatThroughDone Then
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForHeatThroughBegin
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatThroughStart
                                         Else
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.Regulating
                                         End If
 
-                                    Case SellatorBase.eSystemRegulationMode.WaitForHeatThroughBegin
+                                    Case SellatorBase.eSystemRegulationMode.HeatThroughStart
                                         'warte bis alle Zonen den StartTemp bzw. Reduktionstemp
                                         If clsMain.Base.Tools.ActiveTool.hasAllZonesReachedTempAlarmBand Then
                                             'Zone Ada down Resetten
@@ -611,45 +611,45 @@ Class CANProcess
                                             ' The start time is stamped before the mode changes,
                                             ' so the waiting time counts from the pass on which
                                             ' every zone reached its alarm band.
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForHeatThroughEnds
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.HeatThroughInProcess
                                         Else
                                             'check for Adaption auch in dieser Phase Möglich
                                             If clsMain.Base.Tools.ActiveTool.isAdaptionNesassary Then
                                                 'Dann Adaption starten
-                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
-                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds
+                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
+                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess
                                             End If
                                         End If
 
 
-                                    Case SellatorBase.eSystemRegulationMode.WaitForHeatThroughEnds
+                                    Case SellatorBase.eSystemRegulationMode.HeatThroughInProcess
                                         'warte bis HeatTHrough Time abgelaufen ist
                                         If .isHeatThroughWaitingTimeElapse Then
                                             'Durchheizzeit vorüber
                                             'Bank Signal vom Tool
 
                                             m_HeatThroughDone = True
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.Regulating
 
                                         Else
                                             'check for Adaption auch in dieser Phase Möglich
                                             If clsMain.Base.Tools.ActiveTool.isAdaptionNesassary Then
                                                 'Dann Adaption starten
-                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
+                                                m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
 
-                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds
+                                                .SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess
                                             End If
                                         End If
 
                                     ' Both checks below run on the same pass. Needed adaption
                                     ' switches to WaitForAdaptionEnds, and an overstepped SGM
                                     ' ready time still disables boost and reduction on that pass.
-                                    Case SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime
+                                    Case SellatorBase.eSystemRegulationMode.Regulating
                                         'Bank Signal vom Tool das die SGM bereit ist
                                         If clsMain.Base.Tools.ActiveTool.isAdaptionNesassary Then
                                             'Dann Adaption starten
-                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.ForStartup)
-                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds
+                                            m_Tool.InitHeatUp(SellatorBase.eHeatUpMode.hmNormalSetPoint)
+                                            .SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess
                                         End If
                                         If .isSGMReadyTimeOverstepped Then
                                             'Reduktions Beheizungsphase ende
@@ -675,7 +675,7 @@ Class CANProcess
                 ProcessZone(CurrentZone)
             Next CurrentZone
 
-            m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Running)
+            m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn)
 
         End If
 
@@ -687,7 +687,7 @@ Class CANProcess
     ''' </summary>
     Private Function xInitHeatUp() As Boolean
         Select Case clsMain.Base.Tools.ActiveTool.HeatupType
-            Case Tool.eHeatupType.StartupTime
+            Case Tool.eHeatupType.Standard
                 ' StartupTime heat-up counts as prepared only when a startup time is configured.
                 If m_Tool.StartupTimeSeconds = 0 Then
                     Return False
@@ -695,7 +695,7 @@ Class CANProcess
                     Return True
                 End If
 
-            Case Tool.eHeatupType.SynchronizeStep
+            Case Tool.eHeatupType.ZoneSynchronisation
                 'In diesem Modus synchronisieren sich alle Werte auf einen
                 'gemeinsamen Punkt, um sich dort "zu treffen"
                 With clsMain.Base.SystemState
@@ -709,7 +709,7 @@ Class CANProcess
                         'maxtemp
                         For Each Zone As Zone In .Zones
                             With Zone
-                                If Not (.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                                If Not (.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                                     If .isActiv And Not (.hasSensorError) And .TempActualValue < clsMain.Base.SystemState.ActualSynchronisationStepTemp Then
                                         clsMain.Base.SystemState.ActualSynchronisationStepTemp = .TempActualValue
                                     End If
@@ -728,7 +728,7 @@ Class CANProcess
                         ' dividend.
                         For Each Zone As Zone In .Zones
                             With Zone
-                                If Not (.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                                If Not (.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                                     'neue Solltemp für die Zone ermitteln
 
                                     If .isActiv And clsMain.Base.SystemState.ActualSynchronisationStepTemp >= .HeatupReferenceTemp Then
@@ -747,7 +747,7 @@ Class CANProcess
                     End With
                     Return True
                 End With
-            Case Tool.eHeatupType.SpecificHeatingForwardLevel
+            Case Tool.eHeatupType.GroupHeatupForward
                 'Heatup gruppenweise
                 clsMain.Base.Tools.ActiveTool.ActualHeatupForwardLevel = 1
                 ' Grouped heat-up always starts at forward level 1.
@@ -767,7 +767,7 @@ Class CANProcess
 
             ' This type never advances on its own. It always goes to the final
             ' reference-temperature check.
-            Case Tool.eHeatupType.StartupTime
+            Case Tool.eHeatupType.Standard
                 'diesen HeatUp soll es nicht mehr geben
                 'Start up Up Time kann als Max Hadware Limit definiert werden, in der der Tool
                 'vom StartTemp auf die gewünschte TempSetPoints angehoben wird
@@ -775,19 +775,19 @@ Class CANProcess
                 'ReductionTime kann dann als Bucket Anhebungszeit Live um auf den TempSetpoints zu bleiben
 
                 HeatUpFinished = False
-            Case Tool.eHeatupType.SynchronizeStep
+            Case Tool.eHeatupType.ZoneSynchronisation
                 With clsMain.Base.Tools.ActiveTool
                     Dim SynchronisationStepActualReached As Boolean = True
                     'test ob alle aktuellen Synchronsationstempreatren erreicht wurden oder nähern && SGM
                     For Each Zone As Zone In .Zones
                         With Zone
-                            If Not (.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                            If Not (.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                                 ' The heat-up mode picks the target each zone's step is compared
                                 ' against: TempSetPoint, TempReduction or TempStartup. One zone
                                 ' whose step is still below its target keeps the synchronisation
                                 ' going.
                                 Select Case m_Tool.HeatUpMode
-                                    Case SellatorBase.eHeatUpMode.ForStartup
+                                    Case SellatorBase.eHeatUpMode.hmNormalSetPoint
                                         'wichtig - es muss sowohl die aktuellen Synchronisationstemperatur MIT
                                         'einem kleinen Versatz als auch der Startup temp überschritten sein
                                         If .isActiv And Not .isAdjusterModeSummary And Not .hasSensorError And Not .hasParallelZone And
@@ -796,7 +796,7 @@ Class CANProcess
                                             Exit For
                                         End If
 
-                                    Case SellatorBase.eHeatUpMode.ForReduction
+                                    Case SellatorBase.eHeatUpMode.hmReduction
                                         'furReduktion ausschauen
 
                                         'wichtig - es muss sowohl die aktuellen Synchronisationstemperatur MIT
@@ -807,7 +807,7 @@ Class CANProcess
                                             Exit For
                                         End If
 
-                                    Case SellatorBase.eHeatUpMode.ForReductionStartup
+                                    Case SellatorBase.eHeatUpMode.hmStartup
                                         If .isActiv And Not .isAdjusterModeSummary And Not .hasSensorError And Not .hasParallelZone And
                                             .TempSynchronisationStep < .TempStartup Then
                                             SynchronisationStepActualReached = False
@@ -831,7 +831,7 @@ Class CANProcess
                         ' step temperature.
                         For Each Zone As Zone In .Zones
                             With Zone
-                                If Not (.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                                If Not (.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                                     If .isActiv And Not .isAdjusterModeSummary And Not .hasSensorError And Not .isSynchronisationStepReached Then
                                         SynchronisationStepActualReached = False
                                         Exit For
@@ -847,7 +847,7 @@ Class CANProcess
                             'neue Solltemp für die Zone ermitteln
                             For Each Zone As Zone In .Zones
                                 With Zone
-                                    If Not (.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                                    If Not (.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                                         ' Example: with every zone at step 80, all non-lamp zones
                                         ' get 90. Unlike the initial step, this value is not
                                         ' capped at HeatupReferenceTemp.
@@ -858,7 +858,7 @@ Class CANProcess
                         End If
                     End If
                 End With
-            Case Tool.eHeatupType.SpecificHeatingForwardLevel
+            Case Tool.eHeatupType.GroupHeatupForward
 
                 'Heatup gruppen- bzw forwardLevel weise
 
@@ -866,7 +866,7 @@ Class CANProcess
                 'test ob alle aktuellen ForwardLevel die im Tool eingetragen sind
                 For Each Zone As Zone In clsMain.Base.Tools.ActiveTool.Zones
                     With Zone
-                        If Not (.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                        If Not (.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                             ' A zone belongs to the current level when its group's level is at or
                             ' below the active level, so earlier levels must stay reached too.
                             ' AndAlso keeps .Group from being read for zones without a group.
@@ -903,7 +903,7 @@ Class CANProcess
             finish = True
             For Each CurrentZone As Zone In m_Tool.Zones
                 With CurrentZone
-                    If Not (.ZoneTyp = SellatorBase.eZoneTyp.LampUse) Then
+                    If Not (.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                         If .isActiv And Not .isAdjusterModeSummary And Not .hasSensorError Then
                             If Not .hasHeatupReferenceTempReached Then
                                 finish = False
@@ -934,21 +934,21 @@ Class CANProcess
             If m_Hardware.DiagnosticZonesReadyForNormalOperation = True Then
                 'Hardware has ready Zones - Zustand bezieht sich auf alle Zonen
 
-                If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Off Or
-                        clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Trailer Or
+                If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff Or
+                        clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.DiagnoseStopped Or
                         Not .isActiv Then
 
                     'System ist im Zustand aus
                     'alle Zonen Core auf INIT
                     'alle Sollwerte auf 0
-                    If Not m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Control Then
+                    If Not m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Off Then
                         ' OperationMode is written only when it differs from Control. Setting INIT
                         ' on every pass while off makes the zone restart its run-mode sequence
                         ' when it is switched on again.
-                        m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Control
+                        m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Off
                     End If
 
-                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.INIT)
+                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmStopped)
                 ElseIf .isActiv Then
 
                     Select Case clsMain.Base.SystemState.OperationMode
@@ -956,11 +956,11 @@ Class CANProcess
                         ' Only the zone currently under diagnosis, and only if it has no parallel
                         ' zone, is put into adjuster mode. The inner AndAlso keeps the diagnosis
                         ' list from being read outside ZoneDiag.
-                        Case SellatorBase.eOperationMode.Diagnostic
+                        Case SellatorBase.eOperationMode.DiagnoseStarted
                             'System ist im Zustand Diagnose
                             'ermittel Zone Diag CANSignal
 
-                            If (clsMain.Base.SystemState.SystemDiagMode = SellatorBase.eSystemDiagMode.ZoneDiag AndAlso
+                            If (clsMain.Base.SystemState.SystemDiagMode = SellatorBase.eSystemDiagMode.DiagnoseInProccess AndAlso
                                 clsMain.Base.SystemState.DiagZonesSortedByCurrent.Item(clsMain.Base.SystemState.DiagZoneIdx).No = .No) And
                                 Not .hasParallelZone Then
                                 'Diag Mode Aktiv
@@ -968,13 +968,13 @@ Class CANProcess
                             Else
                                 'Default Run Mode 
                                 'Regelbetrieb gesperrt
-                                If Not m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Control Then
-                                    m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Control
+                                If Not m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Off Then
+                                    m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Off
                                 End If
-                                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.INIT)
+                                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmStopped)
                             End If
 
-                        Case SellatorBase.eOperationMode.Running
+                        Case SellatorBase.eOperationMode.RegulationZonesOn
 
                             'System ist IM Zustand Regelbetrieb
                             'States: Init, ada, pid, adjust active
@@ -984,7 +984,7 @@ Class CANProcess
 
                                 ' A setpoint close to zero (under 0.01) is replaced by the
                                 ' installed current before any mode is chosen.
-                                Case SellatorBase.eZoneRunMode.INIT
+                                Case SellatorBase.eZoneRunMode.zrmStopped
 
                                     'zone in init State
                                     'Wechsle nach Adaption und in Puffer-Modus
@@ -994,12 +994,12 @@ Class CANProcess
                                     ' WaitForAdaptionEnds. In CheckAdaptionNessassary the zone
                                     ' stays in INIT, so the system-level decision comes first.
                                     If .isAdaptionNecessaryANDPossible And
-                                        (clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime Or
-                                         clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds) Then
+                                        (clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.Regulating Or
+                                         clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess) Then
                                         'Adaptionsmodus
 
                                         StartAdaptionMode(CurrentZone)
-                                    ElseIf Not clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.CheckAdaptionNessassary Then
+                                    ElseIf Not clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.StartupFinishedOrDisabled Then
                                         'Wechsel auf Keine Ada
                                         If .isAdjusterModeSummary Or .hasSensorError Then
                                             'wechsel auf Stellerbetrieb
@@ -1009,10 +1009,10 @@ Class CANProcess
                                             StartPIDMode(CurrentZone)
                                         End If
                                     End If
-                                Case SellatorBase.eZoneRunMode.StartAdaptionPhase1, _
-                                 SellatorBase.eZoneRunMode.StartAdaptionPhase2, _
-                                  SellatorBase.eZoneRunMode.WaitForPIDReadFinish, _
-                                   SellatorBase.eZoneRunMode.StartPIDMode
+                                Case SellatorBase.eZoneRunMode.zrmAdaptionStarting, _
+                                 SellatorBase.eZoneRunMode.zrmAdaptionStarted, _
+                                  SellatorBase.eZoneRunMode.zrmAdaptionReadPID, _
+                                   SellatorBase.eZoneRunMode.zrmAdaptionFinished
 
                                     'Check Adaption State
                                     'Adaptionsmodus
@@ -1021,60 +1021,60 @@ Class CANProcess
                                         ' Phase1 advances only after the hardware confirms the
                                         ' mode switch. MaxAdaCurrent is reset on every Phase1
                                         ' pass, including the confirming one.
-                                        Case SellatorBase.eZoneRunMode.StartAdaptionPhase1
+                                        Case SellatorBase.eZoneRunMode.zrmAdaptionStarting
                                             'Senden Max Stellgrad ohne abzuwarten
-                                            CheckAndSetNextZoneRunMode(CurrentZone, SellatorBase.eZoneRunMode.StartAdaptionPhase2)
+                                            CheckAndSetNextZoneRunMode(CurrentZone, SellatorBase.eZoneRunMode.zrmAdaptionStarted)
                                             .MaxAdaCurrent = 0
-                                        Case SellatorBase.eZoneRunMode.StartAdaptionPhase2
+                                        Case SellatorBase.eZoneRunMode.zrmAdaptionStarted
                                             ' Running maximum of the actual current, the installed
                                             ' current and the previous maximum, used later as the
                                             ' last fallback setpoint.
                                             .MaxAdaCurrent = Math.Max(.CurrentActualValue, Math.Max(.CurrentInstalledValue, .MaxAdaCurrent))
                                             'Regelmodus ist NULL - ada war durchgehend aktiv
                                             'Hardware aktiv
-                                            If m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Control Then
+                                            If m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Off Then
                                                 'Laut Event wird Ada nicht unterstützt
-                                                If m_Hardware.Zones(.ZoneIndex).LastAdaptionResult = DeviceZone.eAdaptionResult.AdaptionFaultedNoAdaptionNeeded Then
+                                                If m_Hardware.Zones(.ZoneIndex).LastAdaptionResult = DeviceZone.eAdaptionResult.Failed Then
                                                     ' A channel back in Control means the device has
                                                     ' ended the adaption. A faulted result loads the
                                                     ' fixed fallback PID values shown instead of reading
                                                     ' them from the device.
-                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (mit Fehler)", SellatorBase.eLogTyp.Information)
+                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (mit Fehler)", SellatorBase.eLogTyp.ltInformation)
                                                     .Parameter_P = 33.33
                                                     .Parameter_I = 150
                                                     .Parameter_D = 30
                                                     .CANUpdateParameter_P(.Parameter_P)
                                                     .CANUpdateParameter_I(.Parameter_I)
                                                     .CANUpdateParameter_D(.Parameter_D)
-                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartPIDMode)
+                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmAdaptionFinished)
 
                                                     'erst hier fertig checken und ggf. Ada unterbrechen
                                                     .isAdaptionDone = True
                                                 Else
 
                                                     'PID start Read
-                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (Erfolgreich --> PID Werte angefordert...)", SellatorBase.eLogTyp.Information)
+                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (Erfolgreich --> PID Werte angefordert...)", SellatorBase.eLogTyp.ltInformation)
                                                     ' The three reads are answered asynchronously.
                                                     ' WaitForPIDReadFinish polls their request states on
                                                     ' later passes.
-                                                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).SendReadRequest()
-                                                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).SendReadRequest()
-                                                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).SendReadRequest()
+                                                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).SendReadRequest()
+                                                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).SendReadRequest()
+                                                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).SendReadRequest()
 
                                                     'Regelmodus ist NULL - ada war durchgehend aktiv
 
-                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.WaitForPIDReadFinish)
+                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmAdaptionReadPID)
                                                     'erst hier fertig checken und ggf. Ada unterbrechen
                                                     .isAdaptionDone = True
                                                 End If
                                             ElseIf Not CurrentZone.hasAdaptionRequestFlag Then
                                                 'nun nicht mehr mit Adaption beschäftigt
 
-                                                RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgebrochen (Durch Rücksetzen des ADA Flags)", SellatorBase.eLogTyp.Information)
+                                                RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgebrochen (Durch Rücksetzen des ADA Flags)", SellatorBase.eLogTyp.ltInformation)
                                                 .CANUpdateParameter_P(.Parameter_P)
                                                 .CANUpdateParameter_I(.Parameter_I)
                                                 .CANUpdateParameter_D(.Parameter_D)
-                                                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartPIDMode)
+                                                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmAdaptionFinished)
                                                 'erst hier fertig checken und ggf. Ada unterbrechen
                                                 .isAdaptionDone = True
                                             End If
@@ -1085,17 +1085,17 @@ Class CANProcess
                                                 ' above, so it can replace the WaitForPIDReadFinish
                                                 ' set on the same pass with StartPIDMode, even
                                                 ' though the reads have already been requested.
-                                                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartPIDMode)
+                                                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmAdaptionFinished)
                                                 .isAdaptionDone = True
                                             End If
 
 
-                                        Case SellatorBase.eZoneRunMode.WaitForPIDReadFinish
+                                        Case SellatorBase.eZoneRunMode.zrmAdaptionReadPID
 
                                             'marken wenn Read PID request liefen
-                                            Dim PReadDone As Boolean = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).ValueRequestState = CANBusValue.eValueRequestState.Feedback
-                                            Dim IReadDone As Boolean = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).ValueRequestState = CANBusValue.eValueRequestState.Feedback
-                                            Dim DReadDone As Boolean = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).ValueRequestState = CANBusValue.eValueRequestState.Feedback
+                                            Dim PReadDone As Boolean = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed
+                                            Dim IReadDone As Boolean = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed
+                                            Dim DReadDone As Boolean = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed
 
                                             If PReadDone And IReadDone And DReadDone Then
                                                 'WaitForPIDReadFinish
@@ -1103,13 +1103,13 @@ Class CANProcess
 
                                                 Dim PVal, IVal, DVal As Double
 
-                                                PVal = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).Value
+                                                PVal = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).Value
                                                 ' A read P of 0 becomes 1 before the -1 check. If
                                                 ' any value is -1, nothing is written and the zone
                                                 ' moves on with its previous parameters.
                                                 If PVal = 0 Then PVal = 1 ' Error gefunden <0 - 1-10 ist gültig
-                                                IVal = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).Value
-                                                DVal = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).Value
+                                                IVal = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).Value
+                                                DVal = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).Value
 
                                                 If Not PVal = -1 And Not IVal = -1 And Not DVal = -1 Then
                                                     'institute PID SOLL Werte
@@ -1128,18 +1128,18 @@ Class CANProcess
                                                     If Math.Abs(.CurrentSetPoint) < 0.01 Then .CurrentSetPoint = .CurrentActualValue
                                                     If Math.Abs(.CurrentSetPoint) < 0.01 Then .CurrentSetPoint = .MaxAdaCurrent
 
-                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (PID wurden gelesen)", SellatorBase.eLogTyp.Information)
-                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartPIDMode)
+                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (PID wurden gelesen)", SellatorBase.eLogTyp.ltInformation)
+                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmAdaptionFinished)
 
                                                 Else
-                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (Fehler: PID=-1)", SellatorBase.eLogTyp.Information)
-                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (PID=" & PVal.ToString & "," & IVal.ToString & "," & DVal.ToString & ")", SellatorBase.eLogTyp.Warning)
+                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (Fehler: PID=-1)", SellatorBase.eLogTyp.ltInformation)
+                                                    RaiseEvent LogInfo("CANBus - Zone " & .ZoneIndex.ToString & " : Adaption abgeschlossen (PID=" & PVal.ToString & "," & IVal.ToString & "," & DVal.ToString & ")", SellatorBase.eLogTyp.ltError)
 
-                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartPIDMode)
+                                                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmAdaptionFinished)
                                                 End If
                                             End If
 
-                                        Case SellatorBase.eZoneRunMode.StartPIDMode
+                                        Case SellatorBase.eZoneRunMode.zrmAdaptionFinished
                                             'um diesen Status zu erlangen muss man zuerst die Adaption laufen gelassen haben
                                             'die Adaption endet mit Ende des Adaptionscyceles und des PID ReadCycle
                                             If .isAdjusterModeSummary Then
@@ -1152,20 +1152,20 @@ Class CANProcess
                                     End Select
 
 
-                                Case SellatorBase.eZoneRunMode.StartAdjusterPhase1, _
-                                 SellatorBase.eZoneRunMode.StartAdjusterPhase2
+                                Case SellatorBase.eZoneRunMode.zrmRunningManuellStarting, _
+                                 SellatorBase.eZoneRunMode.zrmRunningManuellStarted
 
                                     'Zone ist im Stellerbetrieb
 
                                     Select Case CurrentZone.RunMode
 
-                                        Case SellatorBase.eZoneRunMode.StartAdjusterPhase1
-                                            CheckAndSetNextZoneRunMode(CurrentZone, SellatorBase.eZoneRunMode.StartAdjusterPhase2)
+                                        Case SellatorBase.eZoneRunMode.zrmRunningManuellStarting
+                                            CheckAndSetNextZoneRunMode(CurrentZone, SellatorBase.eZoneRunMode.zrmRunningManuellStarted)
 
-                                        Case SellatorBase.eZoneRunMode.StartAdjusterPhase2
+                                        Case SellatorBase.eZoneRunMode.zrmRunningManuellStarted
                                             If .isAdaptionNecessaryANDPossible And
-                                                    (clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime Or
-                                                     clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds) Then
+                                                    (clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.Regulating Or
+                                                     clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess) Then
                                                 'adaptionsmodus
                                                 StartAdaptionMode(CurrentZone)
                                             ElseIf Not .isAdjusterModeSummary Then
@@ -1176,19 +1176,19 @@ Class CANProcess
 
                                     End Select
 
-                                Case SellatorBase.eZoneRunMode.StartPIDStateSet1, _
-                                    SellatorBase.eZoneRunMode.StartPIDStateSet2
+                                Case SellatorBase.eZoneRunMode.zrmRunningAutoStarting, _
+                                    SellatorBase.eZoneRunMode.zrmRunningAutoStarted
 
                                     Select Case CurrentZone.RunMode
 
-                                        Case SellatorBase.eZoneRunMode.StartPIDStateSet1
-                                            CheckAndSetNextZoneRunMode(CurrentZone, SellatorBase.eZoneRunMode.StartPIDStateSet2)
+                                        Case SellatorBase.eZoneRunMode.zrmRunningAutoStarting
+                                            CheckAndSetNextZoneRunMode(CurrentZone, SellatorBase.eZoneRunMode.zrmRunningAutoStarted)
 
-                                        Case SellatorBase.eZoneRunMode.StartPIDStateSet2
+                                        Case SellatorBase.eZoneRunMode.zrmRunningAutoStarted
                                             'wichtig Zone ist eventuell jetzt im Regelbetrieb oder wird auf Stellerbetrieb geschaltet
                                             If .isAdaptionNecessaryANDPossible And
-                                            (clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForSGMReadyTime Or
-                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.WaitForAdaptionEnds) Then
+                                            (clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.Regulating Or
+                                            clsMain.Base.SystemState.SystemRegulationMode = SellatorBase.eSystemRegulationMode.AdaptionInProcess) Then
                                                 'adaptionsmodus
                                                 StartAdaptionMode(CurrentZone)
                                             ElseIf .isAdjusterModeSummary Then
@@ -1207,41 +1207,41 @@ Class CANProcess
                 'Min Max Schwellwert - Anheben.
                 'der Minimale Wert wird erst als letztes Readback frei gegeben
 
-                If m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.TempSetPoint).ValueRequestState = CANBusValue.eValueRequestState.Feedback Then
+                If m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtTempSetpoint).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
                     'Minimal Werte freigeben
-                    m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.TempSetPoint).SendWriteRequest(CurrentZone.CANTempSetPointEffectiv)
+                    m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtTempSetpoint).SendWriteRequest(CurrentZone.CANTempSetPointEffectiv)
                 Else
                     'den Max Wert einschrauben
-                    m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.TempSetPoint).SendWriteRequest(CurrentZone.CANTempSetPointEffectiv)
+                    m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtTempSetpoint).SendWriteRequest(CurrentZone.CANTempSetPointEffectiv)
                 End If
             End If
 
             If CurrentZone.CANBusRateLevelEffectivChanged Then
-                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevel).SendWriteRequest(CurrentZone.CANRateLevelEffectiv)
-                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": Stellgrad Uebertragen (" & CurrentZone.CANRateLevelEffectiv.ToString & ")", SellatorBase.eLogTyp.Information)
+                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtRateLevel).SendWriteRequest(CurrentZone.CANRateLevelEffectiv)
+                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": Stellgrad Uebertragen (" & CurrentZone.CANRateLevelEffectiv.ToString & ")", SellatorBase.eLogTyp.ltInformation)
             End If
 
             If CurrentZone.CANBusParameter_P_Changed Then
-                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).SendWriteRequest(CurrentZone.Parameter_P)
-                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": P-Wert Uebertragen", SellatorBase.eLogTyp.Information)
+                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).SendWriteRequest(CurrentZone.Parameter_P)
+                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": P-Wert Uebertragen", SellatorBase.eLogTyp.ltInformation)
             End If
             If CurrentZone.CANBusParameter_I_Changed Then
-                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).SendWriteRequest(CurrentZone.Parameter_I)
-                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": I-Wert Uebertragen", SellatorBase.eLogTyp.Information)
+                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).SendWriteRequest(CurrentZone.Parameter_I)
+                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": I-Wert Uebertragen", SellatorBase.eLogTyp.ltInformation)
             End If
             If CurrentZone.CANBusParameter_D_Changed Then
-                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).SendWriteRequest(CurrentZone.Parameter_D)
-                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": D-Wert Uebertragen", SellatorBase.eLogTyp.Information)
+                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).SendWriteRequest(CurrentZone.Parameter_D)
+                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": D-Wert Uebertragen", SellatorBase.eLogTyp.ltInformation)
             End If
             If CurrentZone.CANBusRateLevelBorderChanged Then
-                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevelBorder).SendWriteRequest(CurrentZone.RateLevelBorder)
-                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": Stellgrad Uebertragen (" & CurrentZone.CANRateLevelEffectiv.ToString & ")", SellatorBase.eLogTyp.Information)
+                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtPowerLimit).SendWriteRequest(CurrentZone.RateLevelBorder)
+                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & ": Stellgrad Uebertragen (" & CurrentZone.CANRateLevelEffectiv.ToString & ")", SellatorBase.eLogTyp.ltInformation)
             End If
 
             If m_Hardware.SupportsPublicValueTyp(CANBusValue.eValueType.DeviceErrorReading) Then
 
                 Select Case m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.DeviceErrorReading).ValueRequestState
-                    Case CANBusValue.eValueRequestState.Inital
+                    Case CANBusValue.eValueRequestState.rsReady
                         ' Written only while the value is in Inital, so the request is sent once
                         ' until its state returns to Inital.
                         m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.DeviceErrorReading).SendWriteRequest(15)
@@ -1253,18 +1253,18 @@ Class CANProcess
 
             ' Error flags are refreshed from the device on every pass, in every mode, for active
             ' and inactive zones alike.
-            CurrentZone.CANUpdateIsTRIACError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.TRIACError))
-            CurrentZone.CANUpdateIsWatchDogError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.WatchDogError))
-            CurrentZone.CANUpdateIsPhaseError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.PhaseDifferentError))
-            CurrentZone.CANUpdateIsKTYError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.KTYOpenError))
-            CurrentZone.CANUpdateIsPolError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.PolError))
-            CurrentZone.CANUpdateIsCableBreak(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.KTYCableBreak))
+            CurrentZone.CANUpdateIsTRIACError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.TRIACFailed))
+            CurrentZone.CANUpdateIsWatchDogError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.WatchDogFailed))
+            CurrentZone.CANUpdateIsPhaseError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.PhaseError))
+            CurrentZone.CANUpdateIsKTYError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.KTYError))
+            CurrentZone.CANUpdateIsPolError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.POL))
+            CurrentZone.CANUpdateIsCableBreak(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.CableBreak))
             CurrentZone.CANUpdateCANSummaryZoneState(m_Hardware.Zones(CurrentZone.ZoneIndex).RuntimeStatusWord2)
-            CurrentZone.CANUpdateIsSensorBreakError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.KTYOverTempError))
+            CurrentZone.CANUpdateIsSensorBreakError(m_Hardware.Zones(CurrentZone.ZoneIndex).CheckZoneError(DeviceZone.eZoneError.SensorBreak))
 
             If CurrentZone.isTRIACError Then
                 ' Logged on every pass for as long as the TRIAC error flag is set.
-                RaiseEvent LogInfo("Triac Error  - Zone " & CurrentZone.ZoneIndex.ToString, SellatorBase.eLogTyp.Information)
+                RaiseEvent LogInfo("Triac Error  - Zone " & CurrentZone.ZoneIndex.ToString, SellatorBase.eLogTyp.ltInformation)
             End If
 
             'cal device specific max temp value and store it to zone
@@ -1274,7 +1274,7 @@ Class CANProcess
             CurrentZone.CANUpdateRateLevel(m_Hardware.Zones(CurrentZone.ZoneIndex).RatelevelActual)
 
             'Parallel Zonen berücksichtigen 
-            If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Running AndAlso _
+            If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn AndAlso _
                CurrentZone.hasParallelZoneReferences Then
                 'hier nur wenn System Heizbereich ist und ein Tool geladen ist und über das Tool der Master
                 'anhand von ParallelToParallel ermittelt werden kann
@@ -1284,9 +1284,9 @@ Class CANProcess
                     ' and each send is followed by its own beat.
                     If thisZone.CANBusRateLevelEffectivChanged Then
                         'Slave Zonen<->Master Zonen
-                        m_Hardware.Zones(thisZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevel).SendWriteRequest(thisZone.CANRateLevelEffectiv)
-                        RaiseEvent LogInfo("CANBus - ParallelZone " & thisZone.ZoneIndex.ToString & ": Stellgrad Uebertragen (" & thisZone.CANRateLevelEffectiv.ToString & ")", SellatorBase.eLogTyp.Information)
-                        m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Running)
+                        m_Hardware.Zones(thisZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtRateLevel).SendWriteRequest(thisZone.CANRateLevelEffectiv)
+                        RaiseEvent LogInfo("CANBus - ParallelZone " & thisZone.ZoneIndex.ToString & ": Stellgrad Uebertragen (" & thisZone.CANRateLevelEffectiv.ToString & ")", SellatorBase.eLogTyp.ltInformation)
+                        m_Hardware.SystemBeat(enableAllZonesOutput:=clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn)
                     End If
                 Next
             End If
@@ -1295,33 +1295,33 @@ Class CANProcess
             CurrentZone.CANUpdateCurrentActualValue(m_Hardware.Zones(CurrentZone.ZoneIndex).CurrentActual)
             ' Hardware that cannot report the current setpoint uses the measured current as the
             ' installed value on every pass.
-            If Not m_Hardware.SupportsPublicValueTyp(CANBusValue.eValueType.CurrentSetPoint) Then
+            If Not m_Hardware.SupportsPublicValueTyp(CANBusValue.eValueType.vtCurrentInit) Then
                 CurrentZone.CANUpdateCurrentInstalledValue(m_Hardware.Zones(CurrentZone.ZoneIndex).CurrentActual)
             Else
                 ' The installed value is read only in INIT while Off or Trailer. The first pass
                 ' requests it; once the state is Feedback, the received value is copied on every
                 ' pass.
-                If CurrentZone.RunMode = SellatorBase.eZoneRunMode.INIT Then
+                If CurrentZone.RunMode = SellatorBase.eZoneRunMode.zrmStopped Then
                     'auch im Tooldiagnose Automatik muss beim ersten Anschlagen eine Messung stattfinden können
-                    If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Off Or
-                      clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Trailer Then
+                    If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff Or
+                      clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.DiagnoseStopped Then
                         'Re-initial CurrentInstalledValue if we go to the ControllerState "INIT" because the Contoller("Poti") can changed after ControllerState "OFF" and "TRAILER"
                         'Gibt den eingestellten maximalstrom an dem die Zone anschlägt (muss mit dem Trailer und dem Controller aufgenommen werden)
-                        Select Case m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.CurrentSetPoint).ValueRequestState
-                            Case CANBusValue.eValueRequestState.Inital
-                                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.CurrentSetPoint).SendReadRequest()
-                            Case CANBusValue.eValueRequestState.Feedback
-                                CurrentZone.CANUpdateCurrentInstalledValue(m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.CurrentSetPoint).Value)
-                            Case CANBusValue.eValueRequestState.ReadRequest, _
-                                 CANBusValue.eValueRequestState.WriteFeedbackRequest, _
-                                 CANBusValue.eValueRequestState.WriteRequest
+                        Select Case m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtCurrentInit).ValueRequestState
+                            Case CANBusValue.eValueRequestState.rsReady
+                                m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtCurrentInit).SendReadRequest()
+                            Case CANBusValue.eValueRequestState.rsConfirmed
+                                CurrentZone.CANUpdateCurrentInstalledValue(m_Hardware.Zones(CurrentZone.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtCurrentInit).Value)
+                            Case CANBusValue.eValueRequestState.rsToBeRead, _
+                                 CANBusValue.eValueRequestState.rsTransmitted, _
+                                 CANBusValue.eValueRequestState.rsToBeWritten
                                 'start-up mode
 
                         End Select
                     Else
                         ' During zone diagnosis, the measured current fills in the installed value
                         ' only while that value is still 0.
-                        If clsMain.Base.SystemState.SystemDiagMode = SellatorBase.eSystemDiagMode.ZoneDiag AndAlso CurrentZone.CurrentInstalledValue = 0 Then
+                        If clsMain.Base.SystemState.SystemDiagMode = SellatorBase.eSystemDiagMode.DiagnoseInProccess AndAlso CurrentZone.CurrentInstalledValue = 0 Then
                             CurrentZone.CANUpdateCurrentInstalledValue(m_Hardware.Zones(CurrentZone.ZoneIndex).CurrentActual)
                         End If
                     End If
@@ -1329,7 +1329,7 @@ Class CANProcess
             End If
 
             'store Raw Current Value from DiagnosticResult
-            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.DiagAvaileExtern Then
+            If clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
                 ' Only for external hardware diagnostics: the raw current is copied from the
                 ' measured value on every pass.
                 CurrentZone.DiagnosticRawCurrent = m_Hardware.Zones(CurrentZone.ZoneIndex).CurrentActual
@@ -1348,52 +1348,52 @@ Class CANProcess
 
         Dim P, I, D As Boolean
         With CurrentZone
-            P = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).ValueRequestState = CANBusValue.eValueRequestState.Inital
-            I = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).ValueRequestState = CANBusValue.eValueRequestState.Inital
-            D = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).ValueRequestState = CANBusValue.eValueRequestState.Inital
+            P = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).ValueRequestState = CANBusValue.eValueRequestState.rsReady
+            I = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).ValueRequestState = CANBusValue.eValueRequestState.rsReady
+            D = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).ValueRequestState = CANBusValue.eValueRequestState.rsReady
 
             If P And I And D Then
                 'PID Werte einstellen P:4 I:10 D:3
-                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).SendWriteRequest(IIf(CurrentZone.Parameter_P = 0, 4, CurrentZone.Parameter_P))
-                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).SendWriteRequest(IIf(CurrentZone.Parameter_I = 0, 10, CurrentZone.Parameter_I))
-                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).SendWriteRequest(IIf(CurrentZone.Parameter_D = 0, 3, CurrentZone.Parameter_D))
-                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : PID uebertragen", SellatorBase.eLogTyp.Information)
+                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).SendWriteRequest(IIf(CurrentZone.Parameter_P = 0, 4, CurrentZone.Parameter_P))
+                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).SendWriteRequest(IIf(CurrentZone.Parameter_I = 0, 10, CurrentZone.Parameter_I))
+                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).SendWriteRequest(IIf(CurrentZone.Parameter_D = 0, 3, CurrentZone.Parameter_D))
+                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : PID uebertragen", SellatorBase.eLogTyp.ltInformation)
             Else
-                P = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).ValueRequestState = CANBusValue.eValueRequestState.Feedback
-                I = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).ValueRequestState = CANBusValue.eValueRequestState.Feedback
-                D = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).ValueRequestState = CANBusValue.eValueRequestState.Feedback
+                P = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed
+                I = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed
+                D = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed
                 If P And I And D Then
                     'wait-exit-condition
-                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).ValueRequestState = CANBusValue.eValueRequestState.Inital
+                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).ValueRequestState = CANBusValue.eValueRequestState.rsReady
                     ' Resetting to Inital after confirmation lets the next call of this method
                     ' write fresh PID values. This matters after a later adaption.
-                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).ValueRequestState = CANBusValue.eValueRequestState.Inital
-                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).ValueRequestState = CANBusValue.eValueRequestState.Inital
+                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).ValueRequestState = CANBusValue.eValueRequestState.rsReady
+                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).ValueRequestState = CANBusValue.eValueRequestState.rsReady
 
                     'Stellgrad Grenze setzen
-                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevelBorder).SendWriteRequest(.RateLevelBorder)
+                    m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtPowerLimit).SendWriteRequest(.RateLevelBorder)
 
                     'Regelbetrieb mit PID Werte schalten.
-                    m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Regulation
-                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartPIDStateSet1)
+                    m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.AutomaticPID
+                    CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmRunningAutoStarting)
 
-                    RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : Auf Regelbetrieb geschalten", SellatorBase.eLogTyp.Information)
+                    RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : Auf Regelbetrieb geschalten", SellatorBase.eLogTyp.ltInformation)
 
                 Else
-                    RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : PID Paremeter noch nicht alle bestaetigt....", SellatorBase.eLogTyp.Information)
+                    RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : PID Paremeter noch nicht alle bestaetigt....", SellatorBase.eLogTyp.ltInformation)
 
 
-                    P = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).ValueRequestState = CANBusValue.eValueRequestState.Inital
-                    I = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).ValueRequestState = CANBusValue.eValueRequestState.Inital
-                    D = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).ValueRequestState = CANBusValue.eValueRequestState.Inital
+                    P = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).ValueRequestState = CANBusValue.eValueRequestState.rsReady
+                    I = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).ValueRequestState = CANBusValue.eValueRequestState.rsReady
+                    D = m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).ValueRequestState = CANBusValue.eValueRequestState.rsReady
 
                     ' In a mixed state where some values are still in Inital, all three are reset,
                     ' so the next call rewrites the whole set.
                     If P Or I Or D Then
-                        RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : PID Paremeter Status Reset auf REDAY!!!", SellatorBase.eLogTyp.Information)
-                        m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterP).ValueRequestState = CANBusValue.eValueRequestState.Inital
-                        m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterI).ValueRequestState = CANBusValue.eValueRequestState.Inital
-                        m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.ParameterD).ValueRequestState = CANBusValue.eValueRequestState.Inital
+                        RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : PID Paremeter Status Reset auf REDAY!!!", SellatorBase.eLogTyp.ltInformation)
+                        m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_P).ValueRequestState = CANBusValue.eValueRequestState.rsReady
+                        m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_I).ValueRequestState = CANBusValue.eValueRequestState.rsReady
+                        m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtParameter_D).ValueRequestState = CANBusValue.eValueRequestState.rsReady
                     End If
 
                     ' end wait-exit-condition
@@ -1411,26 +1411,26 @@ Class CANProcess
     Private Sub StartAdjusterMode(ByVal CurrentZone As Zone)
 
         With CurrentZone
-            If m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevel).ValueRequestState = CANBusValue.eValueRequestState.Inital Then
-                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevel).SendWriteRequest(.RateLevelEffectiv)
-            ElseIf m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevel).ValueRequestState = CANBusValue.eValueRequestState.Feedback Then
+            If m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtRateLevel).ValueRequestState = CANBusValue.eValueRequestState.rsReady Then
+                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtRateLevel).SendWriteRequest(.RateLevelEffectiv)
+            ElseIf m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtRateLevel).ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
                 'nur Relevant wenn Zone.ParallelZone.Count=0 und nicht deaktive ist. (Dann NeverMeetFlag up)
                 'mit dem Log sollte Nachgedacht werden!!!
                 'wichtig: alle parallelen Zonen müssen dann mitgeschaltet werden!!!
 
                 'Zone wurde auf utz geschalten
-                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevel).ValueRequestState = CANBusValue.eValueRequestState.Inital
+                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtRateLevel).ValueRequestState = CANBusValue.eValueRequestState.rsReady
 
                 'Stellgrad Grenze vom Tool setzen
-                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevelBorder).SendWriteRequest(m_Tool.RateLevelBorder)
+                m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtPowerLimit).SendWriteRequest(m_Tool.RateLevelBorder)
 
                 'Wechsel auf Stellerbetrieb 
-                m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Adjuster
+                m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Manual
                 ' Unlike adaption, which uses the zone's border, adjuster mode uses the tool-wide
                 ' RateLevelBorder.
-                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : Auf Stellerbetrieb geschalten", SellatorBase.eLogTyp.Information)
+                RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : Auf Stellerbetrieb geschalten", SellatorBase.eLogTyp.ltInformation)
 
-                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartAdjusterPhase1)
+                CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmRunningManuellStarting)
             End If
         End With
     End Sub
@@ -1444,13 +1444,13 @@ Class CANProcess
         With CurrentZone
 
             'Limiere Stellgrad auf StellgradBorder Wert
-            m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.RateLevelBorder).SendWriteRequest(CurrentZone.RateLevelBorder)
+            m_Hardware.Zones(.ZoneIndex).Values.GetPublicValue(CANBusValue.eValueType.vtPowerLimit).SendWriteRequest(CurrentZone.RateLevelBorder)
 
             'Wechsel auf Adaptionsbetrieb 
             m_Hardware.Zones(.ZoneIndex).OperationMode = DeviceZone.eOperationMode.Adaption
-            CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.StartAdaptionPhase1)
+            CurrentZone.SetRunMode(SellatorBase.eZoneRunMode.zrmAdaptionStarting)
 
-            RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : Auf Adaption geschalten", SellatorBase.eLogTyp.Information)
+            RaiseEvent LogInfo("CANBus - Zone " & CurrentZone.ZoneIndex.ToString & " : Auf Adaption geschalten", SellatorBase.eLogTyp.ltInformation)
 
         End With
 

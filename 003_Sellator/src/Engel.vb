@@ -20,7 +20,7 @@ Public Class Engel
         If Not m_FirstInterfaceStartDone Then
             ' The first request starts the zones once, and only out of Standby; in any other
             ' mode the flag stays false and the check repeats on the next request.
-            If Base.SystemState.OperationMode = eOperationMode.Standby Then
+            If Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
                 m_FrmMain.HandleActions(m_FrmMain.btnZoneStart, Nothing)
                 m_FirstInterfaceStartDone = True
             End If
@@ -32,9 +32,9 @@ Public Class Engel
                 If .ZoneNo <= Base.Tools.ActiveTool.Zones.Count Then
 
                     Select Case .RequestTyp
-                        Case DevReq.ZoneRequest.eRequestTyp.Write
+                        Case DevReq.ZoneRequest.eRequestTyp.rtWriteParameter
                             Select Case .ParameterTyp
-                                Case DevReq.ZoneRequest.eParameterTyp.IstTemperatur
+                                Case DevReq.ZoneRequest.eParameterTyp.ptEngelSetPoint
                                     ' Only values from MinTemp to MaxTemp, both inclusive,
                                     ' become the set point; anything else leaves the zone
                                     ' unchanged.
@@ -53,26 +53,26 @@ Public Class Engel
                                                 Base.Tools.ActiveTool.Zones(.ZoneNo - 1).isActiv = False
                                             End If
                                         End If
-                                        .RequestResult = DevReq.ZoneRequest.eRequestResult.OK
+                                        .RequestResult = DevReq.ZoneRequest.eRequestResult.rrNoError
                                     Else
-                                        .RequestResult = DevReq.ZoneRequest.eRequestResult.ParameterNoAccept
+                                        .RequestResult = DevReq.ZoneRequest.eRequestResult.rrOutOfRange
                                     End If
                                     ' The reply carries the actual temperature whether the
                                     ' write was accepted or not.
                                     .Value = Base.Tools.ActiveTool.Zones(.ZoneNo - 1).TempActualValue
-                                Case DevReq.ZoneRequest.eParameterTyp.Solltemperatur
+                                Case DevReq.ZoneRequest.eParameterTyp.ptEngelOptimize
                                     ' Only raises the adaption request; the sent value is not
                                     ' used.
                                     Base.Tools.ActiveTool.Zones(.ZoneNo - 1).hasAdaptionRequestFlag(False) = True
-                                Case DevReq.ZoneRequest.eParameterTyp.ZoneBelegung
+                                Case DevReq.ZoneRequest.eParameterTyp.ptEngelClosedLoopControl
                                     Base.Tools.ActiveTool.Zones(.ZoneNo - 1).isActiv = True
-                                    .RequestResult = DevReq.ZoneRequest.eRequestResult.OK
-                                Case DevReq.ZoneRequest.eParameterTyp.ZoneEntbelegung
+                                    .RequestResult = DevReq.ZoneRequest.eRequestResult.rrNoError
+                                Case DevReq.ZoneRequest.eParameterTyp.ptEngelStandBy
                                     If Base.Tools.ActiveTool.Zones(.ZoneNo - 1).hasParallelZone = False Then
                                         Base.Tools.ActiveTool.Zones(.ZoneNo - 1).isActiv = False
                                     End If
 
-                                    .RequestResult = DevReq.ZoneRequest.eRequestResult.OK
+                                    .RequestResult = DevReq.ZoneRequest.eRequestResult.rrNoError
                             End Select
 
                     End Select
@@ -87,7 +87,7 @@ Public Class Engel
                     End With
 
                 Else
-                    .RequestResult = DevReq.ZoneRequest.eRequestResult.ZoneNonExistent
+                    .RequestResult = DevReq.ZoneRequest.eRequestResult.rrInvalidZoneNo
                 End If
             End With
 

@@ -268,7 +268,7 @@ Public Class SellatorDiagnose
             .DrawString(clsMain.Base.Language.GetText("GraphHeader2", "Leckargeüberwachung") & " [%]", Me.m_FontBold, Me.m_BrushBlack, Me.m_GridsBorderLeft, Me.m_Start_Y2 - Me.m_Grid_Height_2 - 20)
             ' The learning-mode note appears only in adjuster mode while the tool's leak
             ' control is not ready.
-            If Me.m_Tool.isLeckargeControlReady = False And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Adjuster Then
+            If Me.m_Tool.isLeckargeControlReady = False And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn Then
                 .DrawString(clsMain.Base.Language.GetText("LeakControlLearnModus", "(Lernmodus)"), Me.m_FontBold, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + (Me.m_Grids_Width / 4 * 3)), Me.m_Start_Y2 - Me.m_Grid_Height_2 - 20)
             End If
             drawRect = New Rectangle(Me.m_GridsBorderLeft, Me.m_Start_Y2 - Me.m_Grid_Height_2, Me.m_Grids_Width, Me.m_Grid_Height_2)

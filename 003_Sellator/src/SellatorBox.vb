@@ -306,7 +306,7 @@ Public Class SellatorBox
             ' Red takes priority over the zone type colour, but only while the zone is active.
             If (CurrentZone.isTempWarning Or CurrentZone.isCurrentWarning Or CurrentZone.isAdaptionInProcess) And CurrentZone.isActiv Then
                 .FillRectangle(SBE, r)
-            ElseIf CurrentZone.ZoneTyp = eZoneTyp.Heatzone Then
+            ElseIf CurrentZone.ZoneTyp = eZoneTyp.ztRegulation Then
                 .FillRectangle(SBA, r)
             Else
                 .FillRectangle(SBL, r)
@@ -343,7 +343,7 @@ Public Class SellatorBox
                 ' A heat zone without a group shows its number centred. Otherwise the number
                 ' sits at one third of the width, and the group key (or "M" for other zone
                 ' types) at two thirds.
-                If CurrentZone.GroupKey = "" And CurrentZone.ZoneTyp = eZoneTyp.Heatzone Then
+                If CurrentZone.GroupKey = "" And CurrentZone.ZoneTyp = eZoneTyp.ztRegulation Then
                     x_Center = (Spalte * m_ColWidth) + (m_ColWidth / 2)
                     y_Center = (Zeile * m_RowHeight) + (m_TopPartHeight / 2) - (Myfont.Size / 2)
                     .DrawString(CurrentZone.DisplayNo.ToString, Myfont, SBS, x_Center, y_Center, sf)
@@ -355,7 +355,7 @@ Public Class SellatorBox
                     x_Center = (Spalte * m_ColWidth) + (m_ColWidth / 3 * 2)
                     y_Center = (Zeile * m_RowHeight) + (m_TopPartHeight / 2) - (Myfont.Size / 2)
 
-                    .DrawString(IIf(CurrentZone.ZoneTyp = eZoneTyp.Heatzone, CurrentZone.GroupKey.ToString, "M"), Myfont, SBS, x_Center, y_Center, sf)
+                    .DrawString(IIf(CurrentZone.ZoneTyp = eZoneTyp.ztRegulation, CurrentZone.GroupKey.ToString, "M"), Myfont, SBS, x_Center, y_Center, sf)
                 End If
 
             End If
@@ -392,7 +392,7 @@ Public Class SellatorBox
                 Else
                     ' On a sensor error, the state text replaces the temperature; any state
                     ' other than Feedback shows the POL text.
-                    If CurrentZone.SensorState = eSensorState.Feedback Then
+                    If CurrentZone.SensorState = eSensorState.seSensorBreak Then
                         .DrawString(clsMain.Base.Language.GetSensor_FB, Myfont, SBSX, x_Center, y_Center, sf)
                     Else
                         .DrawString(clsMain.Base.Language.GetSensor_POL, Myfont, SBSX, x_Center, y_Center, sf)
@@ -431,7 +431,7 @@ Public Class SellatorBox
                     End If
                 End If
 
-                If m_ShowRateLevelBar = True And CurrentZone.ZoneTyp = eZoneTyp.Heatzone Then
+                If m_ShowRateLevelBar = True And CurrentZone.ZoneTyp = eZoneTyp.ztRegulation Then
                     'Hintergrund RL:
                     Dim PosX As Integer = (Spalte * m_ColWidth) + 4 + 2
                     ' The bar sits 2 px inside the body's left and top edges and ends flush
@@ -549,13 +549,13 @@ Public Class SellatorBox
 
             If (CurrentZone.isTempWarning Or CurrentZone.isAdaptionInProcess) And CurrentZone.isActiv Then
                 .FillRectangle(SBE, r)
-            ElseIf CurrentZone.ZoneTyp = eZoneTyp.Heatzone Then
+            ElseIf CurrentZone.ZoneTyp = eZoneTyp.ztRegulation Then
                 .FillRectangle(SBA, r)
             Else
                 .FillRectangle(SBL, r)
             End If
 
-            If CurrentZone.GroupKey = "" And CurrentZone.ZoneTyp = eZoneTyp.Heatzone Then
+            If CurrentZone.GroupKey = "" And CurrentZone.ZoneTyp = eZoneTyp.ztRegulation Then
                 x_Center = (Spalte * m_ColWidth) + (m_ColWidth / 2)
                 y_Center = (Zeile * m_RowHeight) + (m_TopPartHeight / 2) - (m_FontTemplate.Size / 2)
                 If CInt(m_BoxType) > 96 Then
@@ -576,7 +576,7 @@ Public Class SellatorBox
                     y_Center -= 1
                 End If
 
-                .DrawString(IIf(CurrentZone.ZoneTyp = eZoneTyp.Heatzone, CurrentZone.GroupKey.ToString, "M"), m_FontTemplate, SBS, x_Center, y_Center, sf)
+                .DrawString(IIf(CurrentZone.ZoneTyp = eZoneTyp.ztRegulation, CurrentZone.GroupKey.ToString, "M"), m_FontTemplate, SBS, x_Center, y_Center, sf)
             End If
 
             If CurrentZone.isActiv Then
@@ -609,7 +609,7 @@ Public Class SellatorBox
 
                 Else
 
-                    If CurrentZone.SensorState = eSensorState.Feedback Then
+                    If CurrentZone.SensorState = eSensorState.seSensorBreak Then
 
                         .DrawString(clsMain.Base.Language.GetSensor_FB, m_FontTemplate, SBSX, x_Center, y_Center, sf)
                     Else

@@ -687,7 +687,7 @@ Partial Public Class SellatorDMS
         ' Axis editing needs user level 2 or higher. Cycle time is limited to 1..600 s and
         ' pressure to 100..2000 bar. After saving, layout and scaling change, so a full redraw
         ' follows.
-        If CInt(clsMain.Base.UserLevel) >= CInt(SellatorBase.eUserLevel.UserLevel2) Then
+        If CInt(clsMain.Base.UserLevel) >= CInt(SellatorBase.eUserLevel.ulSetupMan) Then
             If (m_TimeAxisClickRect.Contains(e.X, e.Y)) Then
                 'Achse Zykluszeit selektiert
                 Dim frmNumIn As New frmNumberValueInput
@@ -910,7 +910,7 @@ Partial Public Class SellatorDMS
 
     Public Sub SelectPressed()
         ' The last argument is True for user level 1 and below.
-        m_frmQuickSelect.ShowQuickSelectDialog(Me, m_SelectedChannel, CInt(clsMain.Base.UserLevel) <= CInt(SellatorBase.eUserLevel.UserLevel1))
+        m_frmQuickSelect.ShowQuickSelectDialog(Me, m_SelectedChannel, CInt(clsMain.Base.UserLevel) <= CInt(SellatorBase.eUserLevel.ulUser))
         InitFullRedraw()
     End Sub
 
@@ -949,11 +949,11 @@ Partial Public Class SellatorDMS
             clsMain.Hardware.DMSCtrl.StopServer()
         End If
 
-        clsMain.Hardware.DMSCtrl.ChangedRunMode(clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.Run, clsMain.Base.Tools.ActiveTool.NVSChannels.Count > 0)
+        clsMain.Hardware.DMSCtrl.ChangedRunMode(clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn, clsMain.Base.Tools.ActiveTool.NVSChannels.Count > 0)
     End Sub
 
     Public Sub ChangedRunMode(ByVal eOperationMode As SellatorBase.eOperationMode)
-        m_DMSCtrl.ChangedRunMode(eOperationMode = SellatorBase.eOperationMode.Run, clsMain.Base.Tools.ActiveTool.NVSChannels.Count > 0)
+        m_DMSCtrl.ChangedRunMode(eOperationMode = SellatorBase.eOperationMode.RegulationZonesOn, clsMain.Base.Tools.ActiveTool.NVSChannels.Count > 0)
     End Sub
 
     ''' <summary>

@@ -131,7 +131,7 @@ Public Class SellatorGrid
     Private CONSTRowHeight As Double = 21 * clsMain.GlobalScale.Height
 
     Private ReadOnly CONSTFirstZoneStartY As Double = 55 * clsMain.GlobalScale.Height
-    Private ReadOnly CONSTZoneAreaStartY As Double = 50 * clsMain.GlobalScale.Height
+    Private ReadOnly CONSTZoneAreaStartY As Single = 50 * clsMain.GlobalScale.Height
 
     Private WithEvents m_ColumnScrollBar As HScrollBar
     Private WithEvents m_ZoneScrollBar As VScrollBar
@@ -216,15 +216,15 @@ Public Class SellatorGrid
 
 
         Select Case clsMain.Base.UserLevel
-            Case eUserLevel.SuperUser
+            Case eUserLevel.ulLevelZero
                 Return CONSTRightColumnCount_Level1
-            Case eUserLevel.TechLevel1
+            Case eUserLevel.ulUser
                 Return CONSTRightColumnCount_Level1
-            Case eUserLevel.TechLevel2
+            Case eUserLevel.ulSetupMan
                 Return CONSTRightColumnCount_Level2
-            Case eUserLevel.ServiceLevel
+            Case eUserLevel.ulAdmin
                 Return CONSTRightColumnCount_Level3
-            Case eUserLevel.ServiceLevel_Debug
+            Case eUserLevel.ulMasterKey
                 Return CONSTRightColumnCount_Level3
         End Select
 
@@ -568,7 +568,7 @@ Public Class SellatorGrid
                         .DrawString(clsMain.Base.Language.GetText("colGrp", "Grp"), m_FontHeaderBold, m_BrushBlack, locX, 10, m_StdStringFormat)
                     Case 3
 
-                        If clsMain.Base.UserLevel = eUserLevel.ServiceLevel_Debug Then
+                        If clsMain.Base.UserLevel = eUserLevel.ulMasterKey Then
                             .DrawString("Debug", m_FontHeaderBold, m_BrushBlack, locX, 10, m_StdStringFormat)
                         Else
                             .DrawString(clsMain.Base.Language.GetText("colName", "Name"), m_FontHeaderBold, m_BrushBlack, locX, 10, m_StdStringFormat)
@@ -729,19 +729,19 @@ Public Class SellatorGrid
                     ' alternates between red and yellow while a temperature warning is active
                     ' after the alarm band was reached. The alarm band check uses the active
                     ' tool, not m_Tool.
-                    If CurrentZone.ZoneTyp = eZoneTyp.Monitoring AndAlso CurrentZone.MonitoringZoneAlarmAction = eMonitoringZoneAlarmAction.CreateFault Then
+                    If CurrentZone.ZoneTyp = eZoneTyp.ztMonitoring AndAlso CurrentZone.MonitoringZoneAlarmAction = eMonitoringZoneAlarmAction.Alarm1 Then
                         If CurrentZone.isTempWarning = True And m_SystemBeatToggle = True And clsMain.Base.Tools.ActiveTool.hasReachedAlarmBandOneTime() = True Then
-                            If IsColumnEditable(eColumnType.Group, CurrentZone) Then
+                            If IsColumnEditable(eColumnType.cdGroup, CurrentZone) Then
                                 .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), CONSTRowHeight - 2))
                             End If
 
                         Else
-                            If IsColumnEditable(eColumnType.Group, CurrentZone) Then
+                            If IsColumnEditable(eColumnType.cdGroup, CurrentZone) Then
                                 .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), CONSTRowHeight - 2))
                             End If
                         End If
                     Else
-                        If IsColumnEditable(eColumnType.Group, CurrentZone) Then
+                        If IsColumnEditable(eColumnType.cdGroup, CurrentZone) Then
                             .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), CONSTRowHeight - 2))
                         End If
                     End If
@@ -753,7 +753,7 @@ Public Class SellatorGrid
                     If CurrentZone.isTRIACError And m_SystemBeatToggle = True Then
                         .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(2) - (m_ColumnWidth(2) / 2), locY, m_ColumnWidth(2), CONSTRowHeight - 2))
                     Else
-                        If IsColumnEditable(eColumnType.Name, CurrentZone) Then
+                        If IsColumnEditable(eColumnType.ctDescription, CurrentZone) Then
                             .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(2) - (m_ColumnWidth(2) / 2), locY, m_ColumnWidth(2), CONSTRowHeight - 2))
 
                         End If
@@ -761,7 +761,7 @@ Public Class SellatorGrid
 
                     ' At debug level, the state info replaces the name, matching the "Debug"
                     ' header.
-                    If clsMain.Base.UserLevel = eUserLevel.ServiceLevel_Debug Then
+                    If clsMain.Base.UserLevel = eUserLevel.ulMasterKey Then
                         .DrawString(CurrentZone.SummaryZoneStateInfoText, m_FontGridBold, m_BrushBlack, m_ColumnX(2), locY + RowHeaderOffset, m_StdStringFormat)
                     Else
                         .DrawString(CurrentZone.Caption, m_FontGridBold, m_BrushBlack, m_ColumnX(2), locY + RowHeaderOffset, m_StdStringFormat)
@@ -797,7 +797,7 @@ Public Class SellatorGrid
                             If CurrentZone.hasParallelZone = False Then
 
                                 If m_SystemBeatToggle Then
-                                    If CurrentZone.SensorState = eSensorState.Fühlerbruch Then
+                                    If CurrentZone.SensorState = eSensorState.seSensorBreak Then
                                         .DrawString(clsMain.Base.Language.GetSensor_FB, m_FontGridBold, m_BrushBlack, m_ColumnX(3), locY + RowHeaderOffset, m_StdStringFormat)
                                     Else
                                         .DrawString(clsMain.Base.Language.GetSensor_POL, m_FontGridBold, m_BrushBlack, m_ColumnX(3), locY + RowHeaderOffset, m_StdStringFormat)
@@ -806,7 +806,7 @@ Public Class SellatorGrid
                                     .DrawString(clsMain.Base.Language.GetSensor_STL, m_FontGridBold, m_BrushBlack, m_ColumnX(3), locY + RowHeaderOffset, m_StdStringFormat)
                                 End If
                             Else
-                                If CurrentZone.SensorState = eSensorState.Fühlerbruch Then
+                                If CurrentZone.SensorState = eSensorState.seSensorBreak Then
                                     .DrawString(clsMain.Base.Language.GetSensor_FB, m_FontGridBold, m_BrushBlack, m_ColumnX(3), locY + RowHeaderOffset, m_StdStringFormat)
                                 Else
                                     .DrawString(clsMain.Base.Language.GetSensor_POL, m_FontGridBold, m_BrushBlack, m_ColumnX(3), locY + RowHeaderOffset, m_StdStringFormat)
@@ -816,7 +816,7 @@ Public Class SellatorGrid
                     End If
 
                     If CurrentZone.isActiv Then
-                        If IsColumnEditable(eColumnType.TempSetPoint, CurrentZone) Then
+                        If IsColumnEditable(eColumnType.ctTempSetPoint, CurrentZone) Then
                             .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(4) - (m_ColumnWidth(4) / 2), locY, m_ColumnWidth(4), CONSTRowHeight - 2))
                         End If
 
@@ -831,7 +831,7 @@ Public Class SellatorGrid
                             .DrawString(CurrentZone.TempSetPointDisplay.ToString("##0"), m_FontGridBold, m_BrushBlack, m_ColumnX(4), locY + RowHeaderOffset, m_StdStringFormat)
                         End If
                     Else
-                        If IsColumnEditable(eColumnType.TempSetPoint, CurrentZone) Then
+                        If IsColumnEditable(eColumnType.ctTempSetPoint, CurrentZone) Then
                             .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(4) - (m_ColumnWidth(4) / 2), locY, m_ColumnWidth(4), CONSTRowHeight - 2))
                         End If
                         .DrawString("Off", m_FontGridBold, m_BrushBlack, m_ColumnX(4), locY + RowHeaderOffset, m_StdStringFormat)
@@ -840,22 +840,22 @@ Public Class SellatorGrid
 
                     ' The output level and all right columns are drawn only for active control
                     ' zones. All other zones leave them blank.
-                    If CurrentZone.isActiv And (CurrentZone.ZoneTyp = eZoneTyp.Control) Then
+                    If CurrentZone.isActiv And (CurrentZone.ZoneTyp = eZoneTyp.ztRegulation) Then
 
                         ' The second condition also highlights the cell for zones with a
                         ' sensor error and no parallel zone, at any level above SuperUser.
                         ' That comparison relies on the order of the eUserLevel values.
-                        If ((IsColumnEditable(eColumnType.Adjuster, CurrentZone)) And (CurrentZone.isAdjusterModeManual)) Or (CurrentZone.hasSensorError And (Not CurrentZone.hasParallelZone) And (clsMain.Base.UserLevel > eUserLevel.SuperUser)) Then
+                        If ((IsColumnEditable(eColumnType.ctAdjusterOnOff, CurrentZone)) And (CurrentZone.isAdjusterModeManual)) Or (CurrentZone.hasSensorError And (Not CurrentZone.hasParallelZone) And (clsMain.Base.UserLevel > eUserLevel.ulLevelZero)) Then
                             .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(5) - (m_ColumnWidth(5) / 2), locY, m_ColumnWidth(5), CONSTRowHeight - 2))
                         End If
 
-                        If (CurrentZone.hasParallelZone) And (IsColumnEditable(eColumnType.ParallelZone, CurrentZone)) Then
+                        If (CurrentZone.hasParallelZone) And (IsColumnEditable(eColumnType.ctParallelZone, CurrentZone)) Then
                             .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(5) - (m_ColumnWidth(5) / 2), locY, m_ColumnWidth(5), CONSTRowHeight - 2))
                         End If
 
                         ' Operation modes other than these two leave the output cell empty.
                         Select Case clsMain.Base.SystemState.OperationMode
-                            Case eOperationMode.Nachführung
+                            Case eOperationMode.RegulationZonesOn
 
 
                                 If CurrentZone.hasParallelZone Then
@@ -872,7 +872,7 @@ Public Class SellatorGrid
                                     .DrawString(CurrentZone.RateLevelActual.ToString("##0"), m_FontGridBold, m_BrushBlack, m_ColumnX(5), locY + RowHeaderOffset, m_StdStringFormat)
                                 End If
 
-                            Case eOperationMode.Handbetrieb
+                            Case eOperationMode.RegulationZonesOff
 
                                 If CurrentZone.hasParallelZone Then
                                     If CurrentZone.ParallelZoneRateLevelDelta = 0 Then
@@ -930,7 +930,7 @@ Public Class SellatorGrid
                                             End If
 
                                             Select Case clsMain.Base.SystemState.OperationMode
-                                                Case eOperationMode.Nachführung
+                                                Case eOperationMode.RegulationZonesOn
                                                     If m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
                                                         Value = CurrentZone.CurrentActualValue.ToString("##0.00")
                                                     Else
@@ -939,7 +939,7 @@ Public Class SellatorGrid
 
                                                     .DrawString(Value, m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
 
-                                                Case eOperationMode.Handbetrieb
+                                                Case eOperationMode.RegulationZonesOff
                                                     If m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
                                                         Value = CurrentZone.CurrentInstalledValue.ToString("##0.00")
                                                     Else
@@ -961,7 +961,7 @@ Public Class SellatorGrid
                                         End If
                                     Case 2
                                         'current set point
-                                        If IsColumnEditable(eColumnType.CurrentSetPoint, CurrentZone) And m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
+                                        If IsColumnEditable(eColumnType.ctWorkAmpereSetPoint, CurrentZone) And m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
 
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
@@ -976,7 +976,7 @@ Public Class SellatorGrid
 
                                     Case 3
 
-                                        If IsColumnEditable(eColumnType.TempReduction, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctReduction, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -984,7 +984,7 @@ Public Class SellatorGrid
 
                                     Case 4
 
-                                        If IsColumnEditable(eColumnType.TempBoost, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctBoost, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -992,7 +992,7 @@ Public Class SellatorGrid
 
                                     Case 5
 
-                                        If IsColumnEditable(eColumnType.Parameter_P, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctP, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2 - 3), locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -1000,7 +1000,7 @@ Public Class SellatorGrid
 
                                     Case 6
 
-                                        If IsColumnEditable(eColumnType.Parameter_I, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctI, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -1009,7 +1009,7 @@ Public Class SellatorGrid
                                     Case 7
 
                                         'param d
-                                        If IsColumnEditable(eColumnType.Parameter_D, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctD, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -1017,7 +1017,7 @@ Public Class SellatorGrid
 
                                     Case 8
 
-                                        If IsColumnEditable(eColumnType.ParallelZone, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctParallelZone, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -1027,7 +1027,7 @@ Public Class SellatorGrid
 
                                     Case 9
 
-                                        If IsColumnEditable(eColumnType.Adjuster, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctAdjusterOnOff, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -1035,7 +1035,7 @@ Public Class SellatorGrid
 
                                     Case 10
 
-                                        If IsColumnEditable(eColumnType.TempLowerLevel, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctTempLowerLevel, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -1043,7 +1043,7 @@ Public Class SellatorGrid
 
                                     Case 11
 
-                                        If IsColumnEditable(eColumnType.TempUpperLevel, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctTempUpperLevel, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 
@@ -1051,7 +1051,7 @@ Public Class SellatorGrid
 
                                     Case 12
 
-                                        If IsColumnEditable(eColumnType.TempOffset, CurrentZone) Then
+                                        If IsColumnEditable(eColumnType.ctTempOffset, CurrentZone) Then
                                             .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
                                         End If
 

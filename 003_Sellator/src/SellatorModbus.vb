@@ -62,35 +62,35 @@ Public Class SellatorModbus
 
             If isCommandValid Then
                 Select Case ZoneRequest.RequestTyp
-                    Case ZoneRequest.eRequestTyp.eReadValueFromDevice
+                    Case ZoneRequest.eRequestTyp.rtSendParameter
                         Select Case ZoneRequest.ParameterTyp
-                            Case ZoneRequest.eParameterTyp.Temp_actual_value
-                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disconnected Or clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disabled Then
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneTempActual
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.seSensorBreak Or clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.seReverseConnect Then
                                     ZoneRequest.Value = 0
                                 Else
                                     ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempActualValue
                                 End If
-                            Case ZoneRequest.eParameterTyp.Temp_Setpoint
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneTempSetPoint
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False)
-                            Case ZoneRequest.eParameterTyp.RateLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneRatelevel
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelActual
-                            Case ZoneRequest.eParameterTyp.RateLevelManualSetpoint
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneRatelevelSetPoint
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelManual
-                            Case ZoneRequest.eParameterTyp.Leakage_control_rate_level
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneRateLevelAverage
                                 ZoneRequest.Value = (clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).LeckargeControlRateLevelAvg)
-                            Case ZoneRequest.eParameterTyp.Current_Channel_actual_value
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneCurrentActual
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentActualValue
-                            Case ZoneRequest.eParameterTyp.Current_Channel_setpoint
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneCurrentSetPoint
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentSetPoint
-                            Case ZoneRequest.eParameterTyp.WarningState
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneSW1
                                 Dim tmp As Integer = 0
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isTempWarning Then tmp += 1 'Byt0
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isCurrentWarning Then tmp += 2 'Byt1
-                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disconnected Then tmp += 4 'Byt2
-                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disabled Then tmp += 8 'Byt3
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.seSensorBreak Then tmp += 4 'Byt2
+                                If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.seReverseConnect Then tmp += 8 'Byt3
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isLeakDetected Then tmp += 16 'Byt4
                                 ZoneRequest.Value = tmp
-                            Case ZoneRequest.eParameterTyp.Zone_ON_OFF
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneOperationMode
                                 If Not clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv Then
                                     ZoneRequest.Value = 0
                                 ElseIf clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual Then
@@ -98,23 +98,23 @@ Public Class SellatorModbus
                                 Else
                                     ZoneRequest.Value = 1
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_Auto_Tune
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaption
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdaptionInProcess(False) Then
                                     ZoneRequest.Value = 1
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_Parameter_P
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZonePID_P_Value
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_P
-                            Case ZoneRequest.eParameterTyp.Zone_Parameter_I
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZonePID_I_Value
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_I
-                            Case ZoneRequest.eParameterTyp.Zone_Parameter_D
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZonePID_D_Value
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_D
-                            Case ZoneRequest.eParameterTyp.Zone_Group_ID
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneGroup
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ModbusTCPGroupID
-                            Case ZoneRequest.eParameterTyp.Zone_Tempreduction
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneReduction
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempReduction
-                            Case ZoneRequest.eParameterTyp.Zone_TempBoost
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneBoost
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempBoost
 
                             Case 10105
@@ -183,7 +183,7 @@ Public Class SellatorModbus
                             Case 10119
                                 'Sensor Error
 
-                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.Disabled, 1, 0))
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.seReverseConnect, 1, 0))
                             Case 10121
                                 'Has Parallel Zone
 
@@ -227,51 +227,51 @@ Public Class SellatorModbus
 
                         Dim thisGroup As Group = clsMain.Base.Tools.ActiveTool.GetGroupByKey(GroupKey)
                         Select Case ZoneRequest.ParameterTyp
-                            Case ZoneRequest.eParameterTyp.Group_Leakage_control_rate_level
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPGroupLeckageRateLevelAverage
                                 If thisGroup.isLeakControlled Then
                                     ZoneRequest.Value = (thisGroup.LeckargeControlRateLevelAvg)
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case ZoneRequest.eParameterTyp.Group_RateLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPGroupLeckageRateLevelBorder
                                 If thisGroup.isLeakControlled Then
                                     ZoneRequest.Value = thisGroup.RateLevel
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case ZoneRequest.eParameterTyp.IsControlled
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPGroupisLeckControlled
                                 'Controll State
                                 If thisGroup.isLeakControlled Then
                                     ZoneRequest.Value = 1
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case ZoneRequest.eParameterTyp.HeatupForwardLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPGroupHeatupForwardLevel
                                 'Heatup Forwardlevel
                                 ZoneRequest.Value = thisGroup.HeatupForwardLevel
                         End Select
 
 
                         Select Case ZoneRequest.ParameterTyp
-                            Case ZoneRequest.eParameterTyp.TotalNumberOfZones
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolZoneCount
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones.Count
-                            Case ZoneRequest.eParameterTyp.StartupTimeMinutes
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolStartupTime
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.StartupTimeMinutes
-                            Case ZoneRequest.eParameterTyp.MinTemp
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolMinTemp
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.MinTemp
-                            Case ZoneRequest.eParameterTyp.MaxTemp
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolMaxTemp
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.MaxTemp
-                            Case ZoneRequest.eParameterTyp.TempLowerLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolTempLOwerLevel
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.TempLowerLevel
-                            Case ZoneRequest.eParameterTyp.TempUpperLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolTempUpperLevel
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.TempUpperLevel
-                            Case ZoneRequest.eParameterTyp.CurrentAlarmBand
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolCurrentAlarmBand
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.HeatCurrentAlarmBand
-                            Case ZoneRequest.eParameterTyp.BoostTime
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolMaxBoostTime
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.BoostTime
-                            Case ZoneRequest.eParameterTyp.ReductionTime
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolReductionDelay
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.ReductionTime
-                            Case ZoneRequest.eParameterTyp.HeatupType
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPToolStartupType
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.HeatupType
                             Case 10009
                                 'HeatThroughingTimeSeconds
@@ -284,21 +284,21 @@ Public Class SellatorModbus
 
 
                         Select Case ZoneRequest.ParameterTyp
-                            Case ZoneRequest.eParameterTyp.DeviceState
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceSW1
                                 Dim state As Integer = 0
                                 If clsMain.Base.SystemState.isAlarm1ContactCondition Then state += 1
-                                If clsMain.Base.SystemState.BoostState = eBoostState.BoostRunning Or clsMain.Base.SystemState.BoostState = eBoostState.BoostActive Then state += 2
-                                If clsMain.Base.SystemState.ReductionState = eReductionState.ReductionActive Or clsMain.Base.SystemState.ReductionState = eReductionState.ReductionRunning Then state += 4
+                                If clsMain.Base.SystemState.BoostState = eBoostState.asEnabledIntern Or clsMain.Base.SystemState.BoostState = eBoostState.asEnabledExtern Then state += 2
+                                If clsMain.Base.SystemState.ReductionState = eReductionState.asEnabledExternal Or clsMain.Base.SystemState.ReductionState = eReductionState.asEnabledIntern Then state += 4
                                 If clsMain.Base.Tools.ActiveTool.isLeakDetected Then state += 8
                                 If clsMain.Base.Tools.ActiveTool.isTRIACError Then state += 16
                                 ZoneRequest.Value = state
-                            Case ZoneRequest.eParameterTyp.OperationModeState
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceOperationMode
                                 If clsMain.Base.Tools.ActiveTool.isTRIACError Then
                                     'temporary solution because no possibility to send Warning
                                     ZoneRequest.Value = 5
                                 Else
                                     Select Case clsMain.Base.SystemState.SystemRegulationMode
-                                        Case eSystemRegulationMode.Automatic
+                                        Case eSystemRegulationMode.ZonesOff
                                             ZoneRequest.Value = 0
                                         Case eSystemRegulationMode.Heat_Currentsetpoint
                                             ZoneRequest.Value = 1
@@ -311,9 +311,9 @@ Public Class SellatorModbus
                                     End Select
                                 End If
 
-                            Case ZoneRequest.eParameterTyp.ActualToolNumber
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceActualTool
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Number
-                            Case ZoneRequest.eParameterTyp.ActualToolNumberHigh
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceToolNoHigh
                                 Dim nDiv As Integer
                                 nDiv = clsMain.Base.Tools.ActiveTool.Number
                                 If nDiv Then
@@ -321,7 +321,7 @@ Public Class SellatorModbus
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case ZoneRequest.eParameterTyp.ActualToolNumberLow
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceToolNoLow
                                 Dim nDivReminder As Integer
                                 nDivReminder = clsMain.Base.Tools.ActiveTool.Number
                                 If nDivReminder Then
@@ -329,21 +329,21 @@ Public Class SellatorModbus
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case ZoneRequest.eParameterTyp.OperationModeAutomatik_Manual
-                                If clsMain.Base.SystemState.SystemRegulationMode = eSystemRegulationMode.Automatic Then
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceOnOff
+                                If clsMain.Base.SystemState.SystemRegulationMode = eSystemRegulationMode.ZonesOff Then
                                     ZoneRequest.Value = 0
                                 Else
                                     ZoneRequest.Value = 1
                                 End If
-                            Case ZoneRequest.eParameterTyp.TotalNumberOfActiveZones
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceToolZoneCount
                                 ZoneRequest.Value = clsMain.Base.SystemSettings.DeviceZoneCount
 
 
 
                                 'Firmware Version for modbus Chip
-                            Case ZoneRequest.eParameterTyp.FirmwareVersionMainModul
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceSoftwareVersion
                                 ZoneRequest.Value = Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major + (Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor) / 100
-                            Case ZoneRequest.eParameterTyp.SerialNumberMainModul
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceSerialNumber
                                 Try
                                     If clsMain.Base.SystemSettings.SerialNumber.Trim().Length = 8 Then
                                         ZoneRequest.Value = CLng(clsMain.Base.SystemSettings.SerialNumber.Substring(4, 4))
@@ -356,20 +356,20 @@ Public Class SellatorModbus
                                     ZoneRequest.Value = 9999
                                 End Try
 
-                            Case ZoneRequest.eParameterTyp.BoostRequest
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceBoostOnOff
                                 If clsMain.Base.SystemState.BoostInProcess Then
                                     ZoneRequest.Value = 1
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case ZoneRequest.eParameterTyp.ReductionRequest
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceReductionOnOff
                                 If clsMain.Base.SystemState.ReductionInProcess Then
                                     ZoneRequest.Value = 1
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
 
-                            Case ZoneRequest.eParameterTyp.CreateNewTool
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceCreateTool
                                 ZoneRequest.Value = 0
                             Case 10101
                                 'Zone Name
@@ -400,185 +400,185 @@ Public Class SellatorModbus
                                 ZoneRequest.Value = CDbl(IIf(clsMain.isNVSAlarmCondition(), 1, 0))
                             Case 10120
                                 'Workingmode
-                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun, 1, 0))
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn, 1, 0))
                         End Select
 
-                    Case ZoneRequest.eRequestTyp.eWriteValueToDevice, ZoneRequest.eRequestTyp.eWriteValueToDevice_OnlyCmd
+                    Case ZoneRequest.eRequestTyp.rtWriteParameter, ZoneRequest.eRequestTyp.rtWriteParameterPermanent
                         'Set retuerncode in  case of invalid request
-                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrParameterIsReadOnly
 
                         Select Case ZoneRequest.ParameterTyp
-                            Case ZoneRequest.eParameterTyp.Temp_Setpoint
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneTempSetPoint
                                 'Temperature setpoint
                                 If ZoneRequest.Value < 0 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = False
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 ElseIf (ZoneRequest.Value >= clsMain.Base.Tools.ActiveTool.MinTemp) And (ZoneRequest.Value <= clsMain.Base.Tools.ActiveTool.MaxTemp) Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) = ZoneRequest.Value
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.RateLevelManualSetpoint
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneRatelevelSetPoint
                                 'Rate Level
                                 If (ZoneRequest.Value >= 0) And (ZoneRequest.Value <= 100) Then
                                     If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual Then
                                         clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelManual = ZoneRequest.Value
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Else
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Failed
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrErrorSavingParameter
                                     End If
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.RateLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneRatelevel
                                 'Rate Level
                                 If (ZoneRequest.Value >= 0) And (ZoneRequest.Value <= 100) Then
                                     If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual Then
                                         clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelManual = ZoneRequest.Value
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Else
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Failed
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrErrorSavingParameter
                                     End If
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.Current_Channel_setpoint
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneCurrentSetPoint
                                 'Current Channel Setpoint
                                 If (ZoneRequest.Value >= 0) And (ZoneRequest.Value <= 16) Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).CurrentSetPoint = ZoneRequest.Value
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_ON_OFF
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneOperationMode
                                 'Zone On/Off
                                 If ZoneRequest.Value = 0 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = False
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 ElseIf ZoneRequest.Value = 1 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = True
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual = False
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 ElseIf ZoneRequest.Value = 2 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = True
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual = True
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_Auto_Tune, 10123
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaption, 10123
                                 'Zone Auto Tune
                                 If ZoneRequest.Value = 0 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasAdaptionRequestFlag(Req.IsOpcua) = False
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 ElseIf ZoneRequest.Value = 1 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasAdaptionRequestFlag(Req.IsOpcua) = True
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_Parameter_P, ZoneRequest.eParameterTyp.Zone_Parameter_I, ZoneRequest.eParameterTyp.Zone_Parameter_D
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZonePID_P_Value, ZoneRequest.eParameterTyp.ptModbusTCPZonePID_I_Value, ZoneRequest.eParameterTyp.ptModbusTCPZonePID_D_Value
                                 'Zone Parameter PID
-                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= IIf(ZoneRequest.ParameterTyp = ZoneRequest.eParameterTyp.Zone_Parameter_P, 100, 10000) Then
+                                If ZoneRequest.Value >= 0 And ZoneRequest.Value <= IIf(ZoneRequest.ParameterTyp = ZoneRequest.eParameterTyp.ptModbusTCPZonePID_P_Value, 100, 10000) Then
                                     If ZoneRequest.Value < 1 Then ZoneRequest.Value = 1
                                     Select Case ZoneRequest.ParameterTyp
-                                        Case ZoneRequest.eParameterTyp.Zone_Parameter_P
+                                        Case ZoneRequest.eParameterTyp.ptModbusTCPZonePID_P_Value
                                             clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_P = ZoneRequest.Value
-                                        Case ZoneRequest.eParameterTyp.Zone_Parameter_I
+                                        Case ZoneRequest.eParameterTyp.ptModbusTCPZonePID_I_Value
                                             clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_I = ZoneRequest.Value
-                                        Case ZoneRequest.eParameterTyp.Zone_Parameter_D
+                                        Case ZoneRequest.eParameterTyp.ptModbusTCPZonePID_D_Value
                                             clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Parameter_D = ZoneRequest.Value
                                     End Select
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_Group_ID
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneGroup
                                 'Zone Group
                                 If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 10 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).GroupKey = clsMain.Base.Tools.ActiveTool.Groups.ModbusTCPGroupIDToKey(ZoneRequest.Value)
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_Tempreduction
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneReduction
                                 'Zone Temp reduction
                                 If ZoneRequest.Value >= 0 And ZoneRequest.Value <= clsMain.Base.Tools.ActiveTool.MaxTemp Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempReduction = ZoneRequest.Value
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.Zone_TempBoost
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneBoost
                                 'Zone TempBoost
                                 If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 9999 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempBoost = ZoneRequest.Value
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
                             Case 10101
                                 'Zone Name
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Name = ZoneRequest.StringValue
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10105
                                 'Zone Parallel Zone Number
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer = ZoneRequest.Value
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasParallelZone Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNo = Convert.ToInt32(ZoneRequest.Value)
                                 End If
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10007
                                 'Identification
                                 clsMain.Base.SystemSettings.DeviceMappingNumber = ZoneRequest.UInt32Value
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10010
                                 'Setup Startup time
                                 clsMain.Base.Tools.ActiveTool.StartupTimeSeconds = ZoneRequest.Value
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10009
                                 'Setup Heat troughing time
                                 clsMain.Base.Tools.ActiveTool.HeatThroughingTimeSeconds = ZoneRequest.Value
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10003
                                 'User Machine Name
                                 clsMain.Base.SystemSettings.UserMachineName = ZoneRequest.StringValue
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10004
                                 'Location Name
                                 clsMain.Base.SystemSettings.LocationName = ZoneRequest.StringValue
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
 
                             Case 10114
                                 'IP
                                 clsMain.Base.SystemSettings.SerialOPCUA_IP = ZoneRequest.StringValue
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10115
                                 'Subnet
 
                                 clsMain.Base.SystemSettings.SerialOPCUA_Subnet = ZoneRequest.StringValue
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10006
                                 'Set Time and Date
                                 Try
                                     Dim dt As DateTime = DateTime.Parse(ZoneRequest.StringValue, System.Globalization.CultureInfo.InvariantCulture)
                                     Today = dt
                                     TimeOfDay = dt
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Catch ex As Exception
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End Try
 
                             Case 10005
                                 'Set Timeserver
                                 'IPAdress für zeitsynchronisierung
 
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10008
                                 'Flash-Button
                                 m_FrmMain.StartIdentify()
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
 
 
                             Case 10121
@@ -592,196 +592,196 @@ Public Class SellatorModbus
                                     End If
                                 End If
 
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10122
                                 'RateLevelBorder
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelBorder = ZoneRequest.Value
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10103
                                 'Setup Upper Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel = ZoneRequest.Value
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10104
                                 'Setup Lower Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel = ZoneRequest.Value
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10131
                                 'Setup Lower Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) - ZoneRequest.Value
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10132
                                 'Setup Upper Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel = (ZoneRequest.Value - clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False))
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10125
                                 'Manutell oder Automatik (wichtig für zoneanstellen
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual = (ZoneRequest.Value <> 0)
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10126
                                 'on =true; off =false
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = (ZoneRequest.Value <> 0)
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10127
                                 'closed loop=true
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ClosedLoopMode = (ZoneRequest.Value <> 0)
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10128
                                 'OPCUA Client swich (-1(emergency mode) to 100
                                 clsMain.Base.SystemState.OPCUAClientCount = Convert.ToInt32(ZoneRequest.Value)
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10134
                                 'Zonen-Heatup Modus
 
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OPCUAEvenHeatUp = (ZoneRequest.Value <> 0)
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                             Case 10135
                                 'Zonen-Heatup OPC-UA Gruppe
 
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OpcuaEvenHeatUpGroup = Convert.ToInt32(ZoneRequest.Value)
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                         End Select
 
                         Dim thisGroup As Group = clsMain.Base.Tools.ActiveTool.GetGroupByKey(GroupKey)
                         Select Case ZoneRequest.ParameterTyp
-                            Case ZoneRequest.eParameterTyp.Group_RateLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPGroupLeckageRateLevelBorder
                                 'Rate Level
                                 If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 100 Then
                                     thisGroup.RateLevel = ZoneRequest.Value
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.IsControlled
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPGroupisLeckControlled
                                 'Controll State
                                 Select Case ZoneRequest.Value
                                     Case 0
                                         thisGroup.isLeakControlled = False
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Case 1
                                         thisGroup.isLeakControlled = True
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Case Else
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End Select
-                            Case ZoneRequest.eParameterTyp.HeatupForwardLevel
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPGroupHeatupForwardLevel
                                 'Heatup Forwardlevel
                                 If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 10 Then
                                     thisGroup.HeatupForwardLevel = ZoneRequest.Value
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
                         End Select
 
                         Select Case ZoneRequest.ParameterTyp
-                            Case ZoneRequest.eParameterTyp.ActualToolNumber
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceActualTool
                                 'Tool Selection
-                                If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then
+                                If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
                                     If ZoneRequest.Value = 0 Then
                                         clsMain.Base.Tools.ActiveTool = clsMain.Base.Tools.GetLocalToolByFilename(clsMain.Base.Tools.DeviceDefaultToolFileName)
                                         m_FrmMain.HandleToolSwitch()
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Else
                                         Dim newTool As Tool = clsMain.Base.Tools.GetLocalToolByFilename(ZoneRequest.Value.ToString() & ".FTF")
                                         If newTool IsNot Nothing Then
                                             clsMain.Base.Tools.ActiveTool = newTool
                                             m_FrmMain.HandleToolSwitch()
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
                                     End If
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.OperationModeAutomatik_Manual
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceOnOff
                                 'Operationmode 0=Auto 1=Manual
                                 Select Case ZoneRequest.Value
                                     Case 0 'Automatik
-                                        If clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun Then m_FrmMain.HandleActions(m_FrmMain.btnZoneStart, Nothing)
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn Then m_FrmMain.HandleActions(m_FrmMain.btnZoneStart, Nothing)
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Case 1 'Manuell
-                                        If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then m_FrmMain.HandleActions(m_FrmMain.btnZoneStart, Nothing)
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then m_FrmMain.HandleActions(m_FrmMain.btnZoneStart, Nothing)
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Case Else
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End Select
-                            Case ZoneRequest.eParameterTyp.BoostRequest
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceBoostOnOff
                                 'Boost Request
-                                If clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun Then
+                                If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
                                     If Not clsMain.Base.SystemState.ReductionInProcess Then
                                         If ZoneRequest.Value = 1 Then
                                             m_FrmMain.m_SystemState.EnableBoost(False)
                                         Else
                                             m_FrmMain.m_SystemState.DisableBoost()
                                         End If
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Else
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrParameterIsReadOnly
                                     End If
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrParameterIsReadOnly
                                 End If
-                            Case ZoneRequest.eParameterTyp.ReductionRequest
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceReductionOnOff
                                 'Reduction Request
-                                If clsMain.Base.SystemState.OperationMode = eOperationMode.SellatorRun Then
+                                If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
                                     If Not clsMain.Base.SystemState.BoostInProcess Then
                                         If ZoneRequest.Value = 1 Then
                                             m_FrmMain.m_SystemState.EnableReduction(False)
                                         Else
                                             m_FrmMain.m_SystemState.DisableReduction()
                                         End If
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                     Else
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrParameterIsReadOnly
                                     End If
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrParameterIsReadOnly
                                 End If
-                            Case ZoneRequest.eParameterTyp.CreateNewTool
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceCreateTool
                                 If ZoneRequest.Value > 0 Then
-                                    If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then
+                                    If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
                                         If ZoneRequest.Value.ToString() <> clsMain.Base.Tools.ActiveTool.Name Then
-                                            For Each item As ToolFileItem In clsMain.Base.Tools.GetToolFileItems(eToolLocation.Local, "")
+                                            For Each item As ToolFileItem In clsMain.Base.Tools.GetToolFileItems(eToolLocation.tlLocal, "")
                                                 If item.Toolname = ZoneRequest.Value.ToString() Then
                                                     item.Delete()
                                                     Exit For
                                                 End If
                                             Next
                                             If clsMain.Base.Tools.CreateNewTool(ZoneRequest.Value.ToString(), False) Then
-                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                             Else
-                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Failed
+                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrErrorSavingParameter
                                             End If
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
                                     Else
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                     End If
                                 Else
-                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                    ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
                         End Select
 
                         If ZoneRequest.ParameterTyp >= 301 And ZoneRequest.ParameterTyp <= 400 Then
-                            If clsMain.Base.SystemState.OperationMode = eOperationMode.Config Then
+                            If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
                                 Select Case ZoneRequest.ParameterTyp
-                                    Case ZoneRequest.eParameterTyp.TotalNumberOfZones
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
-                                    Case ZoneRequest.eParameterTyp.StartupTimeMinutes
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolZoneCount
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrParameterIsReadOnly
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolStartupTime
                                         'Heatup Time in Minutes
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 60 Then
                                             clsMain.Base.Tools.ActiveTool.StartupTimeMinutes = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.MinTemp
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolMinTemp
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= clsPlattformDependent.Hardware.MaxSensorTemp(clsMain.Base.SystemSettings.SensorType) Then
                                             clsMain.Base.Tools.ActiveTool.MinTemp = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
 
                                             If clsMain.Base.Tools.ActiveTool.MinTemp > clsMain.Base.Tools.ActiveTool.MaxTemp Then
                                                 Dim temp As Integer
@@ -790,12 +790,12 @@ Public Class SellatorModbus
                                                 clsMain.Base.Tools.ActiveTool.MaxTemp = temp
                                             End If
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.MaxTemp
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolMaxTemp
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= clsPlattformDependent.Hardware.MaxSensorTemp(clsMain.Base.SystemSettings.SensorType) Then
                                             clsMain.Base.Tools.ActiveTool.MaxTemp = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
 
                                             If clsMain.Base.Tools.ActiveTool.MinTemp > clsMain.Base.Tools.ActiveTool.MaxTemp Then
                                                 Dim temp As Integer
@@ -805,64 +805,64 @@ Public Class SellatorModbus
                                             End If
 
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.TempLowerLevel
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolTempLOwerLevel
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 25 Then
                                             clsMain.Base.Tools.ActiveTool.TempLowerLevel = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.TempUpperLevel
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolTempUpperLevel
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 25 Then
                                             clsMain.Base.Tools.ActiveTool.TempUpperLevel = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.CurrentAlarmBand
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolCurrentAlarmBand
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 50 Then
                                             clsMain.Base.Tools.ActiveTool.HeatCurrentAlarmBand = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.BoostTime
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolMaxBoostTime
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 15 Then
                                             clsMain.Base.Tools.ActiveTool.BoostTime = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.ReductionTime
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolReductionDelay
                                         If ZoneRequest.Value >= 0 And ZoneRequest.Value <= 60 Then
                                             clsMain.Base.Tools.ActiveTool.ReductionTime = ZoneRequest.Value
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If
-                                    Case ZoneRequest.eParameterTyp.HeatupType
-                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.Action_Done
+                                    Case ZoneRequest.eParameterTyp.ptModbusTCPToolStartupType
+                                        ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Select Case ZoneRequest.Value
                                             Case 0
-                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Actual
+                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Standard
                                             Case 1
-                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Requestet
+                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.ZoneSynchronisation
                                             Case 2
-                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Automatic
+                                                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.GroupHeatupForward
                                             Case Else
-                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterValue
+                                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End Select
                                 End Select
                             Else
-                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.OperationModeNotMatched
+                                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrParameterIsReadOnly
                             End If
                         End If
                 End Select
             Else
                 'Zone no or parametertype not valid
-                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.InvalidParameterNo
+                ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrInvalidZoneNo
             End If
         Next
     End Sub

@@ -29,7 +29,7 @@ Public Class SellatorMouldDoctor
     ''' <summary>
     ''' Handlers set isEditable ByRef; it starts as False.
     ''' </summary>
-    Public Event RequestIsColumnEditable(ByVal ColumnType As Sellator.SellatorBase.eColumnType, ByVal CurrentZone As Protocols.Zone, ByRef isEditable As Boolean)
+    Public Event RequestIsColumnEditable(ByVal ColumnType As Sellator.SellatorBase.eColumnType, ByVal CurrentZone As Zone, ByRef isEditable As Boolean)
 
 
 
@@ -401,8 +401,8 @@ Public Class SellatorMouldDoctor
                     .DrawString(text, m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(2), y0, Me.m_StringFormatCenter)
 
                     'temp
-                    If (CurrentZone.isActiv And Not CurrentZone.SensorState = SellatorBase.eSensorState.Connected And Not CurrentZone.hasParallelZone) _
-                Or (Not CurrentZone.isActiv And Not CurrentZone.SensorState = SellatorBase.eSensorState.OverCurrent) Then
+                    If (CurrentZone.isActiv And Not CurrentZone.SensorState = SellatorBase.eSensorState.seNoError And Not CurrentZone.hasParallelZone) _
+                Or (Not CurrentZone.isActiv And Not CurrentZone.SensorState = SellatorBase.eSensorState.seSensorBreak) Then
                         .FillRectangle(Me.m_BrushColorRed, New Rectangle(Me.m_ColumnX(3) - Me.m_ColumnWidth(3) / 2, y0, Me.m_ColumnWidth(3), Me.CONSTRowHeight - 2))
                     End If
                     ' A parallel zone shows "P" plus its partner number instead of a temperature.
@@ -411,11 +411,11 @@ Public Class SellatorMouldDoctor
                         .DrawString("P" & CurrentZone.ParallelZoneNo.ToString, m_FontGridBold, Me.m_BrushBlack, Me.m_ColumnX(3), y0, Me.m_StringFormatCenter)
                     Else
                         Select Case CurrentZone.SensorState
-                            Case SellatorBase.eSensorState.Connected
+                            Case SellatorBase.eSensorState.seNoError
                                 .DrawString(CurrentZone.TempActualValueDisplay.ToString("##0"), m_FontGridBold, Me.m_BrushBlack, Me.m_ColumnX(3), y0, Me.m_StringFormatCenter)
-                            Case SellatorBase.eSensorState.Polarity
+                            Case SellatorBase.eSensorState.seReverseConnect
                                 .DrawString(clsMain.Base.Language.GetSensor_POL, m_FontGridBold, Me.m_BrushBlack, Me.m_ColumnX(3), y0, Me.m_StringFormatCenter)
-                            Case SellatorBase.eSensorState.OverCurrent
+                            Case SellatorBase.eSensorState.seSensorBreak
                                 .DrawString(clsMain.Base.Language.GetSensor_FB, m_FontGridBold, Me.m_BrushBlack, Me.m_ColumnX(3), y0, Me.m_StringFormatCenter)
                         End Select
                     End If
@@ -428,14 +428,14 @@ Public Class SellatorMouldDoctor
                     If Me.m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
                         ' With diagnostic mode on, the live values are shown; otherwise the stored
                         ' diagnostic results are shown.
-                        If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.sdOn Then
+                        If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.DiagnoseInProccess Then
                             text = CurrentZone.CurrentActualValue.ToString("##0.00")
                         Else
                             text = CurrentZone.DiagnosticCurrent.ToString("##0.00")
                         End If
 
                     Else
-                        If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.sdOn Then
+                        If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.DiagnoseInProccess Then
                             text = CurrentZone.WorkActualValue.ToString("###0")
                         Else
                             text = CurrentZone.DiagnosticWorkActualValue.ToString("###0")
@@ -462,7 +462,7 @@ Public Class SellatorMouldDoctor
 
                     'Ohm
                     Dim x As Double
-                    If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.sdOn Then
+                    If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.DiagnoseInProccess Then
                         x = CurrentZone.OhmicResistor
                     Else
                         x = CurrentZone.DiagnosticOhmicResistor
@@ -472,9 +472,9 @@ Public Class SellatorMouldDoctor
                     If x = 0 Then
                     Else
                         Select Case CurrentZone.Diagnostic.Status
-                            Case Sellator.SellatorBase.eZoneDiagStatus.OverRange
+                            Case Sellator.SellatorBase.eZoneDiagStatus.zde11
                                 .FillRectangle(Me.m_BrushQuestionableCurrent, CType(Me.m_ColumnX(6) - Me.m_ColumnWidth(6) / 2, Integer), y0, Me.m_ColumnWidth(6), Me.CONSTRowHeight - 2)
-                            Case Sellator.SellatorBase.eZoneDiagStatus.OverCurrent
+                            Case Sellator.SellatorBase.eZoneDiagStatus.zde12
                                 .FillRectangle(Me.m_BrushBadCurrent, CType(Me.m_ColumnX(6) - Me.m_ColumnWidth(6) / 2, Integer), y0, Me.m_ColumnWidth(6), Me.CONSTRowHeight - 2)
                         End Select
                     End If
@@ -489,25 +489,25 @@ Public Class SellatorMouldDoctor
 
                     'Status
                     'Wird die Auswertung durchgeführt ?
-                    If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.sdOn _
+                    If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.DiagnoseInProccess _
                        AndAlso clsMain.Base.SystemState.DiagZonesSortedByCurrent(clsMain.Base.SystemState.DiagZoneIdx).No = CurrentZone.No Then
                         .FillRectangle(Me.m_BrushColorGreen, New Rectangle(Me.m_ColumnX(7) - Me.m_ColumnWidth(7) / 2, y0, Me.m_ColumnWidth(7), Me.CONSTRowHeight - 2))
                         .DrawString("Test", m_FONTgridbold, Me.m_BrushColorWite, Me.m_ColumnX(7), y0, Me.m_StringFormatCenter)
                     Else
                         'Keine Auswertung aktiv
                         Select Case CurrentZone.Diagnostic.Status
-                            Case Sellator.SellatorBase.eZoneDiagStatus.CurrentWasOK And CurrentZone.IgnoreOverCurrent And (CurrentZone.Diagnostic.RawStatus = Sellator.SellatorBase.eZoneDiagStatus.OverRange Or CurrentZone.Diagnostic.RawStatus = Sellator.SellatorBase.eZoneDiagStatus.OverCurrent)
+                            Case Sellator.SellatorBase.eZoneDiagStatus.zdePart1NoError And CurrentZone.IgnoreOverCurrent And (CurrentZone.Diagnostic.RawStatus = Sellator.SellatorBase.eZoneDiagStatus.zde11 Or CurrentZone.Diagnostic.RawStatus = Sellator.SellatorBase.eZoneDiagStatus.zde12)
                                 .FillRectangle(Me.m_BrushQuestionableCurrent, New Rectangle(Me.m_ColumnX(7) - Me.m_ColumnWidth(7) / 2, y0, Me.m_ColumnWidth(7), Me.CONSTRowHeight - 2))
                                 .DrawString("OK", m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(7), y0, Me.m_StringFormatCenter)
-                            Case Sellator.SellatorBase.eZoneDiagStatus.CurrentWasOK
+                            Case Sellator.SellatorBase.eZoneDiagStatus.zdePart1NoError
                                 ' During diagnostic mode a zone whose current was OK shows an
                                 ' empty status cell.
-                                If Not clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.sdOn Then
+                                If Not clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.DiagnoseInProccess Then
                                     .DrawString("OK", m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(7), y0, Me.m_StringFormatCenter)
                                 End If
-                            Case Sellator.SellatorBase.eZoneDiagStatus.NoWarningsFoundYet
+                            Case Sellator.SellatorBase.eZoneDiagStatus.zdePart2NoError
                                 .DrawString("OK", m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(7), y0, Me.m_StringFormatCenter)
-                            Case Sellator.SellatorBase.eZoneDiagStatus.OverRange And Not CurrentZone.IgnoreOverCurrent
+                            Case Sellator.SellatorBase.eZoneDiagStatus.zde11 And Not CurrentZone.IgnoreOverCurrent
                                 .FillRectangle(Me.m_BrushColorYellow, New Rectangle(Me.m_ColumnX(7) - Me.m_ColumnWidth(7) / 2, y0, Me.m_ColumnWidth(7), Me.CONSTRowHeight - 2))
                                 .DrawString(clsMain.Base.Language.GetText("StatusWarningDetails", "Warnung"), m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(7), y0, Me.m_StringFormatCenter)
                             Case Else
@@ -524,11 +524,11 @@ Public Class SellatorMouldDoctor
 
             ' The footer line is shown only in diagnostic operation mode: a start prompt while
             ' waiting, otherwise the test-done message.
-            If Me.m_Tool.DiagnosticStatus = SellatorBase.eToolDiagStatus.waitForStart _
-            And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.opDiagnostic Then
+            If Me.m_Tool.DiagnosticStatus = SellatorBase.eToolDiagStatus.DiagNotDone _
+            And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.DiagnoseStopped Then
                 .DrawString(clsMain.Base.Language.GetText("msgPressStartforDiag", "START drücken um Zuordnungsprüfung zu starten"), m_FONTgridbold, Me.m_BrushBlack, 5, Me.Height - 20, Me.m_StringFormatLeft)
-            ElseIf Not Me.m_Tool.DiagnosticStatus = SellatorBase.eToolDiagStatus.waitForStart _
-            And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.opDiagnostic Then
+            ElseIf Not Me.m_Tool.DiagnosticStatus = SellatorBase.eToolDiagStatus.DiagNotDone _
+            And clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.DiagnoseStopped Then
                 .DrawString(clsMain.Base.Language.GetText("msgTestDone", "Prüfung beendet."), m_FONTgridbold, Me.m_BrushBlack, 5, Me.Height - 20, Me.m_StringFormatLeft)
             End If
 

@@ -1,5 +1,5 @@
 Imports Protocols
-Imports Protocols.NVSController
+Imports Sellator.NVSController
 ''' <summary>
 ''' Draws each channel's open and close steps on one row, with the live position and controller
 ''' errors, and reports clicked channels.
@@ -155,7 +155,7 @@ Public Class SellatorNVCCtrl
         If m_Way > 0 Then
             Dim MaxSize As Integer = Me.Width - m_AxisStartLeft - m_RightBorder
             Dim PixelZumMittelstrahl As Integer
-            If (m_Tool.NVSType = Tool.eNVSType.ValueControlled_TimeTable) Or (m_Tool.NVSType = Tool.eNVSType.Undefined) Then
+            If (m_Tool.NVSType = Tool.eNVSType.Time_WithEndContacts) Or (m_Tool.NVSType = Tool.eNVSType.Time_WithoutEndContacts) Then
                 ' Equals MaxSize * m_Way / maximum, e.g. 600 px, maximum 120 and way 30 give 150
                 ' px; the Integer assignment rounds it.
                 PixelZumMittelstrahl = (MaxSize / (m_Tool.NVSMaxInputValue * 10)) * (m_Way * 10)
@@ -212,7 +212,7 @@ Public Class SellatorNVCCtrl
                     End If
                     If Not m_Tool.NVSChannels(ChNo - 1).IsActive Then
                         Gx.DrawLine(m_PenDeactivated, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo))
-                    ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.StartTime) And (m_NVSCtrl.ErrorChannel = ChNo) And CInt(m_NVSCtrl.ErrorFlank / 2) = (FlankNo - 1) Then
+                    ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingOpenValve) And (m_NVSCtrl.ErrorChannel = ChNo) And CInt(m_NVSCtrl.ErrorFlank / 2) = (FlankNo - 1) Then
                         Gx.DrawLine(m_PenValveOpenCloseError, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo))
                     ElseIf sT > StartValue Then
                         Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2) - 2, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo))
@@ -222,7 +222,7 @@ Public Class SellatorNVCCtrl
                     If EndValue <> MaxSize Then
                         If Not m_Tool.NVSChannels(ChNo - 1).IsActive Then
                             Gx.DrawLine(m_PenDeactivated, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
-                        ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.EndTime) And (m_NVSCtrl.ErrorChannel = ChNo) And CInt(m_NVSCtrl.ErrorFlank / 2) = (FlankNo - 1) Then
+                        ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingCloseValve) And (m_NVSCtrl.ErrorChannel = ChNo) And CInt(m_NVSCtrl.ErrorFlank / 2) = (FlankNo - 1) Then
                             Gx.DrawLine(m_PenValveOpenCloseError, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
                         ElseIf sT > EndValue Then
                             Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2) - 2, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
@@ -234,10 +234,10 @@ Public Class SellatorNVCCtrl
             Next
             ' StartUndEndTime marks both ends of the channel row, the start here and the end
             ' below.
-            If ((m_NVSCtrl.ErrorType = NVSController.eErrorCode.StartWay) Or (m_NVSCtrl.ErrorType = NVSController.eErrorCode.StartUndEndTime)) And (m_NVSCtrl.ErrorChannel = ChNo) Then
+            If ((m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingOpenValveOOP) Or (m_NVSCtrl.ErrorType = NVSController.eErrorCode.BothValvesOpen)) And (m_NVSCtrl.ErrorChannel = ChNo) Then
                 Gx.DrawLine(m_PenValveOpenCloseError, m_AxisStartLeft, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft, (m_MainChannelSeperatorHeight * ChNo))
             End If
-            If ((m_NVSCtrl.ErrorType = NVSController.eErrorCode.EndWay) Or (m_NVSCtrl.ErrorType = NVSController.eErrorCode.StartUndEndTime)) And (m_NVSCtrl.ErrorChannel = ChNo) Then
+            If ((m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingCloseValveOOP) Or (m_NVSCtrl.ErrorType = NVSController.eErrorCode.BothValvesOpen)) And (m_NVSCtrl.ErrorChannel = ChNo) Then
                 Gx.DrawLine(m_PenValveOpenCloseError, m_AxisStartLeft + MaxSize, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + MaxSize, (m_MainChannelSeperatorHeight * ChNo))
             End If
         Else
@@ -264,16 +264,16 @@ Public Class SellatorNVCCtrl
         InitializeComponent()
     End Sub
 
-    Private Sub m_NVSCtrl_NVSAction(ByVal EventTyp As Protocols.NVSController.eCommandIdentifier, ByVal Valve As Protocols.NVSValve, ByVal WayOrTimeOrChannelCount As Double, ByVal Errorcode As Protocols.NVSController.eErrorCode) Handles m_NVSCtrl.NVSAction
+    Private Sub m_NVSCtrl_NVSAction(ByVal EventTyp As NVSController.eCommandIdentifier, ByVal Valve As NVSValve, ByVal WayOrTimeOrChannelCount As Double, ByVal Errorcode As NVSController.eErrorCode) Handles m_NVSCtrl.NVSAction
         ' Status events arriving before SetTool are ignored.
         If m_Tool Is Nothing Then Exit Sub
         Select Case EventTyp
-            Case eCommandIdentifier.SystemStatus
+            Case eCommandIdentifier.Ping
                 ' Position is taken only in automatic mode; otherwise it drops to 0, which also
                 ' hides the way marker in PaintText.
-                If m_NVSCtrl.NVSCurrentStatus.Components(0).State = ComponentRuntimeState.OperationModeAutomatic Then
+                If m_NVSCtrl.NVSCurrentStatus.Components(0).State = ComponentRuntimeState.Running Then
                     m_Way = WayOrTimeOrChannelCount
-                    If (m_Tool.NVSType = Tool.eNVSType.ValueControlled_TimeTable) Or (m_Tool.NVSType = Tool.eNVSType.Undefined) Then
+                    If (m_Tool.NVSType = Tool.eNVSType.Time_WithEndContacts) Or (m_Tool.NVSType = Tool.eNVSType.Time_WithoutEndContacts) Then
                         ' Raw status values are scaled down, e.g. Time 1234 becomes 12.34 and Way
                         ' 456 becomes 45.6.
                         m_LastWayThisCycle = m_NVSCtrl.NVSCurrentStatus.Components(0).Time / 100

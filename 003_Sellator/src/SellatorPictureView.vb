@@ -306,7 +306,7 @@ Public Class SellatorPictureView
                     If Zone.isTempWarning Or Zone.isCurrentWarning Then
                         g.FillRectangle(m_BackColorAlarm, ZoneR)
                     Else
-                        If Zone.ZoneTyp = eZoneTyp.Monitoring Then
+                        If Zone.ZoneTyp = eZoneTyp.ztMonitoring Then
                             g.FillRectangle(m_BackColorMonitoring, ZoneR)
                         Else
                             g.FillRectangle(m_BackColorNormal, ZoneR)
@@ -341,7 +341,7 @@ Public Class SellatorPictureView
                         End If
 
                     Else
-                        If Zone.SensorState = eSensorState.Floating Then
+                        If Zone.SensorState = eSensorState.seSensorBreak Then
                             g.DrawString(clsMain.Base.Language.GetSensor_FB, m_Font, m_BrushText, xpos, ypos, m_StdStringFormat)
                         Else
                             g.DrawString(clsMain.Base.Language.GetSensor_POL, m_Font, m_BrushText, xpos, ypos, m_StdStringFormat)

@@ -68,11 +68,11 @@ Public Class SellatorStatusbar
             ' Only these four modes draw anything. For any other mode nothing is painted, and
             ' with no background erase the previous picture stays on screen.
             Select Case clsMain.Base.SystemState.OperationMode
-                Case eOperationMode.ZonesOff, eOperationMode.ZonesON
+                Case eOperationMode.RegulationZonesOff, eOperationMode.RegulationZonesOn
                     'Normale Anzeige
                     OnPaintNormalMode(e)
 
-                Case eOperationMode.ControllError, eOperationMode.ControllStartup
+                Case eOperationMode.DiagnoseStopped, eOperationMode.DiagnoseStarted
                     'Anzeige wenn im Diagmode AL eine Störung aufgetreten ist (Entscheidung 23.8.2011)
                     OnPaintDiagnosticMode(e)
 
@@ -122,22 +122,22 @@ Public Class SellatorStatusbar
         Else
             strText = clsMain.Base.Language.GetText("StatusTextDiagnostic", "Diagnose")
 
-            If clsMain.Base.SystemState.OperationMode = eOperationMode.ControllStartup Then
+            If clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStarted Then
                 strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextDiagnosticRunning", "Prüfung...")
 
             Else
                 ' Diagnostic states not listed here leave only the word for diagnostic.
                 Select Case clsMain.Base.Tools.ActiveTool.DiagnosticStatus
-                    Case eToolDiagStatus.Part1isOK
+                    Case eToolDiagStatus.Part1OK
                         strText = strText & " - " & clsMain.Base.Language.GetText("StatusToolDiagPart1OK", "Elektrik OK")
 
-                    Case eToolDiagStatus.Part1isNOK
+                    Case eToolDiagStatus.Part1Failed
                         strText = strText & " - " & clsMain.Base.Language.GetText("StatusToolDiagPart1Failed", "Fehler Elektrik")
 
-                    Case eToolDiagStatus.Part2isOK
+                    Case eToolDiagStatus.Part2OK
                         strText = strText & " - " & clsMain.Base.Language.GetText("StatusToolDiagPart2OK", "Zuordnung + Elektrik OK")
 
-                    Case eToolDiagStatus.Part2isNOK
+                    Case eToolDiagStatus.Part2Failed
                         strText = strText & " - " & clsMain.Base.Language.GetText("StatusToolDiagPart2Failed", "Fehler Zuordnung")
                 End Select
             End If
@@ -202,10 +202,10 @@ Public Class SellatorStatusbar
                     ' OnPaint calls this method only for these two modes, so strText always
                     ' gets its base text here.
                     Select Case .OperationMode
-                        Case eOperationMode.ZonesON
+                        Case eOperationMode.RegulationZonesOn
                             strText = clsMain.Base.Language.GetText("StatusTextZonesON", "Zonen an")
 
-                        Case eOperationMode.ZonesOff
+                        Case eOperationMode.RegulationZonesOff
                             strText = clsMain.Base.Language.GetText("StatusTextZonesOFF", "Zonen aus")
                     End Select
 
@@ -244,7 +244,7 @@ Public Class SellatorStatusbar
                     'Anzeige Leakage, Boost, Reduktion oder External Alarm 19.4.2011
                     '******************************************************************
                     'Switch on darf nie angezeigt werden
-                    If .OperationMode = eOperationMode.ZonesON Then
+                    If .OperationMode = eOperationMode.RegulationZonesOn Then
 
                         'ack Kann nur auftreten wenn das System im LeakageState (on) ist -> nur dann die Anzeige machen
                         If .isLeakDetectedAndAcknowledged = True Then
@@ -259,25 +259,25 @@ Public Class SellatorStatusbar
                         Select Case .BoostState
                             ' Boost states other than these three add no text. The "..." marks
                             ' that the startup timer is still running.
-                            Case eBoostState.StartupTimerActiv
+                            Case eBoostState.asWaitForBoostSetPoint
                                 If .isBootsOrReductionExternalActivated Then
                                     strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextBoost", "Boost") & " (ext)" & "..."
                                 Else
                                     strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextBoost", "Boost") & "..."
                                 End If
-                            Case eBoostState.ActiveManual
+                            Case eBoostState.asEnabledIntern
                                 strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextBoost", "Boost")
-                            Case eBoostState.ActiveExternal
+                            Case eBoostState.asEnabledExtern
                                 strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextBoost", "Boost") & " (ext)"
                         End Select
 
                         'Reduce Machine
                         Select Case .ReductionState
-                            Case eReductionState.ActiveStartupTimer
+                            Case eReductionState.asEnabledIntern
                                 strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextReduction", "Absenkung")
-                            Case eReductionState.ExternAlarmWithoutActivation
+                            Case eReductionState.asExternalConfirmed
                                 strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextExtAlarm", "Ext. Störung")
-                            Case eReductionState.ActiveExternal
+                            Case eReductionState.asEnabledExternal
                                 ' With the switch-off delay enabled, the text shows either the
                                 ' shutdown or the time left before OFF. Without the delay it
                                 ' shows only the external reduction.
@@ -294,7 +294,7 @@ Public Class SellatorStatusbar
                                     'Reduktion ohne OffVerzögerung (Master wird direkt ausgeschaltet)
                                     strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextReduction", "Absenkung") & " (ext.)"
                                 End If
-                            Case eReductionState.ExternalAlarmWaitingForAck
+                            Case eReductionState.asTimerStarted
                                 strText = strText & " - " & clsMain.Base.Language.GetText("StatusTextExtAcknowledge", "Ext. Störung")
                         End Select
 

@@ -330,7 +330,7 @@ Public Class SellatorTempWriter
     Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
         If e.Y > m_BorderTop * 2 Then
             If m_GraphicMode = eGraphicMode.gmDetails Then
-                RaiseEvent ZoneClick(m_Tool.GetZoneByNo(m_FocusZone), SellatorBase.eColumnType.colTempActualValue)
+                RaiseEvent ZoneClick(m_Tool.GetZoneByNo(m_FocusZone), SellatorBase.eColumnType.ctTempActualValue)
             End If
         End If
     End Sub
@@ -576,7 +576,7 @@ Public Class SellatorTempWriter
                 ' Percent axis for the output level, 10 to 90, on the right edge. BaseCooling
                 ' zones have no output level, so neither this axis nor the Y column is drawn for
                 ' them.
-                If m_GraphicMode = eGraphicMode.gmDetails AndAlso m_Tool.GetZoneByNo(m_FocusZone).ZoneTyp <> SellatorBase.eZoneTyp.BaseCooling Then
+                If m_GraphicMode = eGraphicMode.gmDetails AndAlso m_Tool.GetZoneByNo(m_FocusZone).ZoneTyp <> SellatorBase.eZoneTyp.ztMonitoring Then
                     For I As Integer = 10 To 90 Step 10
                         Dim CurrentXPosInPixel As Integer = (YHeight / 100) * I
                         P = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentXPosInPixel)
@@ -651,7 +651,7 @@ Public Class SellatorTempWriter
                     ' left axis. The last second maps to XWidth.
                     For Second As Integer = Math.Max(GraphicStartSecond - 1, 0) To GraphicEndSecond
 
-                        Dim T1 As Double = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.ActualTemp, Second)
+                        Dim T1 As Double = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.TempActual, Second)
 
                         ' Readings that are NaN or not above 0 are gaps. The line breaks there and
                         ' restarts at the next valid reading.
@@ -761,7 +761,7 @@ Public Class SellatorTempWriter
                 g.DrawString(clsMain.Base.Language.GetText("colTempSetPoint", "T-soll") & " [" & clsMain.Base.SystemSettings.TempUnitString & "]", m_FontMenu, m_BrushCurves(1), m_AxisLeftStart.X + (Diff / 6) * 2, m_BorderTop / 2)
                 g.DrawString(CurveZone.TempSetPointDisplay.ToString(), m_FontMenu, m_BruchAxis, m_AxisLeftStart.X + (Diff / 6) * 2, m_BorderTop + 5)
 
-                If CurveZone.ZoneTyp <> SellatorBase.eZoneTyp.BaseCooling Then
+                If CurveZone.ZoneTyp <> SellatorBase.eZoneTyp.ztMonitoring Then
                     g.DrawString(clsMain.Base.Language.GetText("colRateLevel", "Y") & " [%]", m_FontMenu, m_BrushCurves(2), m_AxisLeftStart.X + (Diff / 6) * 3, m_BorderTop / 2)
                     g.DrawString(CurveZone.RateLevelActual.ToString, m_FontMenu, m_BruchAxis, m_AxisLeftStart.X + (Diff / 6) * 3, m_BorderTop + 5)
                 End If
@@ -769,7 +769,7 @@ Public Class SellatorTempWriter
                 ' LT is converted directly to eLongTermEntryTyp. LT = 2 is skipped for BaseCooling
                 ' zones, just as its column and percent axis are.
                 For LT As Integer = 0 To 2
-                    If CurveZone.ZoneTyp = SellatorBase.eZoneTyp.BaseCooling And LT = 2 Then
+                    If CurveZone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring And LT = 2 Then
                         Continue For
                     End If
                     Dim LTEntry As SellatorBase.eLongTermEntryTyp = LT
@@ -788,11 +788,11 @@ Public Class SellatorTempWriter
                             Dim YPos As Integer = 0
 
                             Select Case LTEntry
-                                Case SellatorBase.eLongTermEntryTyp.ActualTemp, SellatorBase.eLongTermEntryTyp.SetPoint
+                                Case SellatorBase.eLongTermEntryTyp.TempActual, SellatorBase.eLongTermEntryTyp.TempSetPoint
                                     YPos = (YHeight * (Temp - Tref)) / TDist
                                 ' Output level is scaled as 0 to 100 percent of the plot height,
                                 ' independent of the temperature axis.
-                                Case SellatorBase.eLongTermEntryTyp.RateLevel
+                                Case SellatorBase.eLongTermEntryTyp.RateLevelActual
                                     YPos = (YHeight / 100) * Temp
                             End Select
 
@@ -902,7 +902,7 @@ Public Class SellatorTempWriter
                     Dim CurveZone As Zone = m_Tool.GetZoneByNo(m_FirstCurveZoneNo + Curve)
                     If CurveZone.isActiv Then
                         For Second As Integer = GraphicStartSecond To GraphicEndSecond
-                            Dim Temp As Double = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.ActualTemp, Second)
+                            Dim Temp As Double = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.TempActual, Second)
                             If Temp > MaxTemp Then MaxTemp = Temp
                             If Temp < MinTemp Then MinTemp = Temp
                         Next
@@ -910,7 +910,7 @@ Public Class SellatorTempWriter
                 Next
             ' Focus view centres on the last visible reading only, not on the whole window.
             Case eGraphicMode.gmFocus
-                Dim Temp As Double = GetLongAdaptedTermStorageValue(m_Tool.GetZoneByNo(m_FocusZone), SellatorBase.eLongTermEntryTyp.ActualTemp, GraphicEndSecond)
+                Dim Temp As Double = GetLongAdaptedTermStorageValue(m_Tool.GetZoneByNo(m_FocusZone), SellatorBase.eLongTermEntryTyp.TempActual, GraphicEndSecond)
                 MinTemp = Temp
                 MaxTemp = Temp
             Case eGraphicMode.gmDetails
@@ -921,9 +921,9 @@ Public Class SellatorTempWriter
                     Dim Second As Integer
                     Dim Temp As Double
                     For Second = GraphicStartSecond To GraphicEndSecond
-                        Temp = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.ActualTemp, Second)
+                        Temp = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.TempActual, Second)
                         If Temp > MaxTemp Then MaxTemp = Temp
-                        Temp = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.SetPoint, Second)
+                        Temp = GetLongAdaptedTermStorageValue(CurveZone, SellatorBase.eLongTermEntryTyp.TempSetPoint, Second)
                         If Temp > MaxTemp Then MaxTemp = Temp
                     Next
                 Else

@@ -1,4 +1,4 @@
-Public Class clsMain
+Public Module clsMain
 
     Friend Declare Function KernelIoControl Lib "coredll.dll" (ByVal dwIoControlCode As Integer, _
                                                              ByVal inBuf() As Byte, _
@@ -17,31 +17,31 @@ Public Class clsMain
     Friend Const CONSTMaxNVSChannels As Integer = 64
     Friend Const CONSTMaxNVSChannelsDisplay As Integer = 32
 
-    Public Shared IsDesignTime As Object
+    Public IsDesignTime As Object
 
-    Public Shared GlobalScale As Drawing.SizeF
-    Public Shared GlobalSize As Drawing.Size
-    Public Shared WithEvents Base As SellatorBase
-    Friend Shared Hardware As Device
+    Public GlobalScale As Drawing.SizeF
+    Public GlobalSize As Drawing.Size
+    Public WithEvents Base As SellatorBase
+    Friend Hardware As Device
 
-    Public Shared isSellatorMouldDoctorFeatureEnabled As Boolean
-    Public Shared isSellatorPictureViewFeatureEnabled As Boolean
-    Public Shared isLOGBOOKFeatureEnabled As Boolean
+    Public isSellatorMouldDoctorFeatureEnabled As Boolean
+    Public isSellatorPictureViewFeatureEnabled As Boolean
+    Public isLOGBOOKFeatureEnabled As Boolean
 
-    Public Shared frmLogin As frmLogin
-    Public Shared frmZoneDialog As frmZoneDialog
-    Public Shared frmTextValueInput As frmTextValueInput
-    Public Shared frmTest As frmTest
-    Public Shared frmLongMessageBox As frmMessageBox
+    Public frmLogin As frmLogin
+    Public frmZoneDialog As frmZoneDialog
+    Public frmTextValueInput As frmTextValueInput
+    Public frmTest As frmTest
+    Public frmLongMessageBox As frmMessageBox
 
-    Public Shared LastReadRFID As String
+    Public LastReadRFID As String
 
-    Public Shared frmMainRef As frmMain
+    Public frmMainRef As frmMain
 
     '|==================================================================================================|
     '| Shared-Properties                                                                                |
     '|==================================================================================================|
-    Public Shared ReadOnly Property MaxSensortTemp() As Double
+    Public ReadOnly Property MaxSensortTemp() As Double
         Get
             ' The limit depends on the configured sensor type, so changing SensorType changes this
             ' value.
@@ -49,7 +49,7 @@ Public Class clsMain
         End Get
     End Property
 
-    Public Shared ReadOnly Property MaxSensortTempDisplay() As Double
+    Public ReadOnly Property MaxSensortTempDisplay() As Double
         Get
             ' The same limit converted into the temperature unit used for display.
             Return Base.GetDisplayTemp(clsMain.MaxSensortTemp)
@@ -60,7 +60,7 @@ Public Class clsMain
     '|==================================================================================================|
     '| Shared-Functions                                                                                 |
     '|==================================================================================================|
-    Friend Shared Function isNVSAlarmCondition() As Boolean
+    Friend Function isNVSAlarmCondition() As Boolean
         ' Without NVS channels on the active tool this never alarms. Otherwise any listed
         ' controller condition raises the alarm. Or does not short-circuit, so every controller
         ' property is read.
@@ -78,7 +78,7 @@ Public Class clsMain
     ''' Only tools with DMS channels can alarm. A missing DMS controller counts only when a bad
     ''' curve is defined and simulation is off.
     ''' </summary>
-    Public Shared Function isDMSAlarmCondition() As Boolean
+    Public Function isDMSAlarmCondition() As Boolean
         If Base.Tools.ActiveTool.DmsData.ChannelCount > 0 Then
             If Base.Tools.ActiveTool.DmsData.AlarmConditionGoodBad = True Then
                 Return True
@@ -92,7 +92,7 @@ Public Class clsMain
         Return False
     End Function
 
-    Friend Shared Function isInterfaceMonitoringAlarmCondition() As Boolean
+    Friend Function isInterfaceMonitoringAlarmCondition() As Boolean
         Return Base.SystemState.isInterfaceMonitoringError
     End Function
 
@@ -100,18 +100,18 @@ Public Class clsMain
     ''' Switches outputs to a safe state before any dialog or file access, because those later steps
     ''' can block or fail. Any failure here is swallowed so the user is still told about the error.
     ''' </summary>
-    Private Shared Sub GeneralErrorHandler(ByVal sender As Object, ByVal e As System.UnhandledExceptionEventArgs)
+    Private Sub GeneralErrorHandler(ByVal sender As Object, ByVal e As System.UnhandledExceptionEventArgs)
         Dim Message As String
         Dim dt As DateTime = Now
 
         Try
             'Alarm Kontakte aufheben
             With clsPlattformDependent.Hardware
-                .SetOutputContact(Device.eOutputContact.Printer, False)
-                .SetOutputContact(Device.eOutputContact.Heating, False)
+                .SetOutputContact(Device.eOutputContact.Alarm2, False)
+                .SetOutputContact(Device.eOutputContact.MainContractor, False)
                 ' Puts the alarm contact in its active state, which is high or low depending on
                 ' AlarmContactInverse.
-                .SetOutputContact(Device.eOutputContact.Alarm, Not Base.SystemSettings.AlarmContactInverse)
+                .SetOutputContact(Device.eOutputContact.Alarm1, Not Base.SystemSettings.AlarmContactInverse)
             End With
         Catch ex As Exception
             'kann nichts mehr gemacht werden....
@@ -169,7 +169,7 @@ Public Class clsMain
 
     End Sub
 
-    Public Shared Sub Main(ByVal Args() As String)
+    Public Sub Main(ByVal Args() As String)
 
         Dim BaseDir As IO.DirectoryInfo
 
@@ -264,16 +264,16 @@ Public Class clsMain
         End If
 
         'Step 2: Set IO-Write directory
-        Base = New SellatorBase(BaseDir, SellatorBase.ePlattformType.IPC, False)
+        Base = New SellatorBase(BaseDir, SellatorBase.ePlattformType.WindowsCE, False)
         Select Case Base.SystemSettings.LoadIniStatus
-            Case eLoadIniStatus.Completed
+            Case eLoadIniStatus.Ok
                 'nothing to do
-            Case eLoadIniStatus.DefaultVaueAdded
+            Case eLoadIniStatus.Backup_Restored
                 ' Warns the user that the settings loaded are not exactly the stored ones.
                 ShowMessagebox(Base.Language.GetText("msgBackupRestored", "Achtung, Backup der Einstellungen wurde wiederhergestellt!"), _
                                Base.Language.GetText("msgWarning", "Warnung"), _
                                MessageBoxButtons.OK)
-            Case eLoadIniStatus.StandardSettings
+            Case eLoadIniStatus.AllFailed
                 'nothing to do
             Case eLoadIniStatus.Unknown
                 'nothing to do
@@ -394,17 +394,17 @@ Public Class clsMain
     ''' <summary>
     ''' Each call creates a new message box form.
     ''' </summary>
-    Public Shared Function ShowMessagebox(ByVal Message As String, ByVal Caption As String, ByVal Buttons As MessageBoxButtons) As DialogResult
+    Public Function ShowMessagebox(ByVal Message As String, ByVal Caption As String, ByVal Buttons As MessageBoxButtons) As DialogResult
         Dim mbox As New frmMessageBox
         Return mbox.ShowMessageBox(Caption, Message, Buttons)
     End Function
 
-    Public Shared Sub ShowMessagebox(ByVal Message As String, ByVal Caption As String)
+    Public Sub ShowMessagebox(ByVal Message As String, ByVal Caption As String)
         Dim mbox As New frmMessageBox
         mbox.ShowMessageBox(Caption, Message)
     End Sub
 
-    Public Shared Function ShowCopyMessagebox(ByVal Message As String, ByVal Caption As String) As frmCopyMessageBox.CopyMessageBoxResult
+    Public Function ShowCopyMessagebox(ByVal Message As String, ByVal Caption As String) As frmCopyMessageBox.CopyMessageBoxResult
         Dim mbox As New frmCopyMessageBox
         Return mbox.ShowCopyMessageBox(Caption, Message)
     End Function
@@ -414,7 +414,7 @@ Public Class clsMain
     ''' reference, so the next call creates a new form. If none exists yet, one is created just to
     ''' be closed.
     ''' </summary>
-    Public Shared Sub ShowLongTermMessagebox(ByVal Message As String, ByVal show As Boolean)
+    Public Sub ShowLongTermMessagebox(ByVal Message As String, ByVal show As Boolean)
 
         If frmLongMessageBox Is Nothing Then
             frmLongMessageBox = New frmMessageBox
@@ -429,10 +429,10 @@ Public Class clsMain
 
     End Sub
 
-    Public Shared Sub ShowHelpBox(ByVal Typ As SellatorBase.eHelpTyp)
+    Public Sub ShowHelpBox(ByVal Typ As SellatorBase.eHelpTyp)
         Dim HelpBox As New frmHelp
         HelpBox.ShowHelpDialog(Typ)
     End Sub
 
 
-End Class
+End Module

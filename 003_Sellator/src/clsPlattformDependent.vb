@@ -1,7 +1,7 @@
 Public Class clsPlattformDependent
 
 
-    Public Const CONSTPlattFormTyp As SellatorBase.ePlattformType = SellatorBase.ePlattformType.Picomod7
+    Public Const CONSTPlattFormTyp As SellatorBase.ePlattformType = SellatorBase.ePlattformType.WindowsCE
     Public Shared Hardware As DRV_TR4_CB1
 
     Public Shared IsPicomod7A As Boolean = (System.Environment.OSVersion.Version.Major < 7 And System.Environment.OSVersion.Platform = PlatformID.WinCE)

@@ -492,7 +492,7 @@ Partial Public Class frmChannelDialog
 
             ' Controller events may arrive off the UI thread, so Invoke moves the label and button
             ' update onto it.
-            Case NVSController.eCommandIdentifier.GetChannel
+            Case NVSController.eCommandIdentifier.Status
                 ' Wenn Status empfangen
                 If Me.InvokeRequired Then
                     ' Anzeige nicht direkte Methode

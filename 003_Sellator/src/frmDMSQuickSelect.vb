@@ -81,7 +81,7 @@ Public Class frmDMSQuickSelect
 
         If m_DMS.DisplayMode = SellatorDMS.eDisplayMode.Details Then
 
-            btnSetRef.Enabled = clsMain.Base.UserLevel > eLevel.ViewLevel
+            btnSetRef.Enabled = clsMain.Base.UserLevel > eUserLevel.ulLevelZero
 
 
             If m_SelectedChannel.IsReferenceSet Then

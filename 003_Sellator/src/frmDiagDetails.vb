@@ -36,7 +36,7 @@ Public Class frmDiagDetails
         HeaderDiagDetails.Text &= " - " & m_Zone.Caption
 
         Select Case m_Zone.Diagnostic.RawStatus
-            Case SellatorBase.eZoneDiagStatus.ShortOpposite
+            Case SellatorBase.eZoneDiagStatus.zde22
                 ' For this fault the texts take {0} as the caption and {1} as the number of the
                 ' corresponding zone. For every other fault the texts are shown unformatted.
                 labReason.Text = String.Format(Info.Reason, m_Zone.Diagnostic.CorrespondZone.Caption, m_Zone.Diagnostic.CorrespondZone.No.ToString)
@@ -54,22 +54,22 @@ Public Class frmDiagDetails
 
         'Zeige Checkboxen je nach lage an..
         Select Case Z.Diagnostic.RawStatus
-            Case SellatorBase.eZoneDiagStatus.LoopBreak
+            Case SellatorBase.eZoneDiagStatus.zde1
                 labZoneOnOff.Text = clsMain.Base.Language.GetText("labchkZoneOff", "Zone ausschalten")
                 labZoneOnOff.Visible = True
                 chkSwitchZoneOnOff.Visible = True
 
-            Case SellatorBase.eZoneDiagStatus.Off
+            Case SellatorBase.eZoneDiagStatus.zde9
                 labZoneOnOff.Text = clsMain.Base.Language.GetText("labchkZoneOn", "Zone einschalten")
                 labZoneOnOff.Visible = True
                 chkSwitchZoneOnOff.Visible = True
 
-            Case SellatorBase.eZoneDiagStatus.LiftedUp
+            Case SellatorBase.eZoneDiagStatus.zde6
                 labZoneOnOff.Text = clsMain.Base.Language.GetText("labchkSetCurrentSetPoint", "Sollstrom korrigieren")
                 labZoneOnOff.Visible = True
                 chkSwitchZoneOnOff.Visible = True
 
-            Case SellatorBase.eZoneDiagStatus.QuestionableCurrent
+            Case SellatorBase.eZoneDiagStatus.zde11
                 labZoneOnOff.Text = clsMain.Base.Language.GetText("labchkIgnoreQuestionableCurrent", "Hohen Strom ignorieren")
                 labZoneOnOff.Visible = True
                 chkSwitchZoneOnOff.Visible = True
@@ -91,13 +91,13 @@ Public Class frmDiagDetails
         If m_DialogResult = Windows.Forms.DialogResult.OK Then
             'Aktion auslösen
             Select Case Z.Diagnostic.RawStatus
-                Case SellatorBase.eZoneDiagStatus.LoopBreak
+                Case SellatorBase.eZoneDiagStatus.zde1
                     If chkSwitchZoneOnOff.Checked Then
                         'Zone deaktivieren
                         m_Zone.isActiv = False
 
                         'Alle Zonen mit diesem Problem in anderen Zonenboxen deaktivieren?
-                        Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.LoopBreak).ToArray
+                        Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde1).ToArray
 
                         If (Zones.Any(Function(zo As Zone) zo.isActiv)) Then
                             If clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgOffForAll", "Es gibt mehrere Zonen mit diesem Problem. Alle Betroffenen deaktiveren?"), clsMain.Base.Language.GetText("msgHeaderOffForAll", "Auf mehrere Zonen anwenden?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
@@ -105,7 +105,7 @@ Public Class frmDiagDetails
                                 ' and rechecks each zone's own status. The array above is used
                                 ' only for the prompt decision.
                                 For Each otherZone As Zone In m_Zone.Parent.Zones
-                                    If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.LoopBreak Then
+                                    If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde1 Then
                                         'Zone erfüllt gleiches Problem
                                         otherZone.isActiv = False
                                     End If
@@ -114,18 +114,18 @@ Public Class frmDiagDetails
                         End If
                     End If
 
-                Case SellatorBase.eZoneDiagStatus.Off 'Zone einschalten
+                Case SellatorBase.eZoneDiagStatus.zde9 'Zone einschalten
                     If chkSwitchZoneOnOff.Checked Then
                         'Zone aktivieren
                         m_Zone.isActiv = True
 
                         'Alle Zonen mit diesem Problem in anderen Zonenboxen aktivieren?
-                        Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.Off).ToArray
+                        Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde9).ToArray
 
                         If (Zones.Any(Function(zo As Zone) zo.isActiv)) Then
                             If clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgOnForAll", "Es gibt mehrere Zonen mit diesem Problem. Alle Betroffenen aktivieren?"), clsMain.Base.Language.GetText("msgHeaderOffForAll", "Auf mehrere Zonen anwenden?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                                 For Each otherZone As Zone In m_Zone.Parent.Zones
-                                    If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.Off Then
+                                    If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde9 Then
                                         'Zone erfüllt gleiches Problem
                                         otherZone.isActiv = True
                                     End If
@@ -134,17 +134,17 @@ Public Class frmDiagDetails
                         End If
                     End If
 
-                Case SellatorBase.eZoneDiagStatus.LiftedUp
+                Case SellatorBase.eZoneDiagStatus.zde6
                     'Sollstrom errechnen lassen und anwenden
                     m_Zone.CurrentSetPoint = m_Zone.CurrentInstalledValue
 
                     'Bei anderen Zonenboxen ebenfalls korrigieren? Es gibt mehrere Zonen mit diesem Problem. Bei allen Betroffenen korrigieren?
-                    Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.LiftedUp).ToArray
+                    Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde6).ToArray
 
                     If (Zones.Any(Function(zo As Zone) zo.isActiv)) Then
                         If clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgFixForAll", "Es gibt mehrere Zonen mit diesem Problem. Bei allen Betroffenen korrigieren?"), clsMain.Base.Language.GetText("msgHeaderOffForAll", "Auf mehrere Zonen anwenden?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                             For Each otherZone As Zone In m_Zone.Parent.Zones
-                                If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.LiftedUp Then
+                                If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde6 Then
                                     'Zone erfüllt gleiches Problem
                                     otherZone.CurrentSetPoint = otherZone.CurrentInstalledValue
                                 End If
@@ -152,7 +152,7 @@ Public Class frmDiagDetails
                         End If
                     End If
 
-                Case SellatorBase.eZoneDiagStatus.QuestionableCurrent
+                Case SellatorBase.eZoneDiagStatus.zde11
                     m_Zone.IgnoreOverCurrent = chkSwitchZoneOnOff.Checked
             End Select
         End If

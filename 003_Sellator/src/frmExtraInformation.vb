@@ -56,7 +56,7 @@ Public Class frmExtraInformation
     ''' them.
     ''' </summary>
     Private selectedCategorie As CentralLog.eCategory = CentralLog.eCategory.ALL
-    Private selectedSeverity As CentralLog.eSeverity = CentralLog.eSeverity.All
+    Private selectedSeverity As CentralLog.eSeverity = CentralLog.eSeverity.Low
 
     Private WithEvents m_Timer As New Timer
 
@@ -93,7 +93,7 @@ Public Class frmExtraInformation
     End Sub
 
     Private Sub btnInterface_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInterface.Click
-        Me.selectedCategorie = CentralLog.eCategory.Inter_Module
+        Me.selectedCategorie = CentralLog.eCategory.ExternalInterface
     End Sub
 
     Private Sub SellatorButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SellatorButton2.Click
@@ -105,7 +105,7 @@ Public Class frmExtraInformation
                 ' export replaces the last one.
                 writer = New IO.StreamWriter(IO.File.Create(IO.Path.Combine(clsMain.Base.USBStickDirName, "SellatorLogFile.txt")))
 
-                For Each entry As String In CentralLog.MemoryLog.GetAllLogs(CentralLog.eSeverity.All).ToArray()
+                For Each entry As String In CentralLog.MemoryLog.GetAllLogs(CentralLog.eSeverity.Low).ToArray()
                     writer.WriteLine(entry)
                 Next
                 writer.Close()
@@ -118,7 +118,7 @@ Public Class frmExtraInformation
     End Sub
 
     Private Sub btnAllSeverity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAllSeverity.Click
-        Me.selectedSeverity = CentralLog.eSeverity.All
+        Me.selectedSeverity = CentralLog.eSeverity.Low
     End Sub
 
     Private Sub btnMed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMed.Click

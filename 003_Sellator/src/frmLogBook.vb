@@ -61,7 +61,7 @@ Public Class frmLogBook
 				LogFile = CType(cmbLOGs.SelectedItem, LogFile)
 				' Export is offered only in standalone mode and never for the log currently being
 				' written.
-				btnExport.Enabled = (Not LogFile.isActualLOGFile And Base.SystemState.OperationMode = SellatorBase.eOperationMode.standAlone)
+				btnExport.Enabled = (Not LogFile.isActualLOGFile And Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff)
 			End If
 
 			.OpenLogBookView(LogFile)

@@ -245,14 +245,14 @@ Partial Public Class frmMain
                         Case "ST"
                             Select Case Fe(1).ToUpper
                                 Case "ON"
-                                    If (clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.opmAutomatic) Then
+                                    If (clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff) Then
                                         ' ON is acted on only in automatic mode and OFF only in
                                         ' production mode. Both run the same zone-start action, so
                                         ' the mode check decides which request may trigger it.
                                         Me.Invoke(m_DelHandleRequestFromRFIDReader, True)
                                     End If
                                 Case "OFF"
-                                    If (clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.opmProduction) Then
+                                    If (clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn) Then
                                         Me.Invoke(m_DelHandleRequestFromRFIDReader, False)
                                     End If
                                 Case "?"
@@ -261,7 +261,7 @@ Partial Public Class frmMain
                             ' Every ST request gets the current state as its answer, including "?"
                             ' and unknown values. Invoke above has already returned, so this
                             ' reports the mode as it stands after any zone action.
-                            If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.opmProduction Then
+                            If clsMain.Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn Then
                                 sp.WriteLine("FE<ST:ON#")
                             Else
                                 sp.WriteLine("FE<ST:OFF#")
@@ -269,7 +269,7 @@ Partial Public Class frmMain
 
                         Case "WR"
                             ' Writing an ID needs at least User level.
-                            If clsMain.Base.UserLevel >= SellatorBase.eUserLevel.User Then
+                            If clsMain.Base.UserLevel >= SellatorBase.eUserLevel.ulUser Then
                                 ' Auftauchende ID schreiben, nur wenn das aktuelle Werkzeug noch keine hat
                                 If (clsMain.Base.Tools.ActiveTool.RFID = "") Then
                                     clsMain.Base.Tools.ActiveTool.RFID = Fe(1)
@@ -309,7 +309,7 @@ Partial Public Class frmMain
             Dim HandleNewTool As Boolean = False
 
             Select Case clsMain.Base.SystemState.OperationMode
-                Case SellatorBase.eOperationMode.opmAutomatic, SellatorBase.eOperationMode.opmCombi
+                Case SellatorBase.eOperationMode.RegulationZonesOff, SellatorBase.eOperationMode.DiagnoseStopped
                     ' While the diagnostic dialog is open, the tool is not switched; the dialog is
                     ' only offered the file to load.
                     If m_DiagnosticDialog.Visible Then
@@ -340,10 +340,10 @@ Partial Public Class frmMain
 
             ' Tool im Moment: Wenn Rfid leer ist, LastReadRFID vom Benutzer abfragen
             Select Case clsMain.Base.SystemState.OperationMode
-                Case SellatorBase.eOperationMode.opmAutomatic, SellatorBase.eOperationMode.opmCombi
+                Case SellatorBase.eOperationMode.RegulationZonesOff, SellatorBase.eOperationMode.DiagnoseStopped
                     If clsMain.Base.Tools.ActiveTool.RFID = "" Then
                         If Not m_RFIDReaderVersion = 2 Then 'Bei Reader V2 wird die Abfrage von der Buchse gemacht
-                            If clsMain.Base.UserLevel >= SellatorBase.eUserLevel.User Then
+                            If clsMain.Base.UserLevel >= SellatorBase.eUserLevel.ulUser Then
                                 Dim msp As New frmMessageBox
                                 If (msp.ShowMessageBox("RFID", clsMain.Base.Language.GetText("msgRFID1", "Gelesene ID für das aktuelle Werkzeug übernehmen?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes) Then
                                     clsMain.Base.Tools.ActiveTool.RFID = clsMain.LastReadRFID

@@ -313,8 +313,8 @@ Partial Public Class frmMain
 
 
         ' Check Advanced-Settings fpr Overwriting the max. sensor value:
-        If Base.AdvancedSettings.isDefinedSensorMaxValueTypeJ Then clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.Typ_J_Fe_Konst, Base.AdvancedSettings.SensorMaxValueTypeJ)
-        If Base.AdvancedSettings.isDefinedSensorMaxValueTypeK Then clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.Typ_K_Ni_Chromnickel, Base.AdvancedSettings.SensorMaxValueTypeK)
+        If Base.AdvancedSettings.isDefinedSensorMaxValueTypeJ Then clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.Typ_J, Base.AdvancedSettings.SensorMaxValueTypeJ)
+        If Base.AdvancedSettings.isDefinedSensorMaxValueTypeK Then clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.Typ_K, Base.AdvancedSettings.SensorMaxValueTypeK)
         ' This must run after both overrides above, so the base limit reflects any overridden
         ' maximum for the configured sensor type.
         clsMain.Base.SetMaxSensorTemp(clsPlattformDependent.Hardware.MaxSensorTemp(clsMain.Base.SystemSettings.SensorType))
@@ -468,7 +468,7 @@ Partial Public Class frmMain
         m_IgnoreNewToolDetection = True
 
         ' Current measurement starts only on hardware reporting HotWT diagnostics.
-        If m_Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.HotWT Then
+        If m_Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
             StartCurrentMesurement()
         End If
 

@@ -31,7 +31,7 @@ Partial Public Class frmMain
         If eNewDisplayMode = eDisplayMode.dmMouldDoctor Then
           HandleContractorChange(eContractorReason.PrepareSwitchDiagNorm, False)
 
-          clsMain.Base.SystemState.OperationMode = eOperationMode.omDiagOff
+          clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStopped
           'if changed from diag to to norm then reset diag-status
           clsMain.Base.Tools.ActiveTool.ResetDiagStatus()
 
@@ -40,7 +40,7 @@ Partial Public Class frmMain
 
           ' Current measurement starts only when hardware diagnosis is both supported and
           ' activated.
-          If m_Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.SupportedAndActivated Then
+          If m_Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
             StartCurrentMesurement()
           End If
         End If
@@ -49,7 +49,7 @@ Partial Public Class frmMain
       ' m_DisplayMode still holds the old view here, because HandleGUILayout runs afterwards;
       ' leaving the mould doctor returns the operation mode to basic.
       If m_DisplayMode = eDisplayMode.dmMouldDoctor And m_DisplayMode <> eNewDisplayMode Then
-        clsMain.Base.SystemState.OperationMode = eOperationMode.omBasic
+        clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff
         HandleContractorChange(eContractorReason.PrepareSwitchDiagNorm, False)
       End If
 
@@ -67,11 +67,11 @@ Partial Public Class frmMain
     ElseIf senderName = "TempWriterDetails".ToUpper Then
       m_SellatorTempWriter.ToggleDetails()
     ElseIf senderName = "NVSACKNOWLEDGE" Then
-      If clsMain.Base.UserLevel >= eUserLevels.Maintenance Then
+      If clsMain.Base.UserLevel >= eUserLevel.ulSetupMan Then
         m_Hardware.NVSController.AcknowledgeError()
       End If
     ElseIf senderName = "NVSMANUAL" Then
-      If clsMain.Base.UserLevel >= eUserLevels.Maintenance Then
+      If clsMain.Base.UserLevel >= eUserLevel.ulSetupMan Then
         ' Manual NVS needs a connected controller, no started cycle and at least one NVS channel.
         ' Users below Maintenance get no reaction at all.
         If m_Hardware.NVSController.isCycleStarted = False And _
@@ -160,7 +160,7 @@ Partial Public Class frmMain
     ElseIf senderName = "DIAGSTART" Then
       HandleContractorChange(eContractorReason.PrepareSwitchActiveDiagnostic, False)
 
-      clsMain.Base.SystemState.OperationMode = eOperationMode.omDiagOn
+      clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStarted
       ' While active diagnosis runs, the right and select navigation stay disabled until DIAGSTOP
       ' re-enables them; the start button stays disabled afterwards as well.
       btnDisplayRight.Enabled = False 'Prevent Display change
@@ -179,7 +179,7 @@ Partial Public Class frmMain
       Else
         HandleContractorChange(eContractorReason.PrepareSwitchDiagNorm, False)
 
-        clsMain.Base.SystemState.OperationMode = eOperationMode.omDiagOff
+        clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStopped
         btnDisplayRight.Enabled = True      'Reenable Display Change
         btnSelect.Enabled = True
 
@@ -192,8 +192,8 @@ Partial Public Class frmMain
     ElseIf senderName = "ZONESTART" Then
       Select Case clsMain.Base.SystemState.OperationMode
 
-        Case eOperationMode.omMan 'Zone Stop
-          clsMain.Base.SystemState.OperationMode = eOperationMode.omBasic
+        Case eOperationMode.RegulationZonesOn 'Zone Stop
+          clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff
           clsMain.Base.Tools.ActiveTool.Logbook.LogProcessEnd()
 
           If m_Hardware.DiagnosticZonesReadyForNormalOperation Then
@@ -210,7 +210,7 @@ Partial Public Class frmMain
 
           HandleGUILayout(m_DisplayMode)
 
-        Case eOperationMode.omBasic 'Zone Start
+        Case eOperationMode.RegulationZonesOff 'Zone Start
           ' Reset before every start attempt, including one that is cancelled in the timer dialog.
           clsMain.Base.Tools.ActiveTool.ResetFlaghasReachedAlarmBandOneTime()
 
@@ -222,15 +222,15 @@ Partial Public Class frmMain
           Select Case clsMain.Base.SystemSettings.StartType
             ' Start types not listed here leave NextLayerNeedToDisplayed False, so the zones are
             ' not started and only the layout is refreshed.
-            Case eStartType.eForcePartsSkipTimer, eStartType.eForceTimerThenParts, eStartType.eForceTimerThenPartsWithReduction
+            Case eStartType.DirectStartNormal, eStartType.Normal, eStartType.NoDiag
 
               NextLayerNeedToDisplayed = True
 
-            Case eStartType.eForcePartsSKipTimerRed
+            Case eStartType.DirectStartWithReduction
               startWithReduction = True
               NextLayerNeedToDisplayed = True
 
-            Case eStartType.eForceTimer
+            Case eStartType.StartWithTimer
 
               Dim TimerDialog As New frmStartTimer()
               Dim ShowDialogResult As frmStartTimer.eStartTimerResult = TimerDialog.ShowStartTimerDialog()
@@ -257,12 +257,12 @@ Partial Public Class frmMain
               HandleContractorChange(eContractorReason.ToZonesOn, False)
             End If
 
-            clsMain.Base.SystemState.OperationMode = eOperationMode.omMan
+            clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn
 
             clsMain.Base.Tools.ActiveTool.Logbook.LogProcessStart()
 
             ' Boost needs a level above User; reduction is open to all.
-            btnBoost.Enabled = clsMain.Base.UserLevel > eUserLevels.User
+            btnBoost.Enabled = clsMain.Base.UserLevel > eUserLevel.ulUser
             btnReduction.Enabled = True
             btnCurveExport.Enabled = False
             btnZoneStart.Text = "OFF"
@@ -300,12 +300,12 @@ Partial Public Class frmMain
                   For Each cZone As Zone In clsMain.Base.Tools.ActiveTool.Zones
                     cZone.GroupKey = clsMain.Base.Tools.ActiveTool.Groups.ModbusTCPGroupIDToKey(cZone.OpcuaEvenHeatUpGroup)
                   Next
-                  clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.GGephased
+                  clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.GroupHeatupForward
                 Else
-                  clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.additive
+                  clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.ZoneSynchronisation
                 End If
               Else
-                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.afterEachOther
+                clsMain.Base.Tools.ActiveTool.HeatupType = Tool.eHeatupType.Standard
               End If
             End If
           End If
@@ -324,11 +324,11 @@ Partial Public Class frmMain
     ElseIf senderName = "DEVICESTOP" Then
       ' The mode is set to basic and both buttons are disabled first, so no zone start or second
       ' stop can run during the waits below.
-      clsMain.Base.SystemState.OperationMode = eOperationMode.omBasic
+      clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff
       btnDeviceStop.Enabled = False
       btnZoneStart.Enabled = False
 
-      If clsMain.Base.UserLevel >= eUserLevels.Maintenance Then
+      If clsMain.Base.UserLevel >= eUserLevel.ulSetupMan Then
         clsMain.Base.Tools.ActiveTool.Save()
       End If
       HandleContractorChange(eContractorReason.Shutdown, False)
@@ -365,14 +365,14 @@ Partial Public Class frmMain
       If m_DisplayMode = eDisplayMode.dmGrid And NewDisplayMode = eDisplayMode.dmMouldDoctor Then
         HandleContractorChange(eContractorReason.PrepareSwitchDiagNorm, False)
 
-        clsMain.Base.SystemState.OperationMode = eOperationMode.omDiagOff
+        clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStopped
         'if changed from diag to to norm then reset diag-status
         clsMain.Base.Tools.ActiveTool.ResetDiagStatus()
 
         btnDiagStart.Enabled = False
         SetDiagStopButton(False)
 
-        If m_Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.SupportedAndActivated Then
+        If m_Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then
           StartCurrentMesurement()
         End If
       End If
@@ -391,7 +391,7 @@ Partial Public Class frmMain
       End While
 
       If m_DisplayMode = eDisplayMode.dmMouldDoctor And NewDisplayMode = eDisplayMode.dmGrid Then
-        clsMain.Base.SystemState.OperationMode = eOperationMode.omBasic
+        clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff
         HandleContractorChange(eContractorReason.PrepareSwitchDiagNorm, False)
       End If
       HandleGUILayout(NewDisplayMode)
@@ -400,21 +400,21 @@ Partial Public Class frmMain
       ' One button covers the reduction cycle: deactivated enables it, one-shot disables it,
       ' confirmable sets the remaining time to zero, and reduced confirms.
       Select Case m_SystemState.ReductionState
-        Case eReductionState.reDeactivated
+        Case eReductionState.asDisabled
           m_SystemState.EnableReduction(False)
-        Case eReductionState.reOneShotReductionOn
+        Case eReductionState.asEnabledIntern
           m_SystemState.DisableReduction()
-        Case eReductionState.reConfirmable
+        Case eReductionState.asTimerStarted
           m_SystemState.SetReductionTimeToZero()
-        Case eReductionState.reConfirmableReduced
+        Case eReductionState.asEnabledExternal
           m_SystemState.ConfirmReduction()
       End Select
     ElseIf senderName = "BOOST" Then
       ' boActive enables boost; boBoostON and boBoostOFF both disable it.
       Select Case m_SystemState.BoostState
-        Case eBoostState.boActive
+        Case eBoostState.asDisabled
           m_SystemState.EnableBoost(False)
-        Case eBoostState.boBoostON, eBoostState.boBoostOFF
+        Case eBoostState.asEnabledIntern, eBoostState.asWaitForBoostSetPoint
           m_SystemState.DisableBoost()
       End Select
     End If
@@ -431,18 +431,18 @@ Partial Public Class frmMain
   Private Sub InitShutdown(Optional ByVal notifyUser As Object = False)
     Select Case m_Hardware.ControllerTyp
       Case Device.eControllerType.DR302
-        m_Hardware.SetOutputContact(Device.eOutputContact.Sutdown, True)
+        m_Hardware.SetOutputContact(Device.eOutputContact.PowerOff, True)
         System.Threading.Thread.Sleep(100)
-        m_Hardware.SetOutputContact(Device.eOutputContact.Sutdown, False)
+        m_Hardware.SetOutputContact(Device.eOutputContact.PowerOff, False)
 
       Case Device.eControllerType.DR303
-        m_Hardware.SetOutputContact(Device.eOutputContact.Sutdown, False)
+        m_Hardware.SetOutputContact(Device.eOutputContact.PowerOff, False)
 
       Case Device.eControllerType.DR301
         If CBool(notifyUser) = True Then
           clsMain.ShowMessagebox("Gerät erst nach 60 Sekunden vom Netz trennen!", "Windows wird heruntergefahren", MessageBoxButtons.OK)
         End If
-        m_Hardware.SetOutputContact(Device.eOutputContact.Sutdown, False)
+        m_Hardware.SetOutputContact(Device.eOutputContact.PowerOff, False)
       Case Device.eControllerType.DR306
         clsPlattformDependent.ShutdownWindows()
     End Select
@@ -463,24 +463,24 @@ Partial Public Class frmMain
                                   ByVal value As Object)
 
     Select Case opcuaAction
-      Case eOPCUAAction.enabState
+      Case eOPCUAAction.ZonesOn
         ' The zone-start button toggles, so the current mode is checked first; a repeated remote
         ' command then does nothing instead of switching back.
-        If (clsMain.Base.SystemState.OperationMode = eOperationMode.omBasic) And btnZoneStart.Enabled Then
+        If (clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff) And btnZoneStart.Enabled Then
           HandleActions(btnZoneStart, Nothing)
         End If
-      Case eOPCUAAction.disableState
-        If (clsMain.Base.SystemState.OperationMode = eOperationMode.omMan) And btnZoneStart.Enabled Then
+      Case eOPCUAAction.ZonesOff
+        If (clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn) And btnZoneStart.Enabled Then
           HandleActions(btnZoneStart, Nothing)
         End If
-      Case eOPCUAAction.Boost_ON
+      Case eOPCUAAction.BoostOn
         ' Boost and reduction buttons also toggle their state, so a remote ON/OFF is only passed
         ' on when the feature is not already in the requested state.
         If Not clsMain.Base.SystemState.BoostInProcess Then
           If btnBoost.Enabled Then HandleActions(btnBoost, Nothing)
         End If
 
-      Case eOPCUAAction.Boost_OFF
+      Case eOPCUAAction.BoostOff
         If clsMain.Base.SystemState.BoostInProcess Then
           If btnBoost.Enabled Then HandleActions(btnBoost, Nothing)
         End If
@@ -488,16 +488,16 @@ Partial Public Class frmMain
       Case eOPCUAAction.Identify
         StartIdentify()
 
-      Case eOPCUAAction.Reduktion_ON
+      Case eOPCUAAction.ReducionOn
         If Not clsMain.Base.SystemState.ReductionInProcess Then
           If btnReduction.Enabled Then HandleActions(btnReduction, Nothing)
         End If
 
-      Case eOPCUAAction.Reduktion_OFF
+      Case eOPCUAAction.ReductionOff
         If clsMain.Base.SystemState.ReductionInProcess Then
           If btnReduction.Enabled Then HandleActions(btnReduction, Nothing)
         End If
-      Case eOPCUAAction.SetSystemTime
+      Case eOPCUAAction.SetTime
         ' CDate throws if value cannot be converted to a date.
         frmSystemDateTime.DelayedSetSystemDateTime(CDate(value), True)
       Case eOPCUAAction.shutdown
@@ -544,7 +544,7 @@ Partial Public Class frmMain
         If SerialKey IsNot Nothing Then
           ' The RS485 flag and the driver DLL are chosen together from the protocol's interface
           ' type.
-          If m_ClientProtocolSerial.InterfaceTyp = Protocols.eInterfaceTyp.RS485 Then
+          If m_ClientProtocolSerial.InterfaceTyp = Protocols.eInterfaceTyp.itRS485 Then
             SerialKey.SetValue("RS485", 1, RegistryValueKind.DWord)
             SerialKey.SetValue("DLL", "ffsdisk\TelroZo\fsV210_serial_RS485.dll", RegistryValueKind.String)
           Else

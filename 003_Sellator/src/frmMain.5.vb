@@ -74,7 +74,7 @@ Partial Public Class frmMain
             panRightDiag.Visible = True
             ' The tool diagnostic button appears only when the hardware reports full diagnostic
             ' support.
-            btnToolDiag.Visible = (clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Supported)
+            btnToolDiag.Visible = (clsMain.Base.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available)
         ElseIf NewDisplayMode = eDisplayMode.dmNVSCtrl Then
             '-->NVS Anzeige
             panLeftNVS.Location = panLeftDefault.Location
@@ -135,7 +135,7 @@ Partial Public Class frmMain
             ' all five conditions hold: the feature is enabled, the zones are off, the user is at
             ' least Advanced, there are no slave zones, and hardware diagnostic is not
             ' NotSupported.
-            If (clsMain.isSellatorMouldDoctorFeatureEnabled) And (clsMain.Base.SystemState.OperationMode = eOperationMode.ZonesOff) And (clsMain.Base.UserLevel >= eUserLevel.Advanced) And (clsMain.Base.SystemSettings.SlaveZoneCount = 0) And (clsMain.Hardware.SupportsHardwareDiagnostic <> Device.eHardwareDiagnosticAvailible.NotSupported) Then
+            If (clsMain.isSellatorMouldDoctorFeatureEnabled) And (clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff) And (clsMain.Base.UserLevel >= eUserLevel.ulSetupMan) And (clsMain.Base.SystemSettings.SlaveZoneCount = 0) And (clsMain.Hardware.SupportsHardwareDiagnostic <> Device.eHardwareDiagnosticAvailible.NotAvailable) Then
                 btnDisplayLeft.Enabled = True
             Else
                 btnDisplayLeft.Enabled = False
@@ -185,7 +185,7 @@ Partial Public Class frmMain
                 Else
                     ' This is read before the dialog, because a successful logon changes
                     ' UserLevel.
-                    Dim Advanced As Boolean = clsMain.Base.UserLevel = eUserLevel.Standard
+                    Dim Advanced As Boolean = clsMain.Base.UserLevel = eUserLevel.ulLevelZero
                     If clsMain.frmLogin.ShowLogonDialog = frmLogin.eLoginResults.lrLoggedOn Then
                         ' The question about the previous user's temporary changes is asked only
                         ' after a logon from Standard level, and only if there are changes. The
@@ -208,12 +208,12 @@ Partial Public Class frmMain
         btnLogin.Text = CStr(IIf(clsMain.Base.IsUserLoggedOn, clsMain.Base.Language.GetText("btnLogout", "Logout"), clsMain.Base.Language.GetText("btnLogin", "Login")))
 
         '-->strikter Zugriff auf System und Tool
-        btnSystem.Enabled = clsMain.Base.UserLevel >= eUserLevel.Super
-        btnTool.Enabled = clsMain.Base.UserLevel >= eUserLevel.Advanced
+        btnSystem.Enabled = clsMain.Base.UserLevel >= eUserLevel.ulAdmin
+        btnTool.Enabled = clsMain.Base.UserLevel >= eUserLevel.ulSetupMan
         ' The boost button is updated only while controlling. In any other mode it keeps its
         ' previous Enabled state.
-        If clsMain.Base.SystemState.OperationMode = eOperationMode.Controling Then
-            btnBoost.Enabled = (Not clsMain.Base.SystemState.ReductionInProcess) And (clsMain.Base.SystemState.OperationMode = eOperationMode.Controling) And (clsMain.Base.UserLevel > eUserLevel.Operator)
+        If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
+            btnBoost.Enabled = (Not clsMain.Base.SystemState.ReductionInProcess) And (clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn) And (clsMain.Base.UserLevel > eUserLevel.ulUser)
         End If
 
         '-->Statusbar aktualisieren
@@ -248,13 +248,13 @@ Partial Public Class frmMain
 
                 'Einstellungen aus dem Advanced.ini übernehmen
                 If clsMain.Base.AdvancedSettings.isDefinedSensorMaxValueTypeJ Then
-                    clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.SensorTypeJ, clsMain.Base.AdvancedSettings.SensorMaxValueTypeJ)
+                    clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.Typ_J, clsMain.Base.AdvancedSettings.SensorMaxValueTypeJ)
                 End If
                 If clsMain.Base.AdvancedSettings.isDefinedSensorMaxValueTypeK Then
-                    clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.SensorTypeK, clsMain.Base.AdvancedSettings.SensorMaxValueTypeK)
+                    clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.Typ_K, clsMain.Base.AdvancedSettings.SensorMaxValueTypeK)
                 End If
                 If clsMain.Base.AdvancedSettings.isDefinedSensorMaxValueTypeL Then
-                    clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.SensorTypeL, clsMain.Base.AdvancedSettings.SensorMaxValueTypeL)
+                    clsPlattformDependent.Hardware.SetOverwriteMaxSensorTemp(Device.eSensorType.Typ_L, clsMain.Base.AdvancedSettings.SensorMaxValueTypeL)
                 End If
 
                 clsMain.Base.SetMaxSensorTemp(clsPlattformDependent.Hardware.MaxSensorTemp(clsMain.Base.SystemSettings.SensorType))
@@ -265,7 +265,7 @@ Partial Public Class frmMain
             End If
 
             'Prüfen, ob beim verlassen des Systemdialogs das Canprocess Zyklisch Zonen aus setzen darf.
-            If clsMain.Base.SystemState.OperationMode <> eOperationMode.Controling Then
+            If clsMain.Base.SystemState.OperationMode <> eOperationMode.RegulationZonesOn Then
                 ' Overwrite = False is passed on purpose, so that a latched Triac, Shutdown or
                 ' Watchdog state is not undone by leaving the system dialog.
                 HandleContractorChange(eContractorReason.ToZonesOff, False) ' doppelt abgesichert von den u.a. Stellen
@@ -423,7 +423,7 @@ Partial Public Class frmMain
     ''' <summary>GridLayout: Klick auf einen beliebigen Header</summary>
     Private Sub m_SellatorGridMain_HeaderClick(ByVal ColumnType As SellatorBase.eColumnType) Handles m_SellatorGridMain.HeaderClick
         ' Clicking either power column header toggles between ampere and watt for the whole grid.
-        If (ColumnType = eColumnType.DisplayCategoryLevel) Or (ColumnType = eColumnType.DisplayCategoryCurrent) Then
+        If (ColumnType = eColumnType.ctWorkAmpereActualValue) Or (ColumnType = eColumnType.ctWorkAmpereSetPoint) Then
             'die Anzeige umschalten AMPERE <-> WATT
             If m_SellatorGridMain.PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
                 m_SellatorGridMain.PowerDisplay = clsMain.ePowerDisplay.pdWatt
@@ -434,7 +434,7 @@ Partial Public Class frmMain
 
         ' Clicking the zone number or group header toggles between single-line and double-line
         ' rows.
-        If (ColumnType = eColumnType.ZoneNumber) Or (ColumnType = eColumnType.GroupAssign) Then
+        If (ColumnType = eColumnType.ctNo) Or (ColumnType = eColumnType.cdGroup) Then
             'Die Höhe der Zeilen im Gridlayout unsschalten: einzeilig  <-> zweizeilig
             m_SellatorGridMain.IsDoubleLines = Not m_SellatorGridMain.IsDoubleLines
         End If
@@ -453,7 +453,7 @@ Partial Public Class frmMain
 
         ' If the operator accepted the 5 percent leakage increase, the group dialog is not shown
         ' for the same click.
-        If (clsMain.Base.UserLevel >= eUserLevel.Advanced) And (OffsetAdjustmentClicked = False) Then
+        If (clsMain.Base.UserLevel >= eUserLevel.ulSetupMan) And (OffsetAdjustmentClicked = False) Then
             'Offset-Adjustment nicht akzeptiert - Gruppenmenü anzeigen
             Dim CurrentGroupDialog As New frmGroupDialog
             CurrentGroupDialog.ShowGroupDialog(CurrentGroup)
@@ -470,17 +470,17 @@ Partial Public Class frmMain
         If IsGridColumnEditable(ColumnType, CurrentZone) Then
             Select Case ColumnType
 
-                Case eColumnType.DisplayCategoryCurrent
+                Case eColumnType.ctWorkAmpereSetPoint
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtCurrentSetpoint, CurrentZone)
-                Case eColumnType.DisplayCategorySensorTemp
+                Case eColumnType.ctTempSetPoint
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtTempSetPoint, CurrentZone)
-                Case eColumnType.TempBoostActiv
+                Case eColumnType.ctBoost
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtTempBoost, CurrentZone)
-                Case eColumnType.TempReductionActiv
+                Case eColumnType.ctReduction
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtTempReduction, CurrentZone)
-                Case eColumnType.TempOffset
+                Case eColumnType.ctTempOffset
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtTempOffset, CurrentZone)
-                Case eColumnType.ZoneRateLevel
+                Case eColumnType.ctRateLevel
                     ' A zone with a parallel zone gets the delta dialog instead of the absolute
                     ' rate level dialog.
                     If CurrentZone.hasParallelZone Then
@@ -488,29 +488,29 @@ Partial Public Class frmMain
                     Else
                         clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtRateLevel, CurrentZone)
                     End If
-                Case eColumnType.IsParallelZone
+                Case eColumnType.ctParallelZone
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtParallelZone, CurrentZone)
-                Case eColumnType.LeakageOnOff
+                Case eColumnType.ctAdjusterOnOff
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtAdjusterOnOff, CurrentZone)
-                Case eColumnType.GroupAssign
+                Case eColumnType.cdGroup
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtGroup, CurrentZone)
-                Case eColumnType.Parameter_P, eColumnType.Parameter_I, eColumnType.Parameter_D
+                Case eColumnType.ctP, eColumnType.ctI, eColumnType.ctD
                     ' dtParameter_D is only an initial value. The inner Select always replaces it
                     ' for the three cases that can reach this branch.
                     Dim Type As frmZoneDialog.eDialogType = frmZoneDialog.eDialogType.dtParameter_D
                     Select Case ColumnType
-                        Case eColumnType.Parameter_P : Type = frmZoneDialog.eDialogType.dtParameter_P
-                        Case eColumnType.Parameter_I : Type = frmZoneDialog.eDialogType.dtParameter_I
-                        Case eColumnType.Parameter_D : Type = frmZoneDialog.eDialogType.dtParameter_D
+                        Case eColumnType.ctP : Type = frmZoneDialog.eDialogType.dtParameter_P
+                        Case eColumnType.ctI : Type = frmZoneDialog.eDialogType.dtParameter_I
+                        Case eColumnType.ctD : Type = frmZoneDialog.eDialogType.dtParameter_D
                     End Select
                     clsMain.frmZoneDialog.ShowZoneDialog(Type, CurrentZone)
-                Case eColumnType.ZoneName
+                Case eColumnType.ctDescription
                     clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtZoneName, CurrentZone)
-                Case eColumnType.UpperTempBorder, eColumnType.LowerTempBorder
+                Case eColumnType.ctTempUpperLevel, eColumnType.ctTempLowerLevel
                     'Oberen- oder unteren Tempgrenze
-                    If ColumnType = eColumnType.UpperTempBorder Then
+                    If ColumnType = eColumnType.ctTempUpperLevel Then
                         clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtTempUpperLevel, CurrentZone)
-                    ElseIf ColumnType = eColumnType.LowerTempBorder Then
+                    ElseIf ColumnType = eColumnType.ctTempLowerLevel Then
                         clsMain.frmZoneDialog.ShowZoneDialog(frmZoneDialog.eDialogType.dtTempLowerLevel, CurrentZone)
                     End If
             End Select
@@ -525,13 +525,13 @@ Partial Public Class frmMain
     ''' <param name="Overwrite">True: Überschreiben True: nicht Überschreiben. Wenn Operation Mode über True sein muss, ohne die zutuns.</param>
     ''' <remarks>Ersetzt alle HandleContractor Methoden (bis auf eine die Togglescheife für die Zonen).</remarks>
     Private Sub HandleContractorChange(ByVal Reason As eContractorReason, Optional ByVal Overwrite As Boolean = False)
-        CentralLog.Log(CentralLog.eSeverity.Information, CentralLog.eCategory.General, "HandleContractorChange:" & Reason.ToString)
+        CentralLog.Log(CentralLog.eSeverity.Low, CentralLog.eCategory.Operation, "HandleContractorChange:" & Reason.ToString)
 
         Dim SupportsHardwareDiagnostic As Boolean = False
         ' Any exception while asking the hardware for diagnostic support is swallowed, and the
         ' contactor logic then runs as if hardware diagnostic were not supported.
         Try
-            SupportsHardwareDiagnostic = (clsMain.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Supported)
+            SupportsHardwareDiagnostic = (clsMain.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available)
         Catch
         End Try
         Dim PowerCutOff As Boolean = clsMain.Base.SystemSettings.PowerCutOff
@@ -571,32 +571,32 @@ Partial Public Class frmMain
             ' operation. With hardware diagnostic, both outputs are opened. Without it, only
             ' STRAHLER is switched, and it is switched on.
             If SupportsHardwareDiagnostic Then
-                m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, False)
-                m_Hardware.SetOutputContact(Device.eOutputContact.Diagnostic, False)
+                m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, False)
+                m_Hardware.SetOutputContact(Device.eOutputContact.DiagnosticContractor, False)
             Else
-                m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, True)
+                m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, True)
             End If
         Else
             If Reason = eContractorReason.ToDiagnostic Then
                 If SupportsHardwareDiagnostic Then
-                    m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, False)
-                    m_Hardware.SetOutputContact(Device.eOutputContact.Diagnostic, True)
+                    m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, False)
+                    m_Hardware.SetOutputContact(Device.eOutputContact.DiagnosticContractor, True)
                 Else
-                    m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, True)
+                    m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, True)
                 End If
             Else
                 ' Every reason other than the two prepare reasons and ToDiagnostic opens the
                 ' Diagnostic output here, before the second Select sets STRAHLER. For
                 ' ToActiveDiagnostic, Diagnostic is therefore turned off before STRAHLER is turned
                 ' on.
-                m_Hardware.SetOutputContact(Device.eOutputContact.Diagnostic, False)
+                m_Hardware.SetOutputContact(Device.eOutputContact.DiagnosticContractor, False)
             End If
         End If
 
         Select Case Reason
             Case eContractorReason.ToActiveDiagnostic
                 '->Wenn wir in die Diagnose gehen wollen
-                m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, True)
+                m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, True)
 
             ' With PowerCutOff, ToZonesOff opens STRAHLER. Without it, ToZonesOff closes STRAHLER
             ' again, so the same reason gives opposite outputs depending on the setting.
@@ -606,38 +606,38 @@ Partial Public Class frmMain
                 If PowerCutOff Then
                     '-->Ausschalten
                     'Ja, dann Contractor ausschalten
-                    m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, False)
+                    m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, False)
                 Else
                     'zurück auf Normal (wenn nicht PowerCutOff)
-                    m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, True)
+                    m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, True)
                 End If
 
             Case eContractorReason.ToZonesOn
                 ' An Toogle: Immer geht sofort wieder an, (z.B. zum einschalten vom Eichgerät)
-                m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, True)
+                m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, True)
 
             ' StartCurrentMesurement and StopCurrentMesurement only act when PowerCutOff is set
             ' and the system regulates by temperature. In every other case they leave STRAHLER as
             ' it is.
             Case eContractorReason.StartCurrentMesurement
                 'wenn (immer) PowerCutOff Eingeschaltet ist, dann Toggeln, NUR wenn Temperatur einschalten
-                If ((PowerCutOff = True)) And (clsMain.Base.SystemState.SystemRegulationMode = eSystemRegulationMode.Temperature) Then
+                If ((PowerCutOff = True)) And (clsMain.Base.SystemState.SystemRegulationMode = eSystemRegulationMode.ZonesOff) Then
                     'Einschalten
-                    m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, True)
+                    m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, True)
                 End If
 
             Case eContractorReason.StopCurrentMesurement
                 'wenn (immer) PowerCutOff Eingeschaltet ist, dann Toggeln, NUR wenn Temperatur einschalten
-                If ((PowerCutOff = True)) And (clsMain.Base.SystemState.SystemRegulationMode = eSystemRegulationMode.Temperature) Then
+                If ((PowerCutOff = True)) And (clsMain.Base.SystemState.SystemRegulationMode = eSystemRegulationMode.ZonesOff) Then
                     'Ausschalten
-                    m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, False)
+                    m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, False)
                 End If
 
             ' These reasons set the latch again after it was cleared above and open STRAHLER.
             ' Later calls with a non-forced reason and Overwrite = False are then ignored.
             Case eContractorReason.StartUp, eContractorReason.Triac, eContractorReason.Shutdown, eContractorReason.Watchdog
                 clsMain.Base.SystemState.ContractorOverwrite = True
-                m_Hardware.SetOutputContact(Device.eOutputContact.STRAHLER, False)
+                m_Hardware.SetOutputContact(Device.eOutputContact.MainContractor, False)
 
         End Select
     End Sub
@@ -655,13 +655,13 @@ Partial Public Class frmMain
             Return True
         End If
 
-        If clsMain.Base.Hardware.SupportsHardwareDiagnostic <> Device.eHardwareDiagnosticAvailible.Supported Then
+        If clsMain.Base.Hardware.SupportsHardwareDiagnostic <> Device.eHardwareDiagnosticAvailible.Available Then
             Return True
         End If
 
         ' A diagnostic status below Ready means Mould Doctor was not finished. Leaving is allowed
         ' only if the operator answers Yes.
-        If clsMain.Base.Tools.ActiveTool.DiagnosticStatus < Kernel.Device.eDiagnosticState.Ready Then
+        If clsMain.Base.Tools.ActiveTool.DiagnosticStatus < eToolDiagStatus.Part2OK Then
             'Hinweis das Mould Doctor nicht korrket verlassen wurde.
             If clsMain.ShowMessagebox(clsMain.Base.Language.GetText("txtDiagWarning1", "Verlassen") & vbCrLf & clsMain.Base.Language.GetText("txtDiagWarning2", "Schaden"), clsMain.Base.Language.GetText("txtDiagWarningHeader", "Warnung"), MessageBoxButtons.YesNo) = DialogResult.Yes Then
                 'wenn das Program nicht ordentlich Verlassen wurde und ein Werkzeug auages gesesteckt wird soll der PIN Mode nicht aufgerufen werden.
@@ -695,31 +695,31 @@ Partial Public Class frmMain
 
         ' The sensor temperature setpoint is checked before isActiv, so Standard users may edit it
         ' on inactive zones too. Every other column is locked on inactive zones.
-        If (ColumnType = eColumnType.DisplayCategorySensorTemp) Then
-            Return (UserLevel >= eUserLevel.Standard)
+        If (ColumnType = eColumnType.ctTempSetPoint) Then
+            Return (UserLevel >= eUserLevel.ulLevelZero)
         ElseIf CurrentZone.isActiv Then
             Select Case ColumnType
-                Case eColumnType.GroupAssign, eColumnType.ZoneName
-                    Return (UserLevel >= eUserLevel.Advanced)
-                Case eColumnType.TempBoostActiv, eColumnType.TempReductionActiv, eColumnType.UpperTempBorder, eColumnType.LowerTempBorder
-                    Return (UserLevel >= eUserLevel.Advanced) And (CurrentZone.ZoneTyp = eZoneTyp.Heating)
-                Case eColumnType.Parameter_P, eColumnType.Parameter_I, eColumnType.Parameter_D, eColumnType.TempOffset
+                Case eColumnType.cdGroup, eColumnType.ctDescription
+                    Return (UserLevel >= eUserLevel.ulSetupMan)
+                Case eColumnType.ctBoost, eColumnType.ctReduction, eColumnType.ctTempUpperLevel, eColumnType.ctTempLowerLevel
+                    Return (UserLevel >= eUserLevel.ulSetupMan) And (CurrentZone.ZoneTyp = eZoneTyp.ztRegulation)
+                Case eColumnType.ctP, eColumnType.ctI, eColumnType.ctD, eColumnType.ctTempOffset
                     ' PID parameters and the temperature offset need Super. Most other columns
                     ' need Advanced.
-                    Return (UserLevel >= eUserLevel.Super) And (CurrentZone.ZoneTyp = eZoneTyp.Heating)
-                Case eColumnType.LeakageOnOff
+                    Return (UserLevel >= eUserLevel.ulAdmin) And (CurrentZone.ZoneTyp = eZoneTyp.ztRegulation)
+                Case eColumnType.ctAdjusterOnOff
                     ' Leakage control cannot be switched for a zone that itself has a parallel
                     ' zone.
-                    Return (clsMain.Base.UserLevel >= eUserLevel.Advanced) And (Not CurrentZone.hasParallelZone) And (CurrentZone.ZoneTyp = eZoneTyp.Heating)
-                Case eColumnType.IsParallelZone
+                    Return (clsMain.Base.UserLevel >= eUserLevel.ulSetupMan) And (Not CurrentZone.hasParallelZone) And (CurrentZone.ZoneTyp = eZoneTyp.ztRegulation)
+                Case eColumnType.ctParallelZone
                     ' A zone that other zones reference as their parallel zone cannot itself be
                     ' made a parallel zone. Neither can a zone whose adjuster is manual.
-                    Return (UserLevel >= eUserLevel.Advanced) And (Not CurrentZone.hasParallelZoneReferences) And (Not CurrentZone.isAdjusterModeManual) And (CurrentZone.ZoneTyp = eZoneTyp.Heating)
-                Case eColumnType.ZoneRateLevel
+                    Return (UserLevel >= eUserLevel.ulSetupMan) And (Not CurrentZone.hasParallelZoneReferences) And (Not CurrentZone.isAdjusterModeManual) And (CurrentZone.ZoneTyp = eZoneTyp.ztRegulation)
+                Case eColumnType.ctRateLevel
                     ' The rule is: Advanced and higher, or a level above Operator on a zone with a
                     ' sensor error, and only for heating zones. And binds tighter than Or, which
                     ' is what produces this grouping.
-                    If (((UserLevel >= eUserLevel.Advanced) Or (CurrentZone.hasSensorError) And (clsMain.Base.UserLevel > eUserLevel.Operator))) And (CurrentZone.ZoneTyp = eZoneTyp.Heating) Then
+                    If (((UserLevel >= eUserLevel.ulSetupMan) Or (CurrentZone.hasSensorError) And (clsMain.Base.UserLevel > eUserLevel.ulUser))) And (CurrentZone.ZoneTyp = eZoneTyp.ztRegulation) Then
                         'Wenn der Regler für eine Nicht Parallelzone (Regler manual) oder eine Zone mit Sensorfehler ist kann auch gesteuert werden.
                         If (CurrentZone.isAdjusterModeManual) Or (CurrentZone.hasSensorError) Or (CurrentZone.hasParallelZone) Then
                             'Wir  können über die Leistung steuern
@@ -727,8 +727,8 @@ Partial Public Class frmMain
                         End If
                     End If
                     Return False
-                Case eColumnType.DisplayCategoryCurrent
-                    Return (UserLevel >= eUserLevel.Advanced) And (CurrentZone.ZoneTyp = eZoneTyp.Heating)
+                Case eColumnType.ctWorkAmpereSetPoint
+                    Return (UserLevel >= eUserLevel.ulSetupMan) And (CurrentZone.ZoneTyp = eZoneTyp.ztRegulation)
                 Case Else
                     Return False
             End Select
@@ -750,9 +750,9 @@ Partial Public Class frmMain
             ' A box click carries no column. A parallel zone is treated as a rate level click,
             ' every other zone as a setpoint click. Both still go through the permission check.
             If CurrentZone.hasParallelZone Then
-                HandleZoneClick(CurrentZone, eColumnType.ZoneRateLevel)
+                HandleZoneClick(CurrentZone, eColumnType.ctRateLevel)
             Else
-                HandleZoneClick(CurrentZone, eColumnType.DisplayCategorySensorTemp)
+                HandleZoneClick(CurrentZone, eColumnType.ctTempSetPoint)
             End If
         End If
     End Sub

@@ -77,9 +77,9 @@ Partial Public Class frmMain
             labNVSStatus.ForeColor = Color.Red
           ElseIf clsMain.Hardware.NVSController.isConnected Then
             If clsMain.Hardware.NVSController.ChannelCount <> 0 _
-                    And IIf(m_Tools.ActiveTool.NVSType = Tool.eNVSType.etNVS1Input Or m_Tools.ActiveTool.NVSType = Tool.eNVSType.etNVS2Input, clsMain.Hardware.NVSController.HastLimiContacts, True) _
+                    And IIf(m_Tools.ActiveTool.NVSType = Tool.eNVSType.Time_WithEndContacts Or m_Tools.ActiveTool.NVSType = Tool.eNVSType.Way_WithEndContacts, clsMain.Hardware.NVSController.HastLimiContacts, True) _
                     And m_Hardware.NVSController.NVSCurrentStatus.machineClearence _
-                    And m_Hardware.NVSController.NVSCurrentStatus.currentState = NVSController.eNVSState.nsOK Then
+                    And m_Hardware.NVSController.NVSCurrentStatus.currentState = NVSController.eNVSState.Ready Then
               labNVSStatus.Text = clsMain.Base.Language.GetText("labBereit", "Bereit")
               labNVSStatus.ForeColor = Color.Green
             Else
@@ -103,11 +103,11 @@ Partial Public Class frmMain
           btnNVSManual.Enabled = clsMain.Base.Tools.ActiveTool.NVSChannels.Count > 0
           ' For these two types pending controller errors are acknowledged automatically on every
           ' beat. Other types wait for the acknowledge button.
-          If m_Tools.ActiveTool.NVSType = Tool.eNVSType.etNVS0Input Or m_Tools.ActiveTool.NVSType = Tool.eNVSType.etNVS1InputImpulse Then
-            If m_Hardware.NVSController.ErrorType <> NVSController.eErrorCode.ecNone Then m_Hardware.NVSController.AcknowledgeError()
+          If m_Tools.ActiveTool.NVSType = Tool.eNVSType.Time_WithoutEndContacts Or m_Tools.ActiveTool.NVSType = Tool.eNVSType.Way_WithoutEndContacts Then
+            If m_Hardware.NVSController.ErrorType <> NVSController.eErrorCode.NoError Then m_Hardware.NVSController.AcknowledgeError()
           End If
 
-          btnNVSAcknowledge.Enabled = m_Hardware.NVSController.ErrorType <> NVSController.eErrorCode.ecNone
+          btnNVSAcknowledge.Enabled = m_Hardware.NVSController.ErrorType <> NVSController.eErrorCode.NoError
 
           If clsMain.Base.Tools.ActiveTool.isNVSChangesMade Then
             m_Hardware.NVSController.NVSValves.RsetEntries()
@@ -141,7 +141,7 @@ Partial Public Class frmMain
               Dim myCleareance As Integer = Not clsMain.Base.SystemState.isAlarm1ContactCondition And Not .ErrorType And clsMain.Base.Tools.ActiveTool.NVSChannels.Count <= .ChannelCount
               ' The configuration goes out only when the controller reports no state or after tool
               ' changes. The ready signal goes out on every beat while connected.
-              If .NVSCurrentStatus.currentState = NVSController.eNVSState.nsNone Or m_ForceConfig Then
+              If .NVSCurrentStatus.currentState = NVSController.eNVSState.NotSet Or m_ForceConfig Then
                 .SendConfig(clsMain.Base.Tools.ActiveTool.NVSType, clsMain.Base.Tools.ActiveTool.NVSWaySensorLenght)
                 m_ForceConfig = False
               End If
@@ -179,21 +179,21 @@ Partial Public Class frmMain
           labPower.Tag = ""
           labPower.Text = "Temp. Innenraum"
           labPowerValue.Text = myIndoorTemp.ToString("##0") & " " & clsMain.Base.SystemSettings.TempUnitString
-          If clsMain.Base.SystemState.OperationMode = eOperationMode.Production Then
+          If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
             ' This is a hysteresis of 2 degrees around the tool indoor temperature. With a set
             ' value of 40 the output switches on at 42 or more and off at 38 or less, and between
             ' those values it keeps its last state.
             If myIndoorTemp >= clsMain.Base.Tools.ActiveTool.IndoorTemp + 2 Then
               'Free 4
-              m_Hardware.SetOutputContact(Device.eOutputContact.ocFree3, True)
+              m_Hardware.SetOutputContact(Device.eOutputContact.Alarm2, True)
               labPowerValue.ForeColor = Color.Red
             ElseIf myIndoorTemp <= clsMain.Base.Tools.ActiveTool.IndoorTemp - 2 Then
               'Free 4
-              m_Hardware.SetOutputContact(Device.eOutputContact.ocFree3, False)
+              m_Hardware.SetOutputContact(Device.eOutputContact.Alarm2, False)
               labPowerValue.ForeColor = Color.White
             End If
           Else
-            m_Hardware.SetOutputContact(Device.eOutputContact.ocFree3, False)
+            m_Hardware.SetOutputContact(Device.eOutputContact.Alarm2, False)
             labPowerValue.ForeColor = Color.White
           End If
         Else
@@ -201,7 +201,7 @@ Partial Public Class frmMain
           labPower.Text = "Innenr.Temp."
           labPowerValue.Text = "---"
           labPowerValue.ForeColor = Color.Red
-          m_Hardware.SetOutputContact(Device.eOutputContact.ocFree3, True)
+          m_Hardware.SetOutputContact(Device.eOutputContact.Alarm2, True)
         End If
       End If
       If clsMain.Base.SystemState.isAlarm1ContactCondition Or _
@@ -210,16 +210,16 @@ Partial Public Class frmMain
           clsMain.isInterfaceMonitoringAlarmCondition() Then
         ' The alarm-1 output is driven high on alarm unless AlarmContactInverse is set, in which
         ' case the levels swap.
-        m_Hardware.SetOutputContact(Device.eOutputContact.ocAlarm1, Not clsMain.Base.SystemSettings.AlarmContactInverse)
+        m_Hardware.SetOutputContact(Device.eOutputContact.Alarm1, Not clsMain.Base.SystemSettings.AlarmContactInverse)
       Else
-        m_Hardware.SetOutputContact(Device.eOutputContact.ocAlarm1, clsMain.Base.SystemSettings.AlarmContactInverse)
+        m_Hardware.SetOutputContact(Device.eOutputContact.Alarm1, clsMain.Base.SystemSettings.AlarmContactInverse)
       End If
 
       If Not clsMain.Base.isBZTInstallation Then
         If clsMain.Base.SystemState.isAlarm2ContactCondition Then
-          m_Hardware.SetOutputContact(Device.eOutputContact.ocFree3, Not clsMain.Base.SystemSettings.Alarm2ContactInverse)
+          m_Hardware.SetOutputContact(Device.eOutputContact.Alarm2, Not clsMain.Base.SystemSettings.Alarm2ContactInverse)
         Else
-          m_Hardware.SetOutputContact(Device.eOutputContact.ocFree3, clsMain.Base.SystemSettings.Alarm2ContactInverse)
+          m_Hardware.SetOutputContact(Device.eOutputContact.Alarm2, clsMain.Base.SystemSettings.Alarm2ContactInverse)
         End If
       End If
 
@@ -227,7 +227,7 @@ Partial Public Class frmMain
       ' a watchdog error does so only when IgnoreWatchDogError is off.
       If m_SystemState.isTRIACError Or m_SystemState.isWatchDogError And Not clsMain.Base.SystemSettings.IgnoreWatchDogError Then
 
-        clsMain.Base.SystemState.OperationMode = eOperationMode.Inactive
+        clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff
 
         If m_SystemState.isTRIACError Then
           HandleContractorChange(eContractorReason.Triac, False)
@@ -310,7 +310,7 @@ Partial Public Class frmMain
           HandleContractorChange(eContractorReason.Shutdown, False)
           System.Threading.Thread.Sleep(100)
 
-          clsMain.Base.SystemState.OperationMode = eOperationMode.Inactive
+          clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff
 
           btnDeviceStop.Enabled = False
           btnZoneStart.Enabled = False
@@ -339,13 +339,13 @@ Partial Public Class frmMain
       '-------
       'RODOS abfragen
       '-------
-      If m_SystemState.OperationMode = eOperationMode.Production Then
+      If m_SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
         Select Case m_SystemState.ReductionState
-          Case eReductionState.Inactive, eReductionState.ReductionStateManualWait
+          Case eReductionState.asDisabled, eReductionState.asEnabledIntern
             ' The external reduction contact counts as active when the contact state differs from
             ' ExternalReductionInverse. The release check below uses the opposite of this
             ' expression.
-            If (m_Hardware.CheckInputContact(Device.eInputContact.cuExtReduction, False) And Not clsMain.Base.SystemSettings.ExternalReductionInverse) Or (Not m_Hardware.CheckInputContact(Device.eInputContact.cuExtReduction, False) And clsMain.Base.SystemSettings.ExternalReductionInverse) Then
+            If (m_Hardware.CheckInputContact(Device.eInputContact.ExternalReduction, False) And Not clsMain.Base.SystemSettings.ExternalReductionInverse) Or (Not m_Hardware.CheckInputContact(Device.eInputContact.ExternalReduction, False) And clsMain.Base.SystemSettings.ExternalReductionInverse) Then
 
               m_SystemState.EnableReduction(True)
               m_SystemState.DisableBoost()
@@ -353,21 +353,21 @@ Partial Public Class frmMain
               btnReduction.Enabled = True
               btnBoost.Enabled = False
             End If
-          Case eReductionState.Active, eReductionState.ReductionStateClosedGateActive, eReductionState.ReductionStateOpenGateActive
-            If (Not m_Hardware.CheckInputContact(Device.eInputContact.cuExtReduction, False) And Not clsMain.Base.SystemSettings.ExternalReductionInverse) Or (m_Hardware.CheckInputContact(Device.eInputContact.cuExtReduction, False) And clsMain.Base.SystemSettings.ExternalReductionInverse) Then
+          Case eReductionState.asTimerStarted, eReductionState.asEnabledExternal, eReductionState.asExternalConfirmed
+            If (Not m_Hardware.CheckInputContact(Device.eInputContact.ExternalReduction, False) And Not clsMain.Base.SystemSettings.ExternalReductionInverse) Or (m_Hardware.CheckInputContact(Device.eInputContact.ExternalReduction, False) And clsMain.Base.SystemSettings.ExternalReductionInverse) Then
 
               ' With lock-in, releasing the contact while in closed-gate reduction calls
               ' EnableReduction(False) instead of ending the reduction.
               If clsMain.Base.SystemSettings.ExternalReductionLockIn _
-                And m_SystemState.ReductionState = eReductionState.ReductionStateClosedGateActive Then
+                And m_SystemState.ReductionState = eReductionState.asEnabledExternal Then
                 m_SystemState.EnableReduction(False)
               Else
                 m_SystemState.DisableReduction()
 
                 btnReduction.Enabled = True
-                btnBoost.Enabled = (clsMain.Base.UserLevel > eUserlevel.Users)
+                btnBoost.Enabled = (clsMain.Base.UserLevel > eUserlevel.ulUser)
               End If
-            ElseIf m_SystemState.ReductionState = eReductionState.ReductionStateOpenGateActive AndAlso Not m_SystemState.isAlarm1ContactCondition Then
+            ElseIf m_SystemState.ReductionState = eReductionState.asExternalConfirmed AndAlso Not m_SystemState.isAlarm1ContactCondition Then
               m_SystemState.EnableReduction(True)
             End If
         End Select
@@ -376,29 +376,29 @@ Partial Public Class frmMain
         ' When an SGM ready wait time is defined, the SGM contact only timestamps
         ' LastSGMReadyTime. External boost is then not read at all.
         If clsMain.Base.Tools.ActiveTool.SGMReadyWaitTimeDefined Then
-          If m_Hardware.CheckInputContact(Device.eInputContact.cuSGMReady, False) Then
+          If m_Hardware.CheckInputContact(Device.eInputContact.ExternalBoost, False) Then
             clsMain.Base.SystemState.LastSGMReadyTime = Date.Now()
           End If
         Else
           ' External boost is handled only while the external reduction contact is not active.
-          If (Not m_Hardware.CheckInputContact(Device.eInputContact.cuExtReduction, False) And Not clsMain.Base.SystemSettings.ExternalReductionInverse) Or (m_Hardware.CheckInputContact(Device.eInputContact.cuExtReduction, False) And clsMain.Base.SystemSettings.ExternalReductionInverse) Then
+          If (Not m_Hardware.CheckInputContact(Device.eInputContact.ExternalReduction, False) And Not clsMain.Base.SystemSettings.ExternalReductionInverse) Or (m_Hardware.CheckInputContact(Device.eInputContact.ExternalReduction, False) And clsMain.Base.SystemSettings.ExternalReductionInverse) Then
 
             Select Case m_SystemState.BoostState
-              Case eBoostState.Inactive, eBoostState.WaitForExtBoostStart
-                If m_Hardware.CheckInputContact(Device.eInputContact.cuExtBoost, False) Then
+              Case eBoostState.asDisabled, eBoostState.asDisabled
+                If m_Hardware.CheckInputContact(Device.eInputContact.ExternalBoost, False) Then
                   m_SystemState.EnableBoost(True)
                   btnReduction.Enabled = False
                   btnBoost.Enabled = False
                 End If
 
-              Case eBoostState.Active, eBoostState.WaitForExtBoostStop
+              Case eBoostState.asEnabledExtern, eBoostState.asWaitForBoostSetPoint
                 ' The boost is only stopped if it was started externally, so a manual boost is not
                 ' ended by an open boost contact.
-                If Not m_Hardware.CheckInputContact(Device.eInputContact.cuExtBoost, False) And m_SystemState.isBootsOrReductionExternalActivated Then
+                If Not m_Hardware.CheckInputContact(Device.eInputContact.ExternalBoost, False) And m_SystemState.isBootsOrReductionExternalActivated Then
                   m_SystemState.DisableBoost()
 
                   btnReduction.Enabled = True
-                  btnBoost.Enabled = (clsMain.Base.UserLevel > eUserlevel.Users)
+                  btnBoost.Enabled = (clsMain.Base.UserLevel > eUserlevel.ulUser)
 
                 End If
             End Select
@@ -415,10 +415,10 @@ Partial Public Class frmMain
         If m_SystemState.isRegulationMode Then
           Select Case m_SystemState.OperationMode
           'Leistung anzeigen Zonen aktiv ggf. Nutzleistung anzeigen
-            Case eOperationMode.Production
+            Case eOperationMode.RegulationZonesOn
               labPower.Text = clsMain.Base.Language.GetText("labPowerUsage", "Verbrauch:")
               myPower = clsMain.Base.Tools.ActiveTool.PowerActual
-            Case eOperationMode.Inactive
+            Case eOperationMode.RegulationZonesOff
               labPower.Text = clsMain.Base.Language.GetText("labPower", "Leistung:")
               myPower = clsMain.Base.Tools.ActiveTool.PowerActualInstalled
           End Select
@@ -453,13 +453,13 @@ Partial Public Class frmMain
           If clsMain.Base.ZoneConnectors.isPhaseDefinitionAvailable Then
             ' From here on myPower holds phase current in amperes, which is compared with
             ' MaxCurrentPhase.
-            myPower = clsMain.Base.Tools.ActiveTool.GetConnectorCurrent(ePhaseConnector.Phase1)
+            myPower = clsMain.Base.Tools.ActiveTool.GetConnectorCurrent(ePhaseConnector.L1)
             labCurrentValueL1.Text = myPower.ToString("###0.0") & " A"
             labCurrentValueL1.ForeColor = IIf(myPower > clsMain.Base.SystemSettings.MaxCurrentPhase, Color.Red, Color.Green)
-            myPower = clsMain.Base.Tools.ActiveTool.GetConnectorCurrent(ePhaseConnector.Phase2)
+            myPower = clsMain.Base.Tools.ActiveTool.GetConnectorCurrent(ePhaseConnector.L2)
             labCurrentValueL2.Text = myPower.ToString("###0.0") & " A"
             labCurrentValueL2.ForeColor = IIf(myPower > clsMain.Base.SystemSettings.MaxCurrentPhase, Color.Red, Color.Green)
-            myPower = clsMain.Base.Tools.ActiveTool.GetConnectorCurrent(ePhaseConnector.Phase3)
+            myPower = clsMain.Base.Tools.ActiveTool.GetConnectorCurrent(ePhaseConnector.L3)
             labCurrentValueL3.Text = myPower.ToString("###0.0") & " A"
             labCurrentValueL3.ForeColor = IIf(myPower > clsMain.Base.SystemSettings.MaxCurrentPhase, Color.Red, Color.Green)
           Else
@@ -475,7 +475,7 @@ Partial Public Class frmMain
       '----------------------------------------------------------------------------------
       Select Case m_SystemState.OperationMode
 
-        Case eOperationMode.DiagnosticActive
+        Case eOperationMode.DiagnoseStopped
           btnDiagStart.Enabled = m_SystemState.isDiagStartPossible And m_Hardware.DeviceReady
           btnDisplayRight.Enabled = True
           btnSelect.Enabled = True
@@ -600,13 +600,13 @@ Partial Public Class frmMain
       '-------
 
       Dim myStop As Boolean = False
-      If m_SystemState.OperationMode = eOperationMode.Production Then
+      If m_SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
         ' Production is stopped once the alarm band has been reached and a monitoring zone with
         ' action Alarm2 shows a temperature warning. The zone start button's handler is reused to
         ' do the stop.
         If clsMain.Base.Tools.ActiveTool.hasReachedAlarmBandOneTime Then
           For Each myZone As Zone In clsMain.Base.Tools.ActiveTool.Zones
-            If myZone.ZoneTyp = eZoneTyp.Monitoring AndAlso (myZone.isTempWarning And myZone.MonitoringZoneAlarmAction = eMonitoringZoneAlarmAction.Alarm2) Then
+            If myZone.ZoneTyp = eZoneTyp.ztMonitoring AndAlso (myZone.isTempWarning And myZone.MonitoringZoneAlarmAction = eMonitoringZoneAlarmAction.Alarm2) Then
               myStop = True
               Exit For
             End If
@@ -623,18 +623,18 @@ Partial Public Class frmMain
       '-------
       'Diesen Part selber handeln, der Import bietet zuviele Nebenwirkungen 
       '-------
-      If clsMain.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.haYes And Not m_StartUpTimer.Enabled Then
+      If clsMain.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available And Not m_StartUpTimer.Enabled Then
         ' All returns True for an empty zone list too, so a tool without zones also counts as
         ' untyped.
         Dim myBreak As Boolean = m_Tools.ActiveTool.Zones.All(Function(x) x.ZoneTyp = eZoneTyp.none)
         If myBreak Then
-          If clsMain.Base.SystemState.OperationMode = eOperationMode.Inactive Then
+          If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
             ' A tool whose zones all have no type switches an inactive device into hardware
             ' diagnostic once. Any typed zone clears the ignore flag again.
             If Not m_IgnoreNewToolDetection Then
               If Not m_DiagnosticDialog.Visible() Then
                 HandleContractorChange(eContractorReason.PrepareSwitchDiagNorm, True)
-                clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnosticActive
+                clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStopped
                 ChangeDisplayModeToHardwareDiag()
               End If
             End If
@@ -644,22 +644,22 @@ Partial Public Class frmMain
         End If
         ' The diagnostic state machine moves prepare_exit to postdiag. From exitZoneOn it returns
         ' to none, and the contactor reason depends on the current operation mode.
-        If m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.dsmPrepare_exit Then
+        If m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.GoToDiagnosticReady Then
 
-          m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.dsmPostdiag
+          m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.DiagnosticRunning
           HandleContractorChange(eContractorReason.ToDiagnostic, False)
 
         End If
 
-        If m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.dsmExitZoneOn Then
-          m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.dsmNone
+        If m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.GoToNormalModeReady Then
+          m_Hardware.DiagnosticStateMachine = Device.eDiagnosticStateMachine.NormalModeRunning
 
-          If clsMain.Base.SystemState.OperationMode = eOperationMode.Production Then
+          If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
             HandleContractorChange(eContractorReason.ToZonesOn, False)
-          ElseIf clsMain.Base.SystemState.OperationMode = eOperationMode.Inactive Then
+          ElseIf clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
             HandleContractorChange(eContractorReason.ToZonesOff, False)
 
-          ElseIf clsMain.Base.SystemState.OperationMode = eOperationMode.Standby Then
+          ElseIf clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStarted Then
 
             HandleContractorChange(eContractorReason.ToActiveDiagnostic, False)
           End If
@@ -690,10 +690,10 @@ Partial Public Class frmMain
         labBoostTimer.Text = m_SystemState.RemainingBoostTimeText
         ' Boost is allowed only in production, without a running reduction, and above the Users
         ' level. Reduction is allowed only in production while boost is inactive.
-        btnBoost.Enabled = Not clsMain.Base.SystemState.ReductionInProcess And .OperationMode = eOperationMode.Production And clsMain.Base.UserLevel > eUserlevel.Users
+        btnBoost.Enabled = Not clsMain.Base.SystemState.ReductionInProcess And .OperationMode = eOperationMode.RegulationZonesOn And clsMain.Base.UserLevel > eUserlevel.ulUser
 
         labReductionTimer.Text = m_SystemState.RemainingReductionTimeText
-        btnReduction.Enabled = (clsMain.Base.SystemState.BoostState = eBoostState.Inactive And .OperationMode = eOperationMode.Production)
+        btnReduction.Enabled = (clsMain.Base.SystemState.BoostState = eBoostState.asDisabled And .OperationMode = eOperationMode.RegulationZonesOn)
 
       End With
 
@@ -705,7 +705,7 @@ Partial Public Class frmMain
 
       ' On entering active diagnostic the stop button is reset and start becomes possible again if
       ' the hardware is ready.
-      If btnDiagStop.Enabled And m_SystemState.OperationMode = eOperationMode.DiagnosticActive Then
+      If btnDiagStop.Enabled And m_SystemState.OperationMode = eOperationMode.DiagnoseStopped Then
         SetDiagStopButton(False)
         btnDiagStart.Enabled = m_SystemState.isDiagStartPossible And m_Hardware.DeviceReady
       End If
@@ -725,7 +725,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub m_SellatorDiagnose_ZoneClick(ByVal CurrentZone As Zone) Handles m_SellatorDiagnose.ZoneClick
       If CurrentZone IsNot Nothing Then
-        HandleZoneClick(CurrentZone, eColumnType.Temperature)
+        HandleZoneClick(CurrentZone, eColumnType.ctTempSetPoint)
       End If
 
     End Sub

@@ -63,7 +63,7 @@ Partial Public Class frmMain
 
 #Region "Declare API Calls"
     ' Methode zum Speichern von Bitmap Screenshots von Forms
-    Public Declare Function BitBlt Lib "coredll.dll" (ByVal hdc As IntPtr, ByVal nXDest As Integer, ByVal nYDest As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hdcSrc As IntPtr, ByVal nXSrc As Integer, ByVal nYSrc As Integer, ByVal dwRop As Integer) As Boolean
+
 #End Region
 
 #Region "Events"
@@ -95,7 +95,7 @@ Partial Public Class frmMain
             labSWVersion.Text = labSWVersion.Text & " (H" & CInt(m_Hardware.Controller(0).HardwareVersionValue.VersionsNo(True)) & "/F" & CInt(m_Hardware.Controller(0).SoftwareVersionValue.VersionsNo(True)) & ")"
 
             'Softwareversion um D erweitern wenn DiagBox-Softwareversion vorhanden
-            If clsMain.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.DiagAvailable Then labSWVersion.Text = labSWVersion.Text & "D"
+            If clsMain.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available Then labSWVersion.Text = labSWVersion.Text & "D"
 
             '60Hz unterstützung? Wenn nein, und es soll trotzdem mit 60Hz gefahren werden
             If m_Hardware.Supports60Hz = False And clsMain.Base.SystemSettings.MainsFrequency = eMainFrequency.Hz60 Then
@@ -103,8 +103,8 @@ Partial Public Class frmMain
                 ' has it, and the system shuts down otherwise. Answering Yes only changes the
                 ' stored setting to 50 Hz.
                 If clsMain.ShowMessagebox("The System does not support 60Hz! Reset the system to 50 Hz?", "No 60 Hz Support", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
-                    If m_Hardware.SupportsOutputContact(Device.eOutputContact.Stromart_umschalten) = True Then
-                        m_Hardware.SetOutputContact(Device.eOutputContact.Stromart_umschalten, False)
+                    If m_Hardware.SupportsOutputContact(Device.eOutputContact.PowerOff) = True Then
+                        m_Hardware.SetOutputContact(Device.eOutputContact.PowerOff, False)
                     Else
                         InitShutdown(False) 'soll verhindern das die SELLATOR BOX ausgeht!!!
                     End If
@@ -124,18 +124,18 @@ Partial Public Class frmMain
             btnDeviceStop.Enabled = True
             btnZoneStart.Enabled = True
 
-            If clsMain.Base.SystemSettings.StartType = eStartType.HardwareDiag Then
+            If clsMain.Base.SystemSettings.StartType = eStartType.Normal Then
                 Select Case clsMain.Hardware.SupportsHardwareDiagnostic
-                    Case Device.eHardwareDiagnosticAvailible.ServiceDiagAvailible
+                    Case Device.eHardwareDiagnosticAvailible.Unknown
                         HandleGuiLayout(m_DisplayMode)
-                    Case Device.eHardwareDiagnosticAvailible.DiagAvailable
+                    Case Device.eHardwareDiagnosticAvailible.Available
                         ' Order matters here: the contactor change comes first, then the operation
                         ' mode, then the display, and current measurement starts last.
                         HandleContractorChange(eContractorReason.PrepareSwitchDiagNorm, True)
-                        clsMain.Base.SystemState.OperationMode = eOperationMode.HardwareDiagnostic
+                        clsMain.Base.SystemState.OperationMode = eOperationMode.DiagnoseStopped
                         ChangeDisplayModeToHardwareDiag()
                         If clsMain.Hardware.SupportsCurrentMeasurement Then clsMain.Hardware.StartCurrentMeasurement()
-                    Case Device.eHardwareDiagnosticAvailible.NotAvailible
+                    Case Device.eHardwareDiagnosticAvailible.NotAvailable
                         'SYS-Hardware hat keine Diag - Ausgabe der Messwerte muß ausgeschaltet bleiben (sonst gibts Messwerte)
                         HandleContractorChange(eContractorReason.ToZonesOff, True)
                         HandleGuiLayout(m_DisplayMode)
@@ -152,7 +152,7 @@ Partial Public Class frmMain
 
             'Wenn gewünscht mit steuern starten
             Select Case clsMain.Base.SystemSettings.StartType
-                Case eStartType.AllZones, eStartType.HardwareDiag
+                Case eStartType.DirectStartNormal, eStartType.Normal
                     ' This acts as a press of the zone start button, so AllZones and HardwareDiag
                     ' start heating without user input.
                     HandleActions(btnZoneStart, Nothing)
@@ -259,7 +259,7 @@ Partial Public Class frmMain
 
 
         Select Case clsMain.Base.SystemState.OperationMode
-            Case eOperationMode.Normal, eOperationMode.ServiceMenue
+            Case eOperationMode.RegulationZonesOff, eOperationMode.RegulationZonesOn
                 ' The delegate is created once and reused for all later requests.
                 If m_DelHandleRequestFromDevice Is Nothing Then m_DelHandleRequestFromDevice = New DelHandleRequestFromDevice(AddressOf HandleRequestFromDevice)
                 Me.Invoke(m_DelHandleRequestFromDevice, Req)
@@ -271,24 +271,24 @@ Partial Public Class frmMain
             ' OPC UA requests neither count as a new interface connection nor light the receive
             ' and send indicators.
             If Req.IsOpcua = False Then clsMain.Base.SystemState.NewInterfaceConnection()
-            If Req.Protocol.ProtocolTyp <> eProtocolTyp.OPCUA Then picRSxxxReceive.Visible = True
+            If Req.Protocol.ProtocolTyp <> eProtocolTyp.ptOPCUA Then picRSxxxReceive.Visible = True
 
             Select Case Req.Protocol.ProtocolTyp
-                Case eProtocolTyp.FMT, eProtocolTyp.OPCUA
+                Case eProtocolTyp.ptSellatorModbus, eProtocolTyp.ptOPCUA
                     ' FMT and OPC UA share the Modbus handler. Protocol types not listed here get
                     ' no answer, but the indicators are still set.
                     m_SellatorModbus.HandleSellatorModbusProtocol(Req)    'Zonen Check (wenn noch kein Tool vorhanden)
 
-                Case eProtocolTyp.Elotech
+                Case eProtocolTyp.ptEltotech
                     m_Elotech.HandleElotechProtocol(Req)
 
-                Case eProtocolTyp.Arburg
+                Case eProtocolTyp.ptARBURG
                     m_Arburg.HandleArburgProtocol(Req)
 
-                Case eProtocolTyp.FANUC
+                Case eProtocolTyp.ptFANUC
                     m_Fanuc.HandleFANUCProtocol(Req)
 
-                Case eProtocolTyp.Engel
+                Case eProtocolTyp.ptEngel
                     m_Engel.HandleEngelProtocol(Req)
 
             End Select
@@ -296,7 +296,7 @@ Partial Public Class frmMain
 
             ' The send indicator is shown only when the protocol handler did not throw. Exceptions
             ' are swallowed so a bad request cannot stop the UI.
-            If Req.Protocol.ProtocolTyp <> eProtocolTyp.OPCUA Then picRSxxxSend.Visible = True
+            If Req.Protocol.ProtocolTyp <> eProtocolTyp.ptOPCUA Then picRSxxxSend.Visible = True
         Catch ex As Exception
         End Try
 
@@ -305,7 +305,7 @@ Partial Public Class frmMain
 
     Private Sub m_SellatorMouldDoctor_HeaderClick(ByVal ColumnType As eColumnType) Handles m_SellatorMouldDoctor.HeaderClick
         ' A click on the current or power header toggles both columns between ampere and watt.
-        If ColumnType = eColumnType.ctCurrent Or ColumnType = eColumnType.ctPower Then
+        If ColumnType = SellatorMouldDoctor.eColumnType.ctWorkAmpereActualValue Or ColumnType = SellatorMouldDoctor.eColumnType.ctWorkAmpereSetPoint Then
             If m_SellatorMouldDoctor.PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
                 m_SellatorMouldDoctor.PowerDisplay = clsMain.ePowerDisplay.pdWatt
             Else
@@ -318,8 +318,8 @@ Partial Public Class frmMain
     Private Sub m_SellatorMouldDoctor_ZoneClick(ByVal CurrentZone As Zone, ByVal ColumnType As SellatorMouldDoctor.eColumnType) Handles m_SellatorMouldDoctor.ZoneClick
         If ColumnType = SellatorMouldDoctor.eColumnType.ctStatus Then
             ' Details are offered only for zones whose status is neither SensorChecked nor Ready.
-            If CurrentZone.Diagnostic.RawStatus <> eZoneDiagStatus.SensorChecked And _
-            CurrentZone.Diagnostic.RawStatus <> eZoneDiagStatus.Ready Then
+            If CurrentZone.Diagnostic.RawStatus <> eZoneDiagStatus.zdePart1NoError And _
+            CurrentZone.Diagnostic.RawStatus <> eZoneDiagStatus.zdePart2NoError Then
                 With New frmDiagDetails
                     .ShowDiagDetailDialog(CurrentZone)
                 End With
@@ -348,7 +348,7 @@ Partial Public Class frmMain
     Private Sub m_PowerCutOffTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_PowerCutOffTimer.Tick
         ' The cut-off only acts when PowerCutOff is set and the system is in Normal mode. In any
         ' other mode the pending cut-off is dropped.
-        If clsMain.base.SystemSettings.PowerCutOff = True And m_SystemState.OperationMode = eOperationMode.Normal Then
+        If clsMain.base.SystemSettings.PowerCutOff = True And m_SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
             HandleContractorChange(eContractorReason.StopCurrentMesurement, False)
         End If
         ' This runs on every tick, so the timer works as a one-shot. It fires again only when
@@ -359,7 +359,7 @@ Partial Public Class frmMain
 
     Private Sub m_SellatorNVSCtrl_Channel_Click(ByVal ChannelNo As Integer) Handles m_SellatorNVSCtrl.Channel_Click
         ' Below Master level a click does nothing and shows no message.
-        If clsMain.Base.UserLevel >= SellatorBase.eUserLevel.Master Then
+        If clsMain.Base.UserLevel >= SellatorBase.eUserLevel.ulMasterKey Then
             ' Channel settings may only change while no NVS cycle is running.
             If m_Hardware.NVSController.isCycleStarted = False Then
                 With New frmChannelDialog

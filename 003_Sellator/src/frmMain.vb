@@ -299,7 +299,7 @@ Partial Public Class frmMain
 #Region "NVS" 'Objects unterbringen
 
     Private WithEvents m_Tools As Tools
-    Private WithEvents m_SystemState As SystemState
+    Friend WithEvents m_SystemState As SystemState
 #End Region
 
 #End Region

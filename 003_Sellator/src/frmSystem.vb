@@ -94,10 +94,10 @@ Public Class frmSystem
         With cmbSensorType
             .ItemAdd("Fe-CuNi (J)")
             .ItemAdd("NiCr-Ni (K)")
-            If clsPlattformDependent.Hardware.SupportsSensorType(Device.eSensorType.NiCr_Ni_L) Then
+            If clsPlattformDependent.Hardware.SupportsSensorType(Device.eSensorType.Typ_L) Then
                 .ItemAdd("NiCr-Ni (L)")
             End If
-            If clsPlattformDependent.Hardware.SupportSensorTypeSwitch Or Base.UserLevel = SellatorBase.eUserLevel.Admin Then
+            If clsPlattformDependent.Hardware.SupportSensorTypeSwitch Or Base.UserLevel = SellatorBase.eUserLevel.ulAdmin Then
                 Me.labSensorType.Visible = True
                 .Visible = True
             Else
@@ -125,7 +125,7 @@ Public Class frmSystem
             .ItemAdd("---")
             Dim availableSerialProtocols As New Protocols(Base)
             For Each Protocol As IProtocol In availableSerialProtocols
-                If Protocol.InterfaceTyp <> Protocols.eInterfaceTyp.Ethernet Then
+                If Protocol.InterfaceTyp <> Protocols.eInterfaceTyp.itTCP Then
                     .ItemAdd(Protocol)
                 End If
             Next
@@ -140,7 +140,7 @@ Public Class frmSystem
             ' Protocols must not change.
             Dim availableSerialProtocols As New Protocols(Base)
             For Each Protocol As IProtocol In availableSerialProtocols
-                If Protocol.InterfaceTyp = Protocols.eInterfaceTyp.Ethernet Then
+                If Protocol.InterfaceTyp = Protocols.eInterfaceTyp.itTCP Then
                     .ItemAdd(Protocol)
                 End If
             Next
@@ -162,19 +162,19 @@ Public Class frmSystem
 
         ' Explorer and phase import are for admins only, and like the other system-changing
         ' actions they are enabled only in StandBy.
-        Me.btnExplorer.Visible = (Base.UserLevel = SellatorBase.eUserLevel.Admin)
-        Me.btnExplorer.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.StandBy
-        Me.btnImportPhaseDefinition.Visible = (Base.UserLevel = SellatorBase.eUserLevel.Admin)
-        Me.btnImportPhaseDefinition.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.StandBy
-        Me.chkPowerCutOff.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.StandBy
+        Me.btnExplorer.Visible = (Base.UserLevel = SellatorBase.eUserLevel.ulAdmin)
+        Me.btnExplorer.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff
+        Me.btnImportPhaseDefinition.Visible = (Base.UserLevel = SellatorBase.eUserLevel.ulAdmin)
+        Me.btnImportPhaseDefinition.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff
+        Me.chkPowerCutOff.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff
 
 
         Me.chkPowerCutOff.Visible = DeviceSupportPowerCutOff
         Me.labPowerCutOff.Visible = DeviceSupportPowerCutOff
 
-        Me.btnMasterClear.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.StandBy
-        Me.btnFTPSettings.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.StandBy
-        Me.btnIpSettings.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.StandBy
+        Me.btnMasterClear.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff
+        Me.btnFTPSettings.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff
+        Me.btnIpSettings.Enabled = Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOff
 
         With Base.SystemSettings
             Dim tmpClb As String = ""
@@ -221,7 +221,7 @@ Public Class frmSystem
 
             ' A stored L type on hardware without L support falls back to index 0 (J), because
             ' index 2 is not in the list.
-            If .SensorType = Device.eSensorType.NiCr_Ni_L And Not clsPlattformDependent.Hardware.SupportsSensorType(Device.eSensorType.NiCr_Ni_L) Then
+            If .SensorType = Device.eSensorType.Typ_L And Not clsPlattformDependent.Hardware.SupportsSensorType(Device.eSensorType.Typ_L) Then
                 cmbSensorType.SelectedIndex = 0
             Else
                 cmbSensorType.SelectedIndex = .SensorType
@@ -383,7 +383,7 @@ Public Class frmSystem
     End Sub
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        ShowHelpBox(SellatorBase.eHelpTyp.System)
+        ShowHelpBox(SellatorBase.eHelpTyp.htSystemSetting)
     End Sub
 
     Private Sub btnDateTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDateTime.Click

@@ -52,7 +52,7 @@ Public Class frmToolManagement
 
         ' In simulation mode, load, new and save-as are blocked and Edit becomes "Show". The same
         ' condition is passed to the settings dialog.
-        If Base.SystemState.OperationMode = eOperationMode.eSimulResp Then
+        If Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn Then
             Me.btnToolLoad.Enabled = False
             Me.btnToolNew.Enabled = False
             Me.btnToolSaveAs.Enabled = False
@@ -98,10 +98,10 @@ Public Class frmToolManagement
                 Select Case m_FormMode
                     Case eFormMode.fmLoad
                         Dim ActiveCombboxEntry As comboBoxEntry = CType(Me.cmdExportDestination.SelectedItem, comboBoxEntry)
-                        If ActiveCombboxEntry.location = eToolLocation.eUSB Then
+                        If ActiveCombboxEntry.location = eToolLocation.tlUSB Then
                             CopyToServer = False
                         End If
-                        If ActiveCombboxEntry.location = eToolLocation.eServer Then
+                        If ActiveCombboxEntry.location = eToolLocation.tlServer Then
                             CopyToServer = True
                         End If
 
@@ -117,10 +117,10 @@ Public Class frmToolManagement
                                 ' CopyTo with True is used only as a check: a False result is
                                 ' treated as "target already exists", and only a True result leads
                                 ' straight to the real copy with False.
-                                copyResult = ToolItem.CopyTo(eToolLocation.eLocal, True)
+                                copyResult = ToolItem.CopyTo(eToolLocation.tlLocal, True)
 
                                 If copyResult = True Then
-                                    ToolItem.CopyTo(eToolLocation.eLocal, False)
+                                    ToolItem.CopyTo(eToolLocation.tlLocal, False)
                                     Continue For
                                 End If
 
@@ -130,7 +130,7 @@ Public Class frmToolManagement
                                 If Not AllreadyAskedForAll Then
                                     Dim msgResult As frmCopyMessageBox.CopyMessageBoxResult = ShowCopyMessagebox(ToolItem.ToString, Base.Language.GetText("msgLoadExternal", "Laden von externem Speicher"))
                                     If msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYes Or msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYesWithAll Then
-                                        ToolItem.CopyTo(eToolLocation.eLocal, False)
+                                        ToolItem.CopyTo(eToolLocation.tlLocal, False)
                                     End If
                                     AllreadyAskedForAll = (msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYesWithAll)
 
@@ -142,7 +142,7 @@ Public Class frmToolManagement
                                     ' without asking. Enter and Exit stay disabled so the loop
                                     ' cannot be re-entered or the dialog closed; DoEvents lets the
                                     ' progress text repaint.
-                                    ToolItem.CopyTo(eToolLocation.eLocal, False)
+                                    ToolItem.CopyTo(eToolLocation.tlLocal, False)
                                     Me.btnEnter.Enabled = False
                                     Me.btnExit.Enabled = False
 
@@ -177,13 +177,13 @@ Public Class frmToolManagement
 
 
                         result = True
-                        If ToolFileItem.Location <> eToolLocation.eLocal Then
+                        If ToolFileItem.Location <> eToolLocation.tlLocal Then
                             ' Tools already local need no copy and go straight to the load checks.
                             ' A failed check offers an overwrite, and declining leaves result
                             ' False, so nothing is loaded.
-                            result = ToolFileItem.CopyTo(eToolLocation.eLocal, True)
+                            result = ToolFileItem.CopyTo(eToolLocation.tlLocal, True)
                             If result Then
-                                If ToolFileItem.CopyTo(eToolLocation.eLocal, False) Then
+                                If ToolFileItem.CopyTo(eToolLocation.tlLocal, False) Then
                                     ShowMessagebox(Base.Language.GetText("msgImportDone", "Import abgeschlossen"), "Import", MessageBoxButtons.AbortRetryIgnore)
                                 Else
                                     ShowMessagebox(Base.Language.GetText("msgImportFailed", "Import Fehlgeschlagen"), "Import", MessageBoxButtons.AbortRetryIgnore)
@@ -191,7 +191,7 @@ Public Class frmToolManagement
                                 End If
                             Else
                                 If ShowMessagebox(String.Format(Base.Language.GetText("msgToolExist", "Werkzeug {0} existiert bereits.") & vbNewLine & Base.Language.GetText("msgToolExistOverrideQuestion", "Überschreiben?"), ToolFileItem.ToString), Base.Language.GetText("msgLoadExternal", "Laden von externem Speicher"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
-                                    If ToolFileItem.CopyTo(eToolLocation.eLocal, False) Then
+                                    If ToolFileItem.CopyTo(eToolLocation.tlLocal, False) Then
                                         ShowMessagebox(Base.Language.GetText("msgImportDone", "Import abgeschlossen"), "Import", MessageBoxButtons.AbortRetryIgnore)
                                         result = True
                                     Else
@@ -252,20 +252,20 @@ Public Class frmToolManagement
                         Dim ExportTo As eToolLocation
                         Dim actCounter As Integer = 0
                         Dim MaxCounter As Integer
-                        If ActiveCombboxEntry.location = eToolLocation.eUSB Then
-                            ExportTo = eToolLocation.eUSB
+                        If ActiveCombboxEntry.location = eToolLocation.tlUSB Then
+                            ExportTo = eToolLocation.tlUSB
                         End If
-                        If ActiveCombboxEntry.location = eToolLocation.eServer Then
-                            ExportTo = eToolLocation.eServer
+                        If ActiveCombboxEntry.location = eToolLocation.tlServer Then
+                            ExportTo = eToolLocation.tlServer
                         End If
 
                         Dim AllreadyAskedForAll As Boolean = False
 
                         ' The total counts all local tools, so progress uses the same denominator
                         ' as the loop.
-                        MaxCounter = Base.Tools.GetToolFileItems(eToolLocation.eLocal, "").Count
+                        MaxCounter = Base.Tools.GetToolFileItems(eToolLocation.tlLocal, "").Count
 
-                        For Each ToolFile As ToolFileItem In Base.Tools.GetToolFileItems(eToolLocation.eLocal, "")
+                        For Each ToolFile As ToolFileItem In Base.Tools.GetToolFileItems(eToolLocation.tlLocal, "")
                             Dim ImportTool As Boolean = False
                             ' Range index 0 is the active tool only, matched by file name ignoring
                             ' case; index 1 is every local tool. This relies on the item order in
@@ -294,7 +294,7 @@ Public Class frmToolManagement
                                         ' with its own message. In all-tools mode only the summary
                                         ' after the loop reports completion.
                                         If Me.cmbExportRange.SelectedIndex = 0 Then
-                                            If ExportTo = eToolLocation.eServer Then
+                                            If ExportTo = eToolLocation.tlServer Then
                                                 ShowMessagebox(Base.Language.GetText("msgExportDoneServer", "Export zum Server abgeschlossen!"), "Export", MessageBoxButtons.AbortRetryIgnore)
                                             Else
                                                 ShowMessagebox(Base.Language.GetText("msgExportDone", "Export abgeschlossen"), "Export", MessageBoxButtons.AbortRetryIgnore)
@@ -303,12 +303,12 @@ Public Class frmToolManagement
                                         End If
                                     Else
                                         If Me.cmbExportRange.SelectedIndex = 0 Then
-                                            If ExportTo = eToolLocation.eServer Then
+                                            If ExportTo = eToolLocation.tlServer Then
                                                 ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText, "Export", MessageBoxButtons.AbortRetryIgnore)
                                             Else
                                                 ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen"), "Export", MessageBoxButtons.AbortRetryIgnore)
                                             End If
-                                            If ToolFile.Location = eToolLocation.eServer Then
+                                            If ToolFile.Location = eToolLocation.tlServer Then
                                                 Base.UdpDiscovery.ClearList()
                                             End If
                                             Exit For
@@ -323,14 +323,14 @@ Public Class frmToolManagement
                                     If msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYes Or msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYesWithAll Then
                                         If ToolFile.CopyTo(ExportTo, False) = True Then
                                             If Me.cmbExportRange.SelectedIndex = 0 Then
-                                                If ToolFile.Location = eToolLocation.eServer Then
+                                                If ToolFile.Location = eToolLocation.tlServer Then
                                                     ShowMessagebox(Base.Language.GetText("msgExportDoneServer", "Export zum Server abgeschlossen!"), "Export", MessageBoxButtons.AbortRetryIgnore)
                                                 Else
                                                     ShowMessagebox(Base.Language.GetText("msgExportDone", "Export abgeschlossen"), "Export", MessageBoxButtons.AbortRetryIgnore)
                                                 End If
                                             End If
                                         Else
-                                            If ToolFile.Location = eToolLocation.eServer Then
+                                            If ToolFile.Location = eToolLocation.tlServer Then
                                                 ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText, "Export", MessageBoxButtons.AbortRetryIgnore)
                                             End If
                                         End If
@@ -341,7 +341,7 @@ Public Class frmToolManagement
                                         Exit For
                                     End If
                                 Else
-                                    If ToolFile.CopyTo(ExportTo, False) = False AndAlso ToolFile.Location = eToolLocation.eServer Then
+                                    If ToolFile.CopyTo(ExportTo, False) = False AndAlso ToolFile.Location = eToolLocation.tlServer Then
                                         ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText & " - " & ToolFile.Toolname, "Export", MessageBoxButtons.AbortRetryIgnore)
                                     End If
                                 End If
@@ -354,7 +354,7 @@ Public Class frmToolManagement
                         ' The summary message is shown only for the all-tools range; the
                         ' single-tool case already reported inside the loop.
                         If Me.cmbExportRange.SelectedIndex = 1 Then
-                            If ExportTo = eToolLocation.eServer Then
+                            If ExportTo = eToolLocation.tlServer Then
                                 ShowMessagebox(Base.Language.GetText("msgExportDoneServer", "Export zum Server abgeschlossen!"), "Export", MessageBoxButtons.AbortRetryIgnore)
                             Else
                                 ShowMessagebox(Base.Language.GetText("msgExportDone", "Export abgeschlossen"), "Export", MessageBoxButtons.AbortRetryIgnore)
@@ -406,7 +406,7 @@ Public Class frmToolManagement
             ' The settings dialog runs modally; this dialog closes after it returns.
             Case "BTNTOOLEDIT"
                 Dim frm As New frmToolSettings
-                frm.ShowToolSettingsDialog(Base.Tools.ActiveTool, Base.SystemState.OperationMode = eOperationMode.eSimulResp, False)
+                frm.ShowToolSettingsDialog(Base.Tools.ActiveTool, Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn, False)
                 Me.m_DialogResult = Windows.Forms.DialogResult.Cancel
                 Me.Close()
 
@@ -473,7 +473,7 @@ Public Class frmToolManagement
             Base.Tools.ActiveTool = Base.Tools.GetLocalToolByFilename(Toolname)
 
             Dim frm As New frmToolSettings
-            frm.ShowToolSettingsDialog(Base.Tools.ActiveTool, Base.SystemState.OperationMode = eOperationMode.eSimulResp, True)
+            frm.ShowToolSettingsDialog(Base.Tools.ActiveTool, Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn, True)
 
             Me.m_DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
@@ -505,17 +505,17 @@ Public Class frmToolManagement
         With Me.cmdExportDestination
             .ItemsClear()
             If Base.Tools.isUSBStickAvailable Then
-                .ItemAdd(New comboBoxEntry(Base.Language.GetText("ToolLocationUSB", "Extern (USB)"), eToolLocation.eUSB))
+                .ItemAdd(New comboBoxEntry(Base.Language.GetText("ToolLocationUSB", "Extern (USB)"), eToolLocation.tlUSB))
             End If
 
             If Base.Tools.isToolServerAvailable Then
-                .ItemAdd(New comboBoxEntry(Base.Language.GetText("ToolLocationServer", "Server"), eToolLocation.eServer))
+                .ItemAdd(New comboBoxEntry(Base.Language.GetText("ToolLocationServer", "Server"), eToolLocation.tlServer))
             End If
 
             ' With no USB stick and no server, a placeholder entry is shown and Enter and search
             ' are disabled, so export cannot start without a target.
             If .ItemsCount = 0 Then
-                .ItemAdd(New comboBoxEntry(Base.Language.GetText("ToolLocationNoDestination", "Kein Medium vorhanden"), eToolLocation.eLocal))
+                .ItemAdd(New comboBoxEntry(Base.Language.GetText("ToolLocationNoDestination", "Kein Medium vorhanden"), eToolLocation.tlLocal))
                 Me.btnEnter.Enabled = False
                 Me.btnSearchExport.Enabled = False
             Else
@@ -546,28 +546,28 @@ Public Class frmToolManagement
             .ItemsClear()
             If Base.SystemSettings.UseOnlyServerTools And Base.Tools.isToolServerAvailable Then
                 .ItemAdd(Base.Language.GetText("ToolLocationServer", "Server"))
-                m_index(0) = eToolLocation.eServer
-                m_index(1) = eToolLocation.NotExist
-                m_index(2) = eToolLocation.NotExist
+                m_index(0) = eToolLocation.tlServer
+                m_index(1) = eToolLocation.tlNone
+                m_index(2) = eToolLocation.tlNone
 
                 .SelectedIndex = 0
             Else
                 .ItemAdd(Base.Language.GetText("ToolLocationLocal", "Lokal") & " (SN:" & Base.SystemSettings.SerialNumber & ")")
-                m_index(0) = eToolLocation.eLocal
-                m_index(1) = eToolLocation.NotExist
-                m_index(2) = eToolLocation.NotExist
+                m_index(0) = eToolLocation.tlLocal
+                m_index(1) = eToolLocation.tlNone
+                m_index(2) = eToolLocation.tlNone
 
                 If Base.Tools.isToolServerAvailable And isLoad Then
                     .ItemAdd(Base.Language.GetText("ToolLocationServer", "Server"))
-                    m_index(1) = eToolLocation.eServer
+                    m_index(1) = eToolLocation.tlServer
                 End If
 
                 If Base.Tools.isUSBStickAvailable Then
                     .ItemAdd(Base.Language.GetText("ToolLocationUSB", "Extern (USB)"))
-                    If m_index(1) = eToolLocation.NotExist Then
-                        m_index(1) = eToolLocation.eUSB
+                    If m_index(1) = eToolLocation.tlNone Then
+                        m_index(1) = eToolLocation.tlUSB
                     Else
-                        m_index(2) = eToolLocation.eUSB
+                        m_index(2) = eToolLocation.tlUSB
                     End If
                 End If
 
@@ -581,7 +581,7 @@ Public Class frmToolManagement
     End Sub
 
     Private Sub InitToolList()
-        Dim Location As eToolLocation = eToolLocation.eLocal
+        Dim Location As eToolLocation = eToolLocation.tlLocal
 
         ' Any failure of the index lookup leaves Location at eLocal.
         Try
@@ -599,10 +599,10 @@ Public Class frmToolManagement
                 Me.labImportAll.Visible = True
 
                 Select Case Location
-                    Case eToolLocation.eServer
+                    Case eToolLocation.tlServer
                         Me.chkImportAll.Enabled = True
 
-                    Case eToolLocation.eUSB
+                    Case eToolLocation.tlUSB
                         Me.chkImportAll.Enabled = True
 
                     Case Else
@@ -623,7 +623,7 @@ Public Class frmToolManagement
                 result = True
                 ' In delete mode the active tool and the device default tool are left out of the
                 ' local list, so neither can be selected for deletion.
-                If Me.m_FormMode = eFormMode.frmDelete And ToolItem.Location = eToolLocation.eLocal Then
+                If Me.m_FormMode = eFormMode.frmDelete And ToolItem.Location = eToolLocation.tlLocal Then
                     If HasSameName(ToolItem.Filename, Base.Tools.ActiveTool.Filename) Or HasSameName(ToolItem.Filename, Base.Tools.DeviceDefaultToolFileName) Then
                         result = False
                     End If
@@ -631,7 +631,7 @@ Public Class frmToolManagement
 
                 ' When loading from USB or server, a file matching the device default tool name is
                 ' not offered.
-                If Me.m_FormMode = eFormMode.fmLoad And (ToolItem.Location = eToolLocation.eUSB Or ToolItem.Location = eToolLocation.eServer) Then
+                If Me.m_FormMode = eFormMode.fmLoad And (ToolItem.Location = eToolLocation.tlUSB Or ToolItem.Location = eToolLocation.tlServer) Then
                     If HasSameName(ToolItem.Filename, Base.Tools.DeviceDefaultToolFileName) Then
                         result = False
                     End If
@@ -771,7 +771,7 @@ Public Class frmToolManagement
     End Sub
 
     Private Sub btnHelp_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        ShowHelpBox(eHelpTyp.ActiveToolScreen)
+        ShowHelpBox(eHelpTyp.htToolManagement)
     End Sub
 
     Private Sub cmbToolLocations_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbToolLocations.Click

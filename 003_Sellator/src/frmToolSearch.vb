@@ -66,7 +66,7 @@ Public Class frmToolSearch
         ' Non-default TelroZo Files NOT show as new tool
         Dim addit As Boolean = True
 
-        If (itm.Location = eToolLocation.Device) Or (itm.Location = eToolLocation.USB) Then
+        If (itm.Location = eToolLocation.tlLocal) Or (itm.Location = eToolLocation.tlUSB) Then
           ' At Device and USB, the default tool file is hidden. Names are compared ignoring case
           ' and extension.
           If (HasSameName(itm.Filename, clsMain.Base.Tools.DeviceDefaultToolFileName)) Then

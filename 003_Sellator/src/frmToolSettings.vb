@@ -60,7 +60,7 @@ Public Class frmToolSettings
             m_NVSSettings.cmbNVSType.Enabled = False
         Else
             ' Offered only for the default tool and for Superuser or higher.
-            btnResetZonesToDefaults.Visible = m_Tool.isDefaultTool And clsMain.Base.UserLevel >= eUserLevel.Superuser
+            btnResetZonesToDefaults.Visible = m_Tool.isDefaultTool And clsMain.Base.UserLevel >= eUserLevel.ulLevelZero
         End If
         ' Shrinks the form to the first panel and the bottom buttons and centres it on the primary
         ' screen. At 96 DPI this gives width 3 + 680 + 2 = 685 and height 332 + 60 + 5 = 397.
@@ -118,7 +118,7 @@ Public Class frmToolSettings
                 ' Runs after the swap so the range is ordered. Only zones of type Zone get their
                 ' setpoint pulled into MinTemp..MaxTemp; other zone types keep theirs.
                 For Each ActualZone In .Zones
-                    If ActualZone.ZoneTyp = SellatorBase.eZoneTyp.Zone Then
+                    If ActualZone.ZoneTyp = SellatorBase.eZoneTyp.ztRegulation Then
                         If ActualZone.TempSetPoint(False) < .MinTemp Then
                             ActualZone.TempSetPoint(False) = .MinTemp
                         ElseIf ActualZone.TempSetPoint(False) > .MaxTemp Then
@@ -389,7 +389,7 @@ Public Class frmToolSettings
     End Sub
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        clsMain.ShowHelpBox(SellatorBase.eHelpTyp.GrundEinstellungen)
+        clsMain.ShowHelpBox(SellatorBase.eHelpTyp.htToolSetting)
     End Sub
 
     Private Sub cmdPictureDialog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPictureDialog.Click

@@ -59,7 +59,7 @@ Public Class frmZoneDialog
         m_DialogType = Type
         m_ActualZoneNo = CurrentZone.No
         m_ActualZone = CurrentZone
-        If CurrentZone.ZoneTyp = SellatorBase.eZoneTyp.Monitoring Then
+        If CurrentZone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring Then
             m_LeastOneMonitoringZoneDisplay = True
         End If
         '[Heatupforward Combo initialisieren]
@@ -142,7 +142,7 @@ Public Class frmZoneDialog
                             If .Value <> Zone.TempSetPointDisplay Then
                                 ' The index argument is True only at the normal user level. The
                                 ' logbook entry below reads the stored value through index False.
-                                Zone.TempSetPoint(Base.UserLevel = SellatorBase.eUserLevel.ulNormalLevel) = Base.GetSystemTemp((.Value))
+                                Zone.TempSetPoint(Base.UserLevel = SellatorBase.eUserLevel.ulLevelZero) = Base.GetSystemTemp((.Value))
                                 If isLOGBOOKFeatureEnabled Then
                                     If Base.SystemState.isSystemReadyToLOG Then
                                         If Zone.isActiv Then
@@ -153,8 +153,8 @@ Public Class frmZoneDialog
                             End If
                             ' Monitoring alarm action and limits are stored only from ulUnderShop
                             ' upward, whatever was entered in the dialog.
-                            If .ZoneType = SellatorBase.eZoneTyp.Monitoring Then
-                                If Base.UserLevel >= SellatorBase.eUserLevel.ulUnderShop Then
+                            If .ZoneType = SellatorBase.eZoneTyp.ztMonitoring Then
+                                If Base.UserLevel >= SellatorBase.eUserLevel.ulUser Then
                                     Zone.MonitoringZoneAlarmAction = .MonitoringZoneAlarmAction
                                     If .MonitoringZoneAlarmAction = SellatorBase.eMonitoringZoneAlarmAction.Alarm2 Then
                                         ' Counts zones set to Alarm2. This drives the ALARM 2 hint
@@ -220,10 +220,10 @@ Public Class frmZoneDialog
                             ' key. It is cleared before the comparison below, so "Mon" never
                             ' reaches Zone.GroupKey.
                             If .GroupKey = MonitoringZoneString Then
-                                Zone.ZoneTyp = SellatorBase.eZoneTyp.Monitoring
+                                Zone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring
                                 .GroupKey = ""
                             Else
-                                Zone.ZoneTyp = SellatorBase.eZoneTyp.Normal
+                                Zone.ZoneTyp = SellatorBase.eZoneTyp.ztRegulation
                             End If
                             If .GroupKey <> Zone.GroupKey Then
                                 Zone.GroupKey = .GroupKey
@@ -263,7 +263,7 @@ Public Class frmZoneDialog
         If iMonZoneOffCount > 0 Then
             If m_DialogType = eDialogType.dtTempSetPoint Then
                 If m_LeastOneMonitoringZoneDisplay Then
-                    If Base.SystemSettings.AlarmContactTwoUse <> SellatorBase.eAlarmContactTwoUse.auMonitoringZoneAlarm Then
+                    If Base.SystemSettings.AlarmContactTwoUse <> SellatorBase.eAlarmContactTwoUse.MonitorZones Then
                         clsMain.ShowMessagebox(Base.Language.GetText("msgAlarm2ForMonitorZones", "Bitte im System Menü die Einstellung für ALARM 2 anpassen!"), Base.Language.GetText("titleAlarm2ForMonZones", "Verwendung Alarm 2 für Monitor Zonen"), MessageBoxButtons.OK)
                     End If
                 End If
@@ -291,7 +291,7 @@ Public Class frmZoneDialog
                 ' Monitoring zones get the pseudo group key for every dialog type.
                 ' HandleMainAction uses it to hide the phase connector and to disable the group
                 ' settings button.
-                If Zone.ZoneTyp = SellatorBase.eZoneTyp.Monitoring Then
+                If Zone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring Then
                     .GroupKey = MonitoringZoneString
                 End If
                 'Values'
@@ -328,7 +328,7 @@ Public Class frmZoneDialog
                         .Value = Base.SystemSettings.GetDisplayZoneNo(Zone.ParallelZoneNo)
                     Case eDialogType.dtGroup
                         .GroupKey = Zone.GroupKey
-                        If Zone.ZoneTyp = SellatorBase.eZoneTyp.Monitoring Then
+                        If Zone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring Then
                             .GroupKey = MonitoringZoneString
                             Me.chkLeakControl.Visible = False
                         Else
@@ -418,7 +418,7 @@ Public Class frmZoneDialog
                     .ButtonGroupVisible = True
                     .ButtonAllVisible = True
                     .ButtonOnOffVisible = True
-                    .ButtonAdaptionVisible = Base.UserLevel >= SellatorBase.eUserLevel.ulUnderShop
+                    .ButtonAdaptionVisible = Base.UserLevel >= SellatorBase.eUserLevel.ulUser
                     .ShowDecimalDelimiter = False
                 End With
                 panCtrl_1.Visible = True
@@ -523,7 +523,7 @@ Public Class frmZoneDialog
                 labValueRange.Text = "A..H,J,K"
                 panCtrl_3.Visible = True
                 ' Uses the active tool's heat-up type, not m_Tool.
-                If Base.Tools.ActiveTool.HeatupType <> Tool.eHeatupType.htForwardWithLevel Then
+                If Base.Tools.ActiveTool.HeatupType <> Tool.eHeatupType.GroupHeatupForward Then
                     labHeatupForwardLevel.Visible = False
                     cmbHeatupForwardLevel.Visible = False
                 Else
@@ -534,8 +534,8 @@ Public Class frmZoneDialog
                 labValueDescription.Text = Base.Language.GetText("ZoneDialogZoneName", "Name")
                 labValueRange.Text = ""
                 panCtrl_4.Visible = True
-                btnAddDict.Enabled = Base.UserLevel >= SellatorBase.eUserLevel.ulUnderShop
-                btnDictClear.Enabled = Base.UserLevel >= SellatorBase.eUserLevel.ulUnderShop
+                btnAddDict.Enabled = Base.UserLevel >= SellatorBase.eUserLevel.ulUser
+                btnDictClear.Enabled = Base.UserLevel >= SellatorBase.eUserLevel.ulUser
                 txtValue.Left = btnBack.Left
                 txtValue.Width = btnForward.Left + btnForward.Width - btnBack.Left
                 labValueRange.Visible = False
@@ -620,7 +620,7 @@ Public Class frmZoneDialog
                 ' For monitoring zones the values live in the txtMonitoring inputs, not the
                 ' keypad, so they are read back before the zone can change. CInt needs each text
                 ' to be numeric.
-                If m_ActualZone.DialogTempValues.ZoneType = SellatorBase.eZoneTyp.Monitoring Then
+                If m_ActualZone.DialogTempValues.ZoneType = SellatorBase.eZoneTyp.ztMonitoring Then
                     m_ActualZone.DialogTempValues.Value = CInt(txtMonitoringSet.Text)
                     m_ActualZone.DialogTempValues.TempMonitoringUpper = CInt(txtMonitoringUpper.Text)
                     m_ActualZone.DialogTempValues.TempMonitoringLower = CInt(txtMonitoringLower.Text)
@@ -655,7 +655,7 @@ Public Class frmZoneDialog
 
         m_ActualZone = m_Tool.Zones.Item(m_ActualZoneNo - 1)
         m_LeastOneMonitoringZoneDisplay = False
-        If m_ActualZone.ZoneTyp = SellatorBase.eZoneTyp.Monitoring Then
+        If m_ActualZone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring Then
             m_LeastOneMonitoringZoneDisplay = True
         End If
 
@@ -672,7 +672,7 @@ Public Class frmZoneDialog
         btnOff.Enabled = m_ActualZone.DialogTempValues.AdjusterMode
 
         '' 3.Update der AnzeigeElemente '' 
-        If m_DialogType = eDialogType.dtTempSetPoint And m_ActualZone.ZoneTyp = SellatorBase.eZoneTyp.Monitoring Then
+        If m_DialogType = eDialogType.dtTempSetPoint And m_ActualZone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring Then
             panCtrl_1.Visible = False
             panCtrl_5.Visible = True
             txtValue.Visible = False
@@ -683,10 +683,10 @@ Public Class frmZoneDialog
             txtMonitoringUpper.EnableAutoEdit(m_ActualZone.Caption, Base.SystemSettings.TempUnitString, m_ActualZone.DialogTempValues.TempMonitoringUpper, False, 0, Base.GetDisplayTempDiffOnly(99), False)
             txtMonitoringLower.EnableAutoEdit(m_ActualZone.Caption, Base.SystemSettings.TempUnitString, m_ActualZone.DialogTempValues.TempMonitoringLower, False, 0, Base.GetDisplayTempDiffOnly(99), False)
             ' Limits and alarm action are editable only above the normal user level.
-            txtMonitoringUpper.Enabled = Base.UserLevel > SellatorBase.eUserLevel.ulNormalLevel
-            txtMonitoringLower.Enabled = Base.UserLevel > SellatorBase.eUserLevel.ulNormalLevel
+            txtMonitoringUpper.Enabled = Base.UserLevel > SellatorBase.eUserLevel.ulLevelZero
+            txtMonitoringLower.Enabled = Base.UserLevel > SellatorBase.eUserLevel.ulLevelZero
             optMonitoringAction.SelectedIndex = m_ActualZone.DialogTempValues.MonitoringZoneAlarmAction
-            optMonitoringAction.Enabled = Base.UserLevel > SellatorBase.eUserLevel.ulNormalLevel
+            optMonitoringAction.Enabled = Base.UserLevel > SellatorBase.eUserLevel.ulLevelZero
         Else
             panCtrl_1.Visible = True
             panCtrl_5.Visible = False
@@ -768,7 +768,7 @@ Public Class frmZoneDialog
             Select Case m_DialogType
                 Case eDialogType.dtTempSetPoint, eDialogType.dtTempBoost, eDialogType.dtTempReduction, eDialogType.dtTempOffset, eDialogType.dtRateLevel, eDialogType.dtParallelZone, eDialogType.dtParameter_P, eDialogType.dtParameter_I, eDialogType.dtParameter_D, eDialogType.dtCurrentSetpoint, eDialogType.dtTempUpperLevel, eDialogType.dtTempLowerLevel
                     txtValue.Text = .DialogTempValues.Value.ToString
-                    If .ZoneTyp = SellatorBase.eZoneTyp.Monitoring Then
+                    If .ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring Then
                         txtMonitoringSet.Text = .DialogTempValues.Value.ToString
                         txtMonitoringLower.Text = .DialogTempValues.TempMonitoringLower.ToString
                         txtMonitoringUpper.Text = .DialogTempValues.TempMonitoringUpper.ToString
@@ -916,7 +916,7 @@ Public Class frmZoneDialog
                 Case Else
                     ' The monitoring set-point view hides the keypad, so its range check is
                     ' skipped there.
-                    If Not (m_DialogType = eDialogType.dtTempSetPoint And m_ActualZone.ZoneTyp = SellatorBase.eZoneTyp.Monitoring) Then
+                    If Not (m_DialogType = eDialogType.dtTempSetPoint And m_ActualZone.ZoneTyp = SellatorBase.eZoneTyp.ztMonitoring) Then
                         If Not m_DialogType = eDialogType.dtGroup And NumericKeyboard.isValueOutOfRange Then
                             clsMain.ShowMessagebox(Base.Language.GetText("msgOutOfRange", "Wert außerhalb des Bereiches!"), Base.Language.GetText("msgHeaderOutOfRange", "Bitte Eingabe überprüfen"), MessageBoxButtons.OK)
                             Return
@@ -924,7 +924,7 @@ Public Class frmZoneDialog
                     End If
                     ' Captures the monitoring inputs before Enter closes the form, so the last
                     ' edits reach the OK loop.
-                    If m_ActualZone.DialogTempValues.ZoneType = SellatorBase.eZoneTyp.Monitoring Then
+                    If m_ActualZone.DialogTempValues.ZoneType = SellatorBase.eZoneTyp.ztMonitoring Then
                         m_ActualZone.DialogTempValues.Value = CInt(txtMonitoringSet.Text)
                         m_ActualZone.DialogTempValues.TempMonitoringUpper = CInt(txtMonitoringUpper.Text)
                         m_ActualZone.DialogTempValues.TempMonitoringLower = CInt(txtMonitoringLower.Text)
