@@ -42,16 +42,16 @@ Public Class frmSlaveMain
     End Sub
 
     Private Sub InitKernel()
-        Dim codeBase As String = System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
+        Dim codeBase As String = System.Reflection.Assembly.GetExecutingAssembly.Location
         If codeBase.Substring(0, 5).ToUpper() = "FILE:" Then
             codeBase = codeBase.Substring(8)
         End If
         Dim clsDir As New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(codeBase))
-        Sellator.clsMain.Base = New Sellator.SellatorBase(clsDir, Sellator.SellatorBase.ePlattformType.CashTeller, True)
+        Sellator.clsMain.Base = New Sellator.SellatorBase(clsDir, Sellator.SellatorBase.ePlattformType.WindowsCE, True)
     End Sub
 
     Private Sub InitUDP()
-        Sellator.clsMain.Base.UdpDiscovery.MyFeatures = Sellator.DiscoveryData.Features.CanSlave Or Sellator.DiscoveryData.Features.LCC
+        Sellator.clsMain.Base.UdpDiscovery.MyFeatures = Sellator.DiscoveryData.Features.SlaveSearching Or Sellator.DiscoveryData.Features.SellatorGerät
     End Sub
 #End Region
 
@@ -86,9 +86,9 @@ Public Class frmSlaveMain
                 Status = "Connected"
             Case Sellator.NetworkPairing.NetworkPairingStatus.Disconnected
                 Status = "Error: Disconnected"
-            Case Sellator.NetworkPairing.NetworkPairingStatus.WaitingForConnection
+            Case Sellator.NetworkPairing.NetworkPairingStatus.NotSet
                 Status = "Waiting for connection"
-            Case Sellator.NetworkPairing.NetworkPairingStatus.NoSlave
+            Case Sellator.NetworkPairing.NetworkPairingStatus.SoloMode
                 Status = "???"
         End Select
 
@@ -144,9 +144,9 @@ Public Class frmSlaveMain
         ' The event can still arrive while the form closes. Skip the GUI work once it is disposed.
         If Not Me.IsDisposed Then
             If status = Sellator.NetworkPairing.NetworkPairingStatus.Connected Then
-                ' Swaps CanSlave for IsSlave in the advertised flags and keeps every other flag,
-                ' such as LCC.
-                Sellator.clsMain.Base.UdpDiscovery.MyFeatures = (Sellator.clsMain.Base.UdpDiscovery.MyFeatures And Not Sellator.DiscoveryData.Features.CanSlave) Or Sellator.DiscoveryData.Features.IsSlave
+                ' Swaps SlaveSearching for Slave in the advertised flags and keeps every other flag,
+                ' such as SellatorGerät.
+                Sellator.clsMain.Base.UdpDiscovery.MyFeatures = (Sellator.clsMain.Base.UdpDiscovery.MyFeatures And Not Sellator.DiscoveryData.Features.SlaveSearching) Or Sellator.DiscoveryData.Features.Slave
                 If Button2.InvokeRequired Then
                     Me.Invoke(New ActivateButtonDelegate(AddressOf ActivateButton), False)
                 Else
