@@ -73,6 +73,27 @@ Public Class SellatorTempWriter
     End Enum
 
     Private m_Lock As New Object()
+
+    ''' <summary>
+    ''' Six curves with their pens, brushes and zone buttons; the axes start 60 px from the left and
+    ''' 50 px from the bottom, under a 40 px top border and beside a 40 px right border. The draw
+    ''' thread renders into the buffer for the life of the control.
+    ''' </summary>
+    Public Sub New()
+        ReDim m_PenCurves(5), m_BrushCurves(5), m_BtnZone(5), m_CopyBtnName(5), m_CopyBtnVisible(5), m_CopyBtnEnable(5)
+        m_TempScaleList = New List(Of Integer)
+        m_TimeScaleList = New List(Of Integer)
+        CreateDrawingObjects()
+        FillScaleList()
+        m_FontAxis = New Font("Arial", 8 * clsMain.GlobalScale.Height, FontStyle.Regular)
+        m_FontMenu = New Font("Arial", 10 * clsMain.GlobalScale.Height, FontStyle.Bold)
+        m_AxisLeftStart = New Point(60, 50)
+        m_BorderTop = 40
+        m_BorderRight = 40
+        DrawThread = New Thread(AddressOf DrawThreadMethod)
+        DrawThread.IsBackground = True
+        DrawThread.Start()
+    End Sub
     Public Sub SystemBeat()
         Invalidate()
     End Sub

@@ -190,11 +190,14 @@ Public Module clsMain
         AddHandler a.UnhandledException, AddressOf GeneralErrorHandler
 
         clsMain.IsDesignTime = False
+        ' The forms are laid out for the panel's 800 x 600 screen and scaled to the screen at hand.
+        GlobalSize = Screen.PrimaryScreen.Bounds.Size
+        GlobalScale = New SizeF(GlobalSize.Width / 800.0F, GlobalSize.Height / 600.0F)
 
         Dim doMasterclear As Boolean = False
 
         'GetCurrentInstalldirectory
-        strInstallDir = System.Reflection.Assembly.GetExecutingAssembly.GetName().CodeBase
+        strInstallDir = System.Reflection.Assembly.GetExecutingAssembly.Location
         If strInstallDir.Substring(0, 5).ToUpper = "FILE:" Then  'to handle COREDLL.EXE 1.0
             strInstallDir = strInstallDir.Substring(8)
         End If
@@ -281,6 +284,8 @@ Public Module clsMain
 
         ' The mould doctor feature is off on both of these installation types.
         isSellatorMouldDoctorFeatureEnabled = Not Base.isZENNOTROInstallation And Not Base.isEVNEVEXInstallation
+        isSellatorPictureViewFeatureEnabled = True
+        isLOGBOOKFeatureEnabled = True
 
 
         ' Keeps mains, language, protocol, device ID, network, sensor type and temperature unit

@@ -376,7 +376,7 @@ Partial Public Class frmMain
     ''' The NVS controller is shut down before the protocol connections are closed. Each one is
     ''' closed only if it exists.
     ''' </summary>
-    Private Sub frmMain_Closed(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub frmMain_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
         If Not (m_Hardware.NVSController Is Nothing) Then
             m_Hardware.NVSController.ShutDown()
         End If

@@ -28,7 +28,7 @@ Partial Public Class frmMain
 
 #Region "Methods"
 
-    Private Sub frmMain_Load(sender As Object, e As EventArgs)
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
 
         ' Any exception from a registry write or a port open leaves this block at once, so later

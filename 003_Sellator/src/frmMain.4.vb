@@ -540,7 +540,7 @@ Partial Public Class frmMain
         clsMain.Base.ProtokollLog.Log("Started:" + Chr(9) + m_ClientProtocolSerial.ToString())
 
         'Set registry settings for COM2 (RS232 or RS485)
-        Dim SerialKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("\drivers\builtin\Serial1", True)
+        Dim SerialKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("drivers\builtin\Serial1", True)
         If SerialKey IsNot Nothing Then
           ' The RS485 flag and the driver DLL are chosen together from the protocol's interface
           ' type.

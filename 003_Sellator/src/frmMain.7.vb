@@ -330,7 +330,7 @@ Partial Public Class frmMain
     Private Sub m_SellatorTempWriter_ZoneClick(ByVal CurrentZone As Zone, ByVal ColumnType As eColumnType) Handles m_SellatorTempWriter.ZoneClick, m_SellatorDMS.ZoneClick
         If CurrentZone IsNot Nothing Then HandleZoneClick(CurrentZone, ColumnType)
     End Sub
-    Private Sub frmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         If m_SellatorGridMain IsNot Nothing Then
             With m_SellatorGridMain
                 .Location = New System.Drawing.Point(0, 0)
@@ -395,7 +395,7 @@ Partial Public Class frmMain
 #Region "Private Methods"
     Private Sub CheckForNVSIP()
 
-        Dim myLocation As String = [Assembly].GetExecutingAssembly().GetName().CodeBase
+        Dim myLocation As String = [Assembly].GetExecutingAssembly().Location
 
         ' Get rid off the FILE: to make things work properly
         If myLocation.Substring(0, 5).ToUpper() = "FILE:" Then

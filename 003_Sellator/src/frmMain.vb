@@ -231,6 +231,18 @@ Partial Public Class frmMain
     Private ReadOnly m_Elotech As Elotech
     Private ReadOnly m_Engel As Engel
 
+    Public Sub New()
+        InitializeComponent()
+        m_SellatorModbus = New SellatorModbus(Me)
+        m_Fanuc = New FANUC(Me)
+        m_Arburg = New Arburg(Me)
+        m_Elotech = New Elotech(Me)
+        m_Engel = New Engel(Me)
+        m_DiagnosticDialog = New frmDiagnosticDialog(Me)
+        AddHandler clsMain.Base.OPCUAAction, AddressOf HandleOPCUAActionInvoker
+        AddHandler clsMain.Base.ToolClient.ToolClientEvent, AddressOf ToolClientEventHandler
+    End Sub
+
     ' RFID Reader
     Private m_RFIDPorts() As System.IO.Ports.SerialPort
     Private m_RFID As String

@@ -48,7 +48,7 @@ Public Class NetTools
     Public Sub GetLocalIPAddress(ByRef IP As String, ByRef SubNetMask As String, ByRef isDHCP As Boolean)
 
         Dim TCPIP As Microsoft.Win32.RegistryKey
-        TCPIP = Registry.LocalMachine.OpenSubKey("Comm\\ETHNETA1\\Parms\\TcpIp", True)
+        TCPIP = Registry.LocalMachine.CreateSubKey("Comm\\ETHNETA1\\Parms\\TcpIp")
 
         ' A missing EnableDHCP value reads as Nothing, and CInt turns that into 0, so it counts as
         ' False.
@@ -115,7 +115,7 @@ Public Class NetTools
     ''' </summary>
     Public Sub SetLocalIPAddress(ByVal IP As String, ByVal Subnet As String, ByVal isDHCP As Boolean)
         Dim TCPIP As Microsoft.Win32.RegistryKey
-        TCPIP = Registry.LocalMachine.OpenSubKey("Comm\\ETHNETA1\\Parms\\TcpIp", True)
+        TCPIP = Registry.LocalMachine.CreateSubKey("Comm\\ETHNETA1\\Parms\\TcpIp")
 
         TCPIP.SetValue("EnableDHCP", IIf(isDHCP, 1, 0))
         TCPIP.SetValue("IpAddress", IP)
@@ -134,7 +134,7 @@ Public Class NetTools
     End Sub
     Public Function ReadDefaultGateway() As String
         Dim TCPIP As Microsoft.Win32.RegistryKey
-        TCPIP = Registry.LocalMachine.OpenSubKey("Comm\\ETHNETA1\\Parms\\TcpIp", True)
+        TCPIP = Registry.LocalMachine.CreateSubKey("Comm\\ETHNETA1\\Parms\\TcpIp")
 
         Dim str = "0.0.0.0"
 
@@ -153,7 +153,7 @@ Public Class NetTools
     End Function
     Public Function ReadIsDHCP() As Boolean
         Dim TCPIP As Microsoft.Win32.RegistryKey
-        TCPIP = Registry.LocalMachine.OpenSubKey("Comm\\ETHNETA1\\Parms\\TcpIp", True)
+        TCPIP = Registry.LocalMachine.CreateSubKey("Comm\\ETHNETA1\\Parms\\TcpIp")
 
         ' A missing EnableDHCP value gives False, because CInt(Nothing) is 0.
         Return (CInt(TCPIP.GetValue("EnableDHCP")) = 1)
@@ -161,7 +161,7 @@ Public Class NetTools
 
     Public Sub SetNewDefaultGateway(ByVal newDefaultGateway As String)
         Dim TCPIP As Microsoft.Win32.RegistryKey
-        TCPIP = Registry.LocalMachine.OpenSubKey("Comm\\ETHNETA1\\Parms\\TcpIp", True)
+        TCPIP = Registry.LocalMachine.CreateSubKey("Comm\\ETHNETA1\\Parms\\TcpIp")
 
         TCPIP.SetValue("DefaultGateway", newDefaultGateway)
 
