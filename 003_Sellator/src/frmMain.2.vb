@@ -120,10 +120,10 @@ Partial Public Class frmMain
             ' Parsing starts once more than 13 chars are buffered. At 500 chars or more the buffer
             ' and the last result are discarded, so stray data cannot grow it further.
             If m_RFID_Buffer.Length > 13 And m_RFID_Buffer.Length < 500 Then
-                Dim FoundEndPos As Integer = Buf.IndexOf(vbCr, FoundHeaderPos + 11)
+                Dim FoundEndPos As Integer = Buf.IndexOf(vbCr, FoundHeaderPos + 14)
                 If Not FoundHeaderPos = -1 And Not FoundEndPos = -1 Then
-                    'Headerlücke 11=len(SELLATOR RFID:)
-                    Buf = m_RFID_Buffer.Substring(FoundHeaderPos + 11, FoundEndPos - (FoundHeaderPos + 11))
+                    'Headerlücke 14=len(SELLATOR RFID:)
+                    Buf = m_RFID_Buffer.Substring(FoundHeaderPos + 14, FoundEndPos - (FoundHeaderPos + 14))
                     'Cr weg?
                     m_RFID = Buf
                     If (m_RFID <> "") Then

@@ -153,10 +153,10 @@ Public Class ProtocolSerielOPCUAModbus
                              ZoneRequest.eParameterTyp.ptModbusOPCUA_Variant
 
                             Dim bNameBytes(199) As Byte
-                            ' Text uses two UTF-16 bytes per register. At most 100 bytes are
+                            ' Text uses two UTF-16 bytes per register. At most 200 bytes are
                             ' copied, and the rest of the 200-byte buffer stays zero. Trim(Chr(0))
                             ' then strips those zero characters from both ends.
-                            Buffer.BlockCopy(Command.Data, 0, bNameBytes, 0, Math.Min(Command.Data.Length, 100))
+                            Buffer.BlockCopy(Command.Data, 0, bNameBytes, 0, Math.Min(Command.Data.Length * 2, 200))
                             Dim strName As String = System.Text.Encoding.Unicode.GetString(bNameBytes, 0, bNameBytes.Length)
                             strName = strName.Trim(Chr(0))
 
