@@ -75,6 +75,14 @@ Public Class DMSCtrl
     Public Event InputChanged(ByVal Port As Integer, ByVal isActive As Boolean)
     Public Event NewConnection()
 
+    Public Sub New()
+        m_ToSend = New Queue(Of String)
+        Test_Timer = New System.Windows.Forms.Timer
+        Test_Random = New Random
+        Test_Dic = New Dictionary(Of DMSChannel, Decimal)
+        _DummyDMSData = New DMSData
+    End Sub
+
     Private m_isSimulation As Boolean
     Public Property IsSimulation() As Boolean
         Get

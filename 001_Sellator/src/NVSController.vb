@@ -424,9 +424,8 @@ Public Class NVSController
                 ' reserved
             Case eCommandIdentifier.Ping    ' Statuspaket (Zeit/Weg-Werte usw.)
                 ' The unit's state sits in the upper four bits of byte 1, and the lower bits are
-                ' read below as inputs. For example, 0x21 = 33 gives 33 / 16 = 2.06, which is
-                ' stored as 2 (Ready).
-                m_NVSCurrentStatus.currentState = b(1) / 16
+                ' read below as inputs. For example, 0x2C = 44 gives 44 \ 16 = 2 (Ready).
+                m_NVSCurrentStatus.currentState = b(1) \ 16
 
                 ' fehlercodes
                 ' Error_Type Name="Way"
