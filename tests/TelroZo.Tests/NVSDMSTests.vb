@@ -1,0 +1,203 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports Sellator
+Imports Xunit
+
+''' <summary>
+''' The NVS needle-valve controller (job 16) and the DMS controller (job 17) as TelroZo runs them, against the
+''' stand-in peers on 127.0.0.1 (stubs/NVSPeer, stubs/DMSPeer), reached through the program's own settings.
+''' </summary>
+<Collection("TelroZo")>
+Public Class NVSDMSTests
+    Private ReadOnly Fx As TelroZoFixture
+
+    Public Sub New(ByVal fx As TelroZoFixture)
+        Me.Fx = fx
+    End Sub
+
+    ''' <summary>A touch on a SellatorButton: its release raises Click.</summary>
+    Private Shared Sub Touch(ByVal button As SellatorButton)
+        GetType(SellatorButton).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+    End Sub
+
+    ''' <summary>The active tool with this many NVS channels (time based, with end contacts), switched to as a tool load does.</summary>
+    Private Shared Function UseNVSChannels(ByVal count As Integer) As Tool
+        Dim tool As Tool = Base.Tools.ActiveTool
+        tool.NVSType = Tool.eNVSType.Time_WithEndContacts
+        tool.SetNewNVSChannelCount(count)
+        For i As Integer = 0 To count - 1
+            tool.NVSChannels(i).SetOpenValue(1, 0.1D * (i + 1))
+            tool.NVSChannels(i).SetCloseValue(1, 0.1D * (i + 3))
+        Next
+        Base.Tools.ActiveTool = tool
+        Return tool
+    End Function
+
+    Private Shared Sub EndNVS(ByVal address As String, ByVal type As Tool.eNVSType)
+        Dim tool As Tool = Base.Tools.ActiveTool
+        tool.SetNewNVSChannelCount(0)
+        tool.NVSType = type
+        Base.Tools.ActiveTool = tool
+        Base.SystemSettings.NVSAddress = address
+    End Sub
+
+    <Fact>
+    Public Sub NVSControllerIsConfiguredRunsAndIsSetByHandAndAcknowledged()
+        Dim peer As New NVSPeer.Peer("127.0.0.1", 7350, 8, 30, 0, Nothing)
+        peer.Start()
+        Dim nvs As NVSController = Hardware.NVSController
+        Dim address As String = Base.SystemSettings.NVSAddress
+        Dim type As Tool.eNVSType = Base.Tools.ActiveTool.NVSType
+        Try
+            Base.SystemSettings.NVSAddress = "127.0.0.1"
+            UseNVSChannels(2)
+            Assert.True(TelroZoFixture.Pump(Function() peer.Received.Contains("ready 255") AndAlso nvs.NVSCurrentStatus.currentState = NVSController.eNVSState.Ready, 15))
+            Assert.Contains("config sensor 4000 active 2", peer.Received)
+            Assert.Equal(8, nvs.ChannelCount)
+
+            ' a cycle: the controller stays Ready while its cycle start input is on
+            Assert.True(peer.StartCycle())
+            Assert.True(TelroZoFixture.Pump(Function() nvs.isCycleStarted, 3))
+            Assert.Equal(NVSController.eNVSState.Ready, nvs.NVSCurrentStatus.currentState)
+            Assert.True(TelroZoFixture.Pump(Function() Not nvs.isCycleStarted, 5))
+
+            ' the manual dialog (frmChannelDialog) opens valve 1
+            Assert.True(Base.Logon(SellatorBase.eUserLevel.ulSetupMan, Base.SystemSettings.GetPassword(SellatorBase.eUserLevel.ulSetupMan)))
+            Dim opened As Boolean = False
+            Fx.Main.BeginInvoke(New Action(Sub()
+                                               Dim dlg As frmChannelDialog = Application.OpenForms.OfType(Of frmChannelDialog)().First()
+                                               Try
+                                                   Touch(dlg.btnValveOpen)
+                                                   opened = TelroZoFixture.Pump(Function() peer.IsOpen(1) AndAlso nvs.NVSCurrentStatus.Channel(0).isOpen, 3)
+                                               Finally
+                                                   Touch(dlg.btnExit2)
+                                               End Try
+                                           End Sub))
+            Fx.Main.HandleActions(Fx.Main.btnNVSManual, EventArgs.Empty)
+            Assert.True(opened)
+            Assert.Contains("channel 1 open", peer.Received)
+
+            ' an error of the controller, acknowledged on the main window
+            peer.SetError(NVSController.eErrorCode.MissingOpenValve, 2, 0)
+            Assert.True(TelroZoFixture.Pump(Function() nvs.ErrorType = NVSController.eErrorCode.MissingOpenValve AndAlso nvs.ErrorChannel = 2, 3))
+            Fx.Main.HandleActions(Fx.Main.btnNVSAcknowledge, EventArgs.Empty)
+            Assert.True(TelroZoFixture.Pump(Function() peer.Received.Contains("reset error"), 3))
+            TelroZoFixture.Pump(Function() False, 1)
+            Assert.Equal(NVSController.eErrorCode.NoError, nvs.ErrorType)
+        Finally
+            Base.Logoff()
+            EndNVS(address, type)
+            peer.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NVSControllerOfAnotherVersionGetsThePlcProgramByFtpAndRestarts()
+        ' the panel's PLC programs (System\NVS); the panel found no Version.txt at its start, so its version is 0
+        Dim programs As String = Path.Combine(Fx.Folder.FullName, "System", "NVS")
+        Directory.CreateDirectory(programs)
+        File.WriteAllText(Path.Combine(programs, "DEFAULT.PRG"), "0" & vbLf & "program 750-880" & vbLf)
+        File.WriteAllText(Path.Combine(programs, "DEFAULT.CHK"), "check 750-880" & vbLf)
+        File.WriteAllText(Path.Combine(programs, "750_890_DEFAULT.PRG"), "0" & vbLf & "program 750-890" & vbLf)
+        File.WriteAllText(Path.Combine(programs, "750_890_DEFAULT.CHK"), "check 750-890" & vbLf)
+        Dim plc As String = Path.Combine(Fx.Folder.FullName, "NVSPeer")
+        Dim peer As New NVSPeer.Peer("127.0.0.1", 7350, 8, 30, 3, plc)
+        peer.Start()
+        Dim nvs As NVSController = Hardware.NVSController
+        Dim address As String = Base.SystemSettings.NVSAddress
+        Dim type As Tool.eNVSType = Base.Tools.ActiveTool.NVSType
+        Try
+            Base.SystemSettings.NVSAddress = "127.0.0.1"
+            UseNVSChannels(1)
+            Assert.True(TelroZoFixture.Pump(Function() peer.Received.Contains("restart"), 15))
+            Assert.Equal("0" & vbLf & "program 750-890" & vbLf, File.ReadAllText(Path.Combine(plc, "PLC", "DEFAULT.PRG")))
+            Assert.Equal("check 750-890" & vbLf, File.ReadAllText(Path.Combine(plc, "PLC", "DEFAULT.CHK")))
+            ' the restarted controller runs the new program: the panel connects and configures it again, with no second update
+            Assert.Equal(0, peer.Version)
+            Assert.True(TelroZoFixture.Pump(Function() peer.Received.Reverse().TakeWhile(Function(l) l <> "restart").Contains("ready 255") AndAlso nvs.isConnected, 20))
+            Assert.Single(peer.Received.Where(Function(l) l = "restart"))
+        Finally
+            EndNVS(address, type)
+            peer.Stop()
+            Directory.Delete(programs, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DMSControllerRunsAndItsCurvesAreShownAndExported()
+        Dim peer As New DMSPeer.Peer("127.0.0.1", 7360)
+        peer.Start()
+        Dim address As String = Base.SystemSettings.DMSIpAdress
+        Dim tool As Tool = Base.Tools.ActiveTool
+        Dim data As DMSData = tool.DmsData
+        Dim cycleTime As Integer = data.CycleTime
+        Dim stick As String = Nothing
+        Dim csv As String = Nothing
+        Try
+            Base.SystemSettings.DMSIpAdress = "127.0.0.1"
+            data.CycleTime = 2
+            data.ChannelCount = 2
+            Base.Tools.ActiveTool = tool
+            ' zones off: the device runs; after CycleTime * 50 values the panel ends the cycle (Off) and starts the next
+            Assert.True(TelroZoFixture.Pump(Function() Hardware.DMSCtrl.isConnected AndAlso data.Channels(1).HistoryValuesCopy(0).Count > 100, 10))
+            Assert.Contains("$IHMRUN,0,", peer.Received)
+            Assert.Contains("$IHMRUN,1,", peer.Received)
+            Assert.Equal(CDec(peer.Pressure(2, 60)), data.Channels(1).HistoryValuesCopy(0)(60))
+
+            ' CSV export to the USB stick
+            If Not Base.isUSBStickAvailable Then
+                stick = "/HARD DISK NVSDMSTests"
+                Directory.CreateDirectory(stick)
+            End If
+            Dim view As SellatorDMS = CType(Fx.Main.Controls.Find("SellatorDMS", True)(0), SellatorDMS)
+            Assert.True(view.Export(False))
+            csv = Path.Combine(Base.GetUSBDirName, tool.Name & "_PRESURE_DATA.CSV")
+            Dim lines() As String = File.ReadAllLines(csv)
+            Assert.Equal(";Channel 1;;;Channel 2;;;", lines(0))
+            ' the row of value 60 (1200 ms): current, history 0, history 1 of channel 1, then of channel 2
+            Dim row() As String = lines(3 + 60).Split(";"c)
+            Assert.Equal("1200", row(0))
+            Assert.Equal(peer.Pressure(2, 60).ToString(), row(5))
+        Finally
+            data.ChannelCount = 0
+            data.CycleTime = cycleTime
+            Base.Tools.ActiveTool = tool
+            Base.SystemSettings.DMSIpAdress = address
+            peer.Stop()
+            If csv IsNot Nothing Then File.Delete(csv)
+            If stick IsNot Nothing Then Directory.Delete(stick, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DMSCurveOutsideTheReferenceBandSetsTheDevicesAlarmOutput()
+        Dim peer As New DMSPeer.Peer("127.0.0.1", 7360)
+        peer.Start()
+        Dim address As String = Base.SystemSettings.DMSIpAdress
+        Dim tool As Tool = Base.Tools.ActiveTool
+        Dim data As DMSData = tool.DmsData
+        Dim cycleTime As Integer = data.CycleTime
+        Try
+            Base.SystemSettings.DMSIpAdress = "127.0.0.1"
+            data.CycleTime = 2
+            data.ChannelCount = 1
+            Base.Tools.ActiveTool = tool
+            Assert.True(TelroZoFixture.Pump(Function() data.Channels(0).HistoryValuesCopy(0).Count > 100, 10))
+            ' the reference as frmDMSQuickSelect sets it (the last full cycle), band +-50 bar
+            data.Channels(0).SetCurrentAsReference()
+            Assert.True(TelroZoFixture.Pump(Function() peer.Received.Contains("$IHMSET,1,0,"), 3))
+            Assert.False(peer.Output(1))
+            peer.SetPeak(1, 60)
+            Assert.True(TelroZoFixture.Pump(Function() peer.Output(1), 6))
+            Assert.True(data.RecentBadCurve(1))
+        Finally
+            data.Channels(0).DelCurrentReference()
+            data.ChannelCount = 0
+            data.CycleTime = cycleTime
+            Base.Tools.ActiveTool = tool
+            Base.SystemSettings.DMSIpAdress = address
+            peer.Stop()
+        End Try
+    End Sub
+End Class
