@@ -64,12 +64,16 @@ Public Class DRV_TR4_CB1
     End Enum
 
 
+    ' The board has no diagnostic relay to switch: a request to go into or out of the hardware
+    ' diagnostic is ready at once (StartHardwareDiagnostic, StopHardwareDiagnostic).
+    Private m_DiagnosticStateMachine As DeviceBase.Device.eDiagnosticStateMachine = eDiagnosticStateMachine.NormalModeRunning
+
     Public Overrides Property DiagnosticStateMachine() As DeviceBase.Device.eDiagnosticStateMachine
         Get
-            Throw New NotImplementedException()
+            Return m_DiagnosticStateMachine
         End Get
         Set(ByVal value As DeviceBase.Device.eDiagnosticStateMachine)
-            Throw New NotImplementedException()
+            m_DiagnosticStateMachine = value
         End Set
     End Property
 
@@ -126,16 +130,16 @@ Public Class DRV_TR4_CB1
 
     Public Overrides ReadOnly Property SupportsHardwareDiagnostic() As DeviceBase.Device.eHardwareDiagnosticAvailible
         Get
-            Return eHardwareDiagnosticAvailible.NotAvailable
+            Return eHardwareDiagnosticAvailible.Available
         End Get
     End Property
 
     Public Overrides Sub StartHardwareDiagnostic()
-
+        m_DiagnosticStateMachine = eDiagnosticStateMachine.GoToDiagnosticReady
     End Sub
 
     Public Overrides Sub StopHardwareDiagnostic()
-
+        m_DiagnosticStateMachine = eDiagnosticStateMachine.GoToNormalModeReady
     End Sub
 
     Public Overrides ReadOnly Property HardwareDiagnosticDoneOnce() As Boolean
@@ -329,6 +333,19 @@ Public Class DRV_TR4_CB1
             DefineCANBusIdentifier(CANBusValue.eValueType.vtSoftwareVersion, CANBusValue.eCANBusIdentifier.ID_SOFTWARE_VERSION_REQUEST, eCANBusCommand.Read, eWorkingMode.EnableGetValueFromCanBus, True, 1)
             DefineCANBusIdentifier(CANBusValue.eValueType.vtHardwareVersion, CANBusValue.eCANBusIdentifier.ID_HARDWARE_VERSION_REQUEST, eCANBusCommand.Read, eWorkingMode.EnableGetValueFromCanBus, True, 1)
 
+            ' The regulation's values (PID, rate level and its border, the zone's current and its
+            ' installed current, the error reading) and the mains frequency: the objects after the
+            ' board's own.
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtParameter_P, ID_PARAMETER_P, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtParameter_I, ID_PARAMETER_I, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtParameter_D, ID_PARAMETER_D, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtRateLevel, ID_RATE_LEVEL, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtPowerLimit, ID_POWER_LIMIT, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtCurrent, ID_CURRENT, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 100)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtCurrentInit, ID_CURRENT_INIT, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 100)
+            DefineCANBusIdentifier(CANBusValue.eValueType.DeviceErrorReading, ID_ERROR_READING, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtFrequency, ID_FREQUENCY, eCANBusCommand.ConfigOnlyNoPolling, eWorkingMode.EnableGetValueFromCanBus, False, 1)
+
             CreateZonesDriverValue(CANBusValue.eValueType.vtErrorReset.ToString)
             DefineCANBusIdentifier(CANBusValue.eValueType.vtErrorReset.ToString, CANBusValue.eCANBusIdentifier.ID_RESET_ERROR, eCANBusCommand.ValueUp, eWorkingMode.StartStandby, True, 1)
 
@@ -418,13 +435,22 @@ Public Class DRV_TR4_CB1
     ' write, any other answer carries the value read.
     Private Const CAN_ID_REQUEST As Integer = &H600
     Private Const CAN_ANSWER_WRITE As Byte = &H60
+    Private Const ID_PARAMETER_P As Integer = &H200D
+    Private Const ID_PARAMETER_I As Integer = &H200E
+    Private Const ID_PARAMETER_D As Integer = &H200F
+    Private Const ID_RATE_LEVEL As Integer = &H2010
+    Private Const ID_POWER_LIMIT As Integer = &H2011
+    Private Const ID_CURRENT_INIT As Integer = &H2012
+    Private Const ID_ERROR_READING As Integer = &H2013
+    Private Const ID_FREQUENCY As Integer = &H2014
+    Private Const ID_CURRENT As Integer = &H2015
     Private m_SentRequests As New Dictionary(Of Long, CANBusValue)
 
     ''' <summary>
-    ''' One beat: the version reads, the polls of the zones' actual temperature and status word, the
-    ''' zones' operation modes (Off unless enableAllZonesOutput and the zone is enabled), then every
-    ''' pending read and write goes out, the answers confirm their values, and the zones take the
-    ''' values read. The watchdog goes out once a second.
+    ''' One beat: the version reads, the polls of the zones' actual temperature, status word and
+    ''' current, the zones' operation modes (Off unless enableAllZonesOutput and the zone is enabled),
+    ''' then every pending read and write goes out, the answers confirm their values, and the zones
+    ''' take the values read. The watchdog goes out once a second.
     ''' </summary>
     Public Overrides Sub SystemBeat(ByVal enableAllZonesOutput As Boolean)
         If Not m_InitDone Then Exit Sub
@@ -432,7 +458,7 @@ Public Class DRV_TR4_CB1
         HandleVersionStateMachine()
 
         For Each Zone As DeviceZone In Zones
-            For Each Typ As CANBusValue.eValueType In {CANBusValue.eValueType.vtZoneCurrentTempValue, CANBusValue.eValueType.vtZoneRuntimeStatusWord2}
+            For Each Typ As CANBusValue.eValueType In {CANBusValue.eValueType.vtZoneCurrentTempValue, CANBusValue.eValueType.vtZoneRuntimeStatusWord2, CANBusValue.eValueType.vtCurrent}
                 If Zone.Values.GetPublicValue(Typ).ValueRequestState = CANBusValue.eValueRequestState.rsReady Then
                     Zone.Values.GetPublicValue(Typ).SendReadRequest()
                 End If
@@ -487,6 +513,11 @@ Public Class DRV_TR4_CB1
                 UpdateZoneRuntimeValueTemperatur(Zone, Temp.Value)
             End If
 
+            Dim Current As CANBusValue = Zone.Values.GetPublicValue(CANBusValue.eValueType.vtCurrent)
+            If Current.ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
+                UpdateZoneRuntimeValueCurrent(Zone, Current.Value)
+            End If
+
             Dim Status As CANBusValue = Zone.Values.GetPublicValue(CANBusValue.eValueType.vtZoneRuntimeStatusWord2)
             If Status.ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
                 UpdateZoneRuntimeValueStatusWort2(Zone, CInt(Status.Value))
@@ -497,6 +528,16 @@ Public Class DRV_TR4_CB1
                 UpdateSetZoneError(Zone, DeviceZone.eZoneError.WatchDogFailed, CheckZoneError(Zone, eTR4ZoneErrorFlag.zeWatchDogFailed))
                 If CheckZoneError(Zone, eTR4ZoneErrorFlag.zeAdaptionError) Then
                     UpdateRuntimeValueLastAdaptionResult(Zone, DeviceZone.eAdaptionResult.Failed)
+                End If
+
+                ' An adaption the board has taken (its mode in the status word) ends when the board
+                ' is back in Off; the zone's mode follows it.
+                If Zone.OperationMode = DeviceZone.eOperationMode.Adaption Then
+                    If GetActualOperationMode(Zone) = DeviceZone.eOperationMode.Adaption Then
+                        SetSubOperationMode(Zone, DeviceZone.eSubOperationMode.Adaption)
+                    ElseIf Zone.SubOperationMode = DeviceZone.eSubOperationMode.Adaption Then
+                        Zone.OperationMode = DeviceZone.eOperationMode.Off
+                    End If
                 End If
 
                 If CheckZoneError(Zone, eTR4ZoneErrorFlag.zeSensorBreak) Then

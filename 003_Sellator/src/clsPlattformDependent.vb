@@ -52,7 +52,7 @@ Public Class clsPlattformDependent
         Return True
     End Function
     Public Shared Sub ShutdownWindows()
-
+        Call New RebootCEClass().ResetPocketPC()
     End Sub
 
 End Class

@@ -60,9 +60,10 @@ Public Class frmDiagnosticDialog
         Me.Close()
     End Sub
 
-    Private Sub frmDiagnosticDialog_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmDiagnosticDialog_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
         ' Rebuilt on every activation so the name is current after a load or create dialog
-        ' returns; ActiveTool must not be Nothing here.
+        ' returns, and when shown (Mono raises no Activated without a window manager);
+        ' ActiveTool must not be Nothing here.
         labToolName.Text = clsMain.Base.Language.GetText("labCurrentTool", "Aktuelles Werkzeug") & ": '" & clsMain.Base.Tools.ActiveTool.Name & "'"
     End Sub
 

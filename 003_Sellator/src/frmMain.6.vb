@@ -204,6 +204,8 @@ Partial Public Class frmMain
           m_Hardware.SetOutputContact(Device.eOutputContact.Alarm2, True)
         End If
       End If
+      m_SystemState.CalculateIsAlarm1ContactCondition()
+      m_SystemState.CalculateIsAlarm2ContactCondition()
       If clsMain.Base.SystemState.isAlarm1ContactCondition Or _
           clsMain.isNVSAlarmCondition() Or _
           clsMain.isDMSAlarmCondition() Or _

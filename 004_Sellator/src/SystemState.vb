@@ -317,14 +317,14 @@ Public Class SystemState
                 RaiseEvent OperationModeChanged()
             End If
         ElseIf BoostInProcess AndAlso Tool.BoostTimerEnabled Then
-            m_RemainingTime = TimeSpan.FromMinutes(Tool.BoostTime) - (Now - m_BoostStartTime)
+            m_RemainingTime = TimeSpan.FromSeconds(Tool.BoostTime * 60 - DateDiff(DateInterval.Second, m_BoostStartTime, Now))
             If m_RemainingTime <= TimeSpan.Zero Then DisableBoost()
         End If
         If m_ReductionState = eReductionState.asTimerStarted Then
-            m_RemainingTime = TimeSpan.FromMinutes(Tool.ReductionTime) - (Now - m_ReductionActivationTime)
+            m_RemainingTime = TimeSpan.FromSeconds(Tool.ReductionTime * 60 - DateDiff(DateInterval.Second, m_ReductionActivationTime, Now))
             If m_RemainingTime <= TimeSpan.Zero Then SetReductionTimeToZero()
         ElseIf m_ReductionState = eReductionState.asEnabledExternal AndAlso isSwitchOffDelayEnabled Then
-            m_SwitchOffRemainingTime = TimeSpan.FromMinutes(Tool.SwitchOffDelay) - (Now - m_SwitchOffActivationTime)
+            m_SwitchOffRemainingTime = TimeSpan.FromSeconds(Tool.SwitchOffDelay * 60 - DateDiff(DateInterval.Second, m_SwitchOffActivationTime, Now))
             If m_SwitchOffRemainingTime <= TimeSpan.Zero Then m_AutoSwitchOffActivated = True
         End If
     End Sub
