@@ -245,7 +245,7 @@ Public Class SellatorDiagnose
         Dim drawRect As Rectangle
         Dim Offset_Y As Integer
         Dim Zone10 As Integer
-        Dim Zone10i As Integer
+        Dim Zone10i As String
 
 
         With g

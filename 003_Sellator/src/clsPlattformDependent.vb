@@ -24,7 +24,7 @@ Public Class clsPlattformDependent
             .Quality = Microsoft.WindowsCE.Forms.LogFontQuality.ClearType
             .PitchAndFamily = Microsoft.WindowsCE.Forms.LogFontPitchAndFamily.Default
         End With
-        Return System.Drawing.Font.FromLogFont(lf)
+        Return New System.Drawing.Font(fontname, height, GraphicsUnit.Pixel)
     End Function
     Public Shared Sub PrintRotate(ByVal s As String, ByVal Angle As Single, ByVal Gr As System.Drawing.Graphics, ByVal Ft As System.Drawing.Font, ByVal Br As System.Drawing.Brush, ByVal X As Single, ByVal Y As Single)
         Dim NewX, NewY As Single

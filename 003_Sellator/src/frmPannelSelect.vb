@@ -63,7 +63,7 @@ Public Class frmPannelSelect
         m_ShowList(eSource.TempWriter) = Not (clsMain.Base.AdvancedSettings.isDefiniedHideTempWriter AndAlso clsMain.Base.AdvancedSettings.HideTempWriter)
     End Sub
 
-    Private Sub frmPannelSelect_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub frmPannelSelect_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         Dim nX As Integer = (e.X - Panel1.Left) \ BoxSize.Width
         Dim nY As Integer = (e.Y - Panel1.Top) \ BoxSize.Height
 
