@@ -130,6 +130,15 @@ Public Class SellatorPictureView
     ''' Each call flips the toggle, so zones in adaption alternate between "ADA" and their
     ''' actual temperature from one beat to the next.
     ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        m_StdStringFormat = New StringFormat
+        CreateDrawingObjects()
+        ' A zone box is 60 x 45 px: header, actual value and setpoint in three rows.
+        m_PictureViewZoneSize = New Size(60, 45)
+        m_EditMode = eEditMode.ViewOnly
+    End Sub
+
     Public Sub SystemBeat()
         m_SystemBeatToggle = Not m_SystemBeatToggle
         Me.Invalidate()
@@ -176,7 +185,43 @@ Public Class SellatorPictureView
         MyBase.OnPaint(e)
     End Sub
 
+    ''' <summary>
+    ''' The header band holds one button for each defined picture of the tool, named "Pic_<No>";
+    ''' the picture is drawn below it.
+    ''' </summary>
     Private Sub CreatePictureButtons()
+        m_HeaderRect = New Rectangle(0, 0, Me.Width, 50)
+        m_PictureRect = New Rectangle(0, 50, Me.Width, Me.Height - 50)
+        If m_ButtonsAlreadyCreated Then Me.Controls.Clear()
+        If m_tool Is Nothing Then Exit Sub
+
+        For PicNo As Integer = 1 To 10
+            If m_tool.isPictureDefined(PicNo) Then
+                Dim Btn As New SellatorButton
+                With Btn
+                    .ButtonType = SellatorButton.eButtonType.btMiniEmpty
+                    .Name = "Pic_" & PicNo.ToString
+                    .Text = PicNo.ToString
+                    .Location = New Point(Me.Controls.Count * 55, 0)
+                    .Checked = (PicNo = m_ActualPictureNo)
+                End With
+                AddHandler Btn.Click, AddressOf HandleActions
+                Me.Controls.Add(Btn)
+            End If
+        Next
+        m_ButtonsAlreadyCreated = True
+    End Sub
+
+    Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        If m_tool Is Nothing Then Exit Sub
+        If m_Buffer Is Nothing OrElse m_Buffer.Size <> Me.Size Then
+            m_Buffer = New Bitmap(Me.Width, Me.Height)
+        End If
+        Dim g As Graphics = Graphics.FromImage(m_Buffer)
+        PaintPictureView(g, Me.ClientRectangle)
+        g.Dispose()
+        e.Graphics.DrawImage(m_Buffer, 0, 0)
+        MyBase.OnPaint(e)
     End Sub
 
     ''' <summary>
@@ -225,6 +270,7 @@ Public Class SellatorPictureView
             m_PictureImageFileName = m_tool.GetPictureFileName(m_ActualPictureNo)
 
             If m_tool.isPictureDefined(m_ActualPictureNo) Then
+                m_PictureImage = New Bitmap(m_PictureImageFileName)
             Else
                 m_PictureImage = Nothing
             End If
@@ -493,7 +539,7 @@ Public Class SellatorPictureView
 
     End Sub
 
-    Private Sub SellatorPictureView_Resize(sender As Object, e As EventArgs)
+    Private Sub SellatorPictureView_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         Me.CreatePictureButtons()
     End Sub
 End Class

@@ -121,9 +121,6 @@ Partial Public Class frmMain
         If NewDisplayMode = eDisplayMode.dmPictureView Then
             btnDisplayRight.Enabled = False
             btnDisplayLeft.Enabled = True
-        ElseIf NewDisplayMode = eDisplayMode.dmTempWriter Then
-            btnDisplayRight.Enabled = False
-            btnDisplayLeft.Enabled = True
         ElseIf ((NewDisplayMode = eDisplayMode.dmTempWriter) And (Not clsMain.isSellatorPictureViewFeatureEnabled)) Then
             btnDisplayRight.Enabled = False
             btnDisplayLeft.Enabled = True

@@ -56,10 +56,11 @@ Public Class frmPannelSelect
     End Sub
 
     Public Sub RefreshPannels()
-        ' Picture is never shown, and DMS and NVS only appear when the active tool has channels.
+        ' Picture only appears with the picture view feature and a picture in the active tool, DMS
+        ' and NVS only when the active tool has channels.
         m_ShowList(eSource.DMS) = clsMain.Base.Tools.ActiveTool.DmsData.ChannelCount > 0
         m_ShowList(eSource.NVS) = clsMain.Base.Tools.ActiveTool.NVSChannels.Count > 0
-        m_ShowList(eSource.Picture) = False
+        m_ShowList(eSource.Picture) = clsMain.isSellatorPictureViewFeatureEnabled AndAlso clsMain.Base.Tools.ActiveTool.isLeastOnePictureViewDefined
         m_ShowList(eSource.TempWriter) = Not (clsMain.Base.AdvancedSettings.isDefiniedHideTempWriter AndAlso clsMain.Base.AdvancedSettings.HideTempWriter)
     End Sub
 
@@ -83,6 +84,9 @@ Public Class frmPannelSelect
                     m_Selected = frmMain.eDisplayMode.dmNVSCtrl
                 End If
             Case eSource.Picture
+                If clsMain.isSellatorPictureViewFeatureEnabled AndAlso clsMain.Base.Tools.ActiveTool.isLeastOnePictureViewDefined Then
+                    m_Selected = frmMain.eDisplayMode.dmPictureView
+                End If
             Case eSource.TempWriter
                 m_Selected = frmMain.eDisplayMode.dmTempWriter
             Case eSource.DMS
