@@ -7,10 +7,10 @@ Public Class SellatorStatusbar
     Inherits Control
 
     ''' <summary>
-    ''' Enforced on every paint, so a size set by the designer or by layout is reset to 240 x 17
-    ''' the next time the bar is drawn.
+    ''' Enforced on every paint, so a size set by the designer or by layout is reset to the screen's
+    ''' width and the 35 px of the background image the next time the bar is drawn.
     ''' </summary>
-    Private m_BarSize As New Size(240, 17)
+    Private m_BarSize As New Size(clsMain.GlobalSize.Width, 35)
 
     Public Sub UpdateStatusBar()
         Me.Invalidate()
@@ -143,9 +143,9 @@ Public Class SellatorStatusbar
             End If
         End If
 
-        ' Right-aligns the text 10 px from the right edge. With text 150 px wide, xpos = 240 -
-        ' 10 - 150 = 80. Text wider than 230 px gives a negative xpos and is cut off at the
-        ' left. The Single width is rounded when it is stored in the Integer xpos.
+        ' Right-aligns the text 10 px from the right edge. With a bar 800 px wide and text 150 px
+        ' wide, xpos = 800 - 10 - 150 = 640. Text wider than the bar gives a negative xpos and is
+        ' cut off at the left. The Single width is rounded when it is stored in the Integer xpos.
         sizeText = e.Graphics.MeasureString(strText, fontText)
         xpos = m_BarSize.Width - 10 - sizeText.Width
         e.Graphics.DrawString(strText, fontText, New SolidBrush(Color.Black), xpos, 7)

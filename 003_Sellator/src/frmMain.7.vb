@@ -192,11 +192,12 @@ Partial Public Class frmMain
                     Dim G As Graphics = Graphics.FromImage(m_Buffer)
                     ' &HCC0020 is the SRCCOPY raster operation. Only the form's own area is copied
                     ' into the screen-sized bitmap.
-                    BitBlt(G.GetHdc, 0, 0, Me.Width, Me.Height, Me.CreateGraphics().GetHdc, 0, 0, &HCC0020)
+                    Dim S As Graphics = Me.CreateGraphics()
+                    BitBlt(G.GetHdc, 0, 0, Me.Width, Me.Height, S.GetHdc, 0, 0, &HCC0020)
 
                     If File.Exists(FileName) Then File.Delete(FileName)
                     m_Buffer.Save(Path.Combine(.USBStickDirName, FileName), ImageFormat.Jpeg)
-                    G.Dispose()
+                    G.ReleaseHdc() : G.Dispose() : S.ReleaseHdc() : S.Dispose()
 
                     ' Any exception in this block ends the export silently, without a message.
                     clsMain.ShowMessagebox("Bildschirminhalt exportiert", "Screenshot")
