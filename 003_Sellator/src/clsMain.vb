@@ -347,6 +347,10 @@ Public Module clsMain
             Next
 
             'Import old tools
+            ' Their zones are made for this device's boards: the driver (frmMain starts it later) gives
+            ' the controller type and the hardware diagnosis the zones read.
+            Base.Hardware = New DRV_TR4_CB1(Base.SystemSettings.SlaveIp)
+            Base.ControllerType = Base.Hardware.ControllerTyp
             velrafenToolRamFileNmae = IO.Path.Combine(dirToolStandard.FullName, Base.Tools.DeviceDefaultToolFileName)
             ' The device default tool file is removed before the V1 import runs.
             If IO.File.Exists(velrafenToolRamFileNmae) Then IO.File.Delete((velrafenToolRamFileNmae))

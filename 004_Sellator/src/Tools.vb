@@ -354,13 +354,13 @@ Public Class Tools
             For Each FI As FileInfo In V1ToolDirInfo.GetFiles("*.XML")
                 If ImportJETmasterV1ToolFile(FI) Then
                     Result += 1
-                    ' CopyTo does not overwrite, so an old .DONE file is deleted first. The
-                    ' whole path is upper-cased, e.g. m1.xml -> M1.DONE. Failed imports keep
-                    ' their .XML file and are tried again on the next run.
-                    If File.Exists(FI.FullName.ToUpper.Replace(".XML", ".DONE")) Then
-                        File.Delete(FI.FullName.ToUpper.Replace(".XML", ".DONE"))
+                    ' CopyTo does not overwrite, so an old .DONE file is deleted first, e.g.
+                    ' M1.XML -> M1.DONE. Failed imports keep their .XML file and are tried
+                    ' again on the next run.
+                    If File.Exists(FI.FullName.Replace(".XML", ".DONE")) Then
+                        File.Delete(FI.FullName.Replace(".XML", ".DONE"))
                     End If
-                    FI.CopyTo(FI.FullName.ToUpper.Replace(".XML", ".DONE"))
+                    FI.CopyTo(FI.FullName.Replace(".XML", ".DONE"))
                     FI.Delete()
                 End If
             Next
