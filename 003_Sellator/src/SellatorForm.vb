@@ -14,6 +14,11 @@ Public Class SellatorForm
 		P.Dispose()
 	End Sub
 
+	Public Sub New()
+		' Windows CE shows a form where Location says; the desktop picks its own place unless told so.
+		StartPosition = FormStartPosition.Manual
+	End Sub
+
 	Protected Sub SellatorForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 	End Sub
 

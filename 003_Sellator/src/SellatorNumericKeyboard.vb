@@ -304,6 +304,13 @@ Public Class SellatorNumericKeyboard
         RaiseEvent ValueChanged(m_ValueText, m_Value, isValueOutOfRange)
     End Sub
 
+    Public Sub New()
+        ' The full size, and the size without the plus/minus column (Enter in the adaption place).
+        m_CtrlSizeNorm = New Size(281, 225)
+        m_CtrlSizeSmall = New Size(231, 225)
+        InitializeComponent()
+    End Sub
+
     Private Sub CheckEnterMovement()
         ' Enter moves only when the plus/minus pair and the adaption button are both hidden. The
         ' move is one-way: showing the buttons again neither moves Enter back nor restores the
