@@ -468,6 +468,7 @@ Public Class DialogTests
         Dim stick As String = UseStick(made)
         Dim tool As Tool = Base.Tools.ActiveTool
         Dim shown As List(Of String) = Nothing
+        Dim before As String() = Directory.GetFiles(stick)
         Try
             Main.HandleActions(Main.btnZoneStart, Nothing)
             Assert.Equal(SellatorBase.eOperationMode.RegulationZonesOn, Base.SystemState.OperationMode)
@@ -496,11 +497,11 @@ Public Class DialogTests
             Assert.EndsWith("Process Start", shown.Last())
             Assert.Contains(shown, Function(l) l.EndsWith("Kommt: Reduction activated"))
             Assert.Contains(shown, Function(l) l.EndsWith("Geht: Reduction activated"))
-            Dim export As String = Directory.GetFiles(stick, tool.Name & "#*.LOG").Single()
+            Dim export As String = Directory.GetFiles(stick, tool.Name & "#*.LOG").Except(before).Single()
             Assert.Equal(shown.AsEnumerable().Reverse(), File.ReadAllLines(export).Skip(4))
         Finally
             If Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn Then Main.HandleActions(Main.btnZoneStart, Nothing)
-            For Each f As String In Directory.GetFiles(stick, tool.Name & "#*.*")
+            For Each f As String In Directory.GetFiles(stick).Except(before)
                 File.Delete(f)
             Next
             EndStick(made)
