@@ -171,8 +171,8 @@ Public Class Group
   Public ReadOnly Property No() As Integer
     Get
       Dim s As String
-      s = "ABCDEFGHIJ"
-      ' "A" gives 1 and "J" gives 10. A key not found gives 0.
+      s = "ABCDEFGHIJK"
+      ' "A" gives 1, "J" 10 and "K" 11, so Chr(64 + No) is the key again. A key not found gives 0.
       Return (s.IndexOf(m_Key) + 1)
     End Get
   End Property

@@ -231,6 +231,8 @@ Public Class DialogTests
             End Using
             Assert.Equal(40, groupA.RateLevel)
             Assert.True(groupA.isLeakControlled)
+            ' the logbook writes a group's letter as Chr(64 + No): groups A-H, J and K (no I)
+            Assert.Equal("K", ChrW(64 + tool.GetGroupByKey("K").No))
 
             ' a minute's average of 43 % at the setpoint is a leak; raised by 5 %, it is tolerated
             zone.TempSetPoint = 200
