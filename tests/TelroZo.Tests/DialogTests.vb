@@ -231,6 +231,8 @@ Public Class DialogTests
             End Using
             Assert.Equal(40, groupA.RateLevel)
             Assert.True(groupA.isLeakControlled)
+            ' the logbook writes a group's letter as Chr(64 + No): groups A-H, J and K (no I)
+            Assert.Equal("K", ChrW(64 + tool.GetGroupByKey("K").No))
 
             ' a minute's average of 43 % at the setpoint is a leak; raised by 5 %, it is tolerated
             zone.TempSetPoint = 200
@@ -468,6 +470,7 @@ Public Class DialogTests
         Dim stick As String = UseStick(made)
         Dim tool As Tool = Base.Tools.ActiveTool
         Dim shown As List(Of String) = Nothing
+        Dim before As String() = Directory.GetFiles(stick)
         Try
             Main.HandleActions(Main.btnZoneStart, Nothing)
             Assert.Equal(SellatorBase.eOperationMode.RegulationZonesOn, Base.SystemState.OperationMode)
@@ -496,11 +499,11 @@ Public Class DialogTests
             Assert.EndsWith("Process Start", shown.Last())
             Assert.Contains(shown, Function(l) l.EndsWith("Kommt: Reduction activated"))
             Assert.Contains(shown, Function(l) l.EndsWith("Geht: Reduction activated"))
-            Dim export As String = Directory.GetFiles(stick, tool.Name & "#*.LOG").Single()
+            Dim export As String = Directory.GetFiles(stick, tool.Name & "#*.LOG").Except(before).Single()
             Assert.Equal(shown.AsEnumerable().Reverse(), File.ReadAllLines(export).Skip(4))
         Finally
             If Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn Then Main.HandleActions(Main.btnZoneStart, Nothing)
-            For Each f As String In Directory.GetFiles(stick, tool.Name & "#*.*")
+            For Each f As String In Directory.GetFiles(stick).Except(before)
                 File.Delete(f)
             Next
             EndStick(made)
