@@ -1,5 +1,7 @@
 Imports System.IO
 Imports System.Linq
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Reflection
 Imports Sellator
 Imports Xunit
@@ -42,6 +44,31 @@ Public Class NVSDMSTests
         Base.SystemSettings.NVSAddress = address
     End Sub
 
+    ''' <summary>
+    ''' The zones switched on at 200 degrees with their boards reading 200 (the CAN port stand-in), until the
+    ''' device is ready (no alarm 1 condition): only then does the panel release the controller (ready 255).
+    ''' Returns the setpoints they had.
+    ''' </summary>
+    Private Function ZonesOnInTheirBand() As Double()
+        Dim zones As List(Of Zone) = Base.Tools.ActiveTool.Zones.Cast(Of Zone)().ToList()
+        Dim setPoints As Double() = zones.Select(Function(z) CDbl(z.TempSetPoint)).ToArray()
+        For Each z As Zone In zones
+            z.TempSetPoint = 200
+            FS.NetDCU.CanPort.SetValue((z.No - 1) \ 4 + 1, &H2005, (z.No - 1) Mod 4 + 1, 200)
+        Next
+        Fx.Main.HandleActions(Fx.Main.btnZoneStart, Nothing)
+        Assert.True(TelroZoFixture.Pump(Function() Not Base.SystemState.isAlarm1ContactCondition, 15), "the zones did not regulate in their band")
+        Return setPoints
+    End Function
+
+    Private Sub ZonesOff(ByVal setPoints As Double())
+        If Base.SystemState.OperationMode = SellatorBase.eOperationMode.RegulationZonesOn Then Fx.Main.HandleActions(Fx.Main.btnZoneStart, Nothing)
+        If setPoints Is Nothing Then Return
+        For i As Integer = 0 To setPoints.Length - 1
+            Base.Tools.ActiveTool.Zones(i).TempSetPoint = setPoints(i)
+        Next
+    End Sub
+
     <Fact>
     Public Sub NVSControllerIsConfiguredRunsAndIsSetByHandAndAcknowledged()
         Dim peer As New NVSPeer.Peer("127.0.0.1", 7350, 8, 30, 0, Nothing)
@@ -49,9 +76,11 @@ Public Class NVSDMSTests
         Dim nvs As NVSController = Hardware.NVSController
         Dim address As String = Base.SystemSettings.NVSAddress
         Dim type As Tool.eNVSType = Base.Tools.ActiveTool.NVSType
+        Dim setPoints As Double() = Nothing
         Try
             Base.SystemSettings.NVSAddress = "127.0.0.1"
             UseNVSChannels(2)
+            setPoints = ZonesOnInTheirBand()
             Assert.True(TelroZoFixture.Pump(Function() peer.Received.Contains("ready 255") AndAlso nvs.NVSCurrentStatus.currentState = NVSController.eNVSState.Ready, 15))
             Assert.Contains("config sensor 4000 active 2", peer.Received)
             Assert.Equal(8, nvs.ChannelCount)
@@ -87,6 +116,7 @@ Public Class NVSDMSTests
             Assert.Equal(NVSController.eErrorCode.NoError, nvs.ErrorType)
         Finally
             Base.Logoff()
+            ZonesOff(setPoints)
             EndNVS(address, type)
             peer.Stop()
         End Try
@@ -124,9 +154,19 @@ Public Class NVSDMSTests
         End Try
     End Sub
 
+    ''' <summary>A port of its own for the DMS stand-in (the program's DMSPort setting): 7360 may be taken by another run on this machine.</summary>
+    Private Shared Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+    End Function
+
     <Fact>
     Public Sub DMSControllerRunsAndItsCurvesAreShownAndExported()
-        Dim peer As New DMSPeer.Peer("127.0.0.1", 7360)
+        Dim port As Integer = Base.SystemSettings.DMSPort
+        Dim peerPort As Integer = FreePort()
+        Dim peer As New DMSPeer.Peer("127.0.0.1", peerPort)
         peer.Start()
         Dim address As String = Base.SystemSettings.DMSIpAdress
         Dim tool As Tool = Base.Tools.ActiveTool
@@ -136,6 +176,7 @@ Public Class NVSDMSTests
         Dim csv As String = Nothing
         Try
             Base.SystemSettings.DMSIpAdress = "127.0.0.1"
+            Base.SystemSettings.DMSPort = peerPort
             data.CycleTime = 2
             data.ChannelCount = 2
             Base.Tools.ActiveTool = tool
@@ -164,6 +205,7 @@ Public Class NVSDMSTests
             data.CycleTime = cycleTime
             Base.Tools.ActiveTool = tool
             Base.SystemSettings.DMSIpAdress = address
+            Base.SystemSettings.DMSPort = port
             peer.Stop()
             If csv IsNot Nothing Then File.Delete(csv)
             If stick IsNot Nothing Then Directory.Delete(stick, True)
@@ -172,7 +214,9 @@ Public Class NVSDMSTests
 
     <Fact>
     Public Sub DMSCurveOutsideTheReferenceBandSetsTheDevicesAlarmOutput()
-        Dim peer As New DMSPeer.Peer("127.0.0.1", 7360)
+        Dim port As Integer = Base.SystemSettings.DMSPort
+        Dim peerPort As Integer = FreePort()
+        Dim peer As New DMSPeer.Peer("127.0.0.1", peerPort)
         peer.Start()
         Dim address As String = Base.SystemSettings.DMSIpAdress
         Dim tool As Tool = Base.Tools.ActiveTool
@@ -180,6 +224,7 @@ Public Class NVSDMSTests
         Dim cycleTime As Integer = data.CycleTime
         Try
             Base.SystemSettings.DMSIpAdress = "127.0.0.1"
+            Base.SystemSettings.DMSPort = peerPort
             data.CycleTime = 2
             data.ChannelCount = 1
             Base.Tools.ActiveTool = tool
@@ -197,6 +242,7 @@ Public Class NVSDMSTests
             data.CycleTime = cycleTime
             Base.Tools.ActiveTool = tool
             Base.SystemSettings.DMSIpAdress = address
+            Base.SystemSettings.DMSPort = port
             peer.Stop()
         End Try
     End Sub

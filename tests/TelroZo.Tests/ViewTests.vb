@@ -64,10 +64,20 @@ Public Class ViewTests
     End Function
 
     Private Sub BackToTheGrid()
-        If Shown = "SellatorMouldDoctor" Then Tap(Fx.Main.btnDisplayRight)
+        If Shown = "SellatorMouldDoctor" Then LeaveTheMouldDoctor()
         While Shown <> "SellatorGridMain"
             Tap(Fx.Main.btnDisplayLeft)
         End While
+    End Sub
+
+    ''' <summary>
+    ''' The right button in the mould doctor: the TR4-CB1 boards offer a hardware diagnosis, and leaving one that
+    ''' has not finished asks first ("Verlassen Schaden?"), answered Ja through its button.
+    ''' </summary>
+    Private Sub LeaveTheMouldDoctor()
+        Using WhenShown(Of frmMessageBox)(Sub(f) Tap(f.btnYes))
+            Tap(Fx.Main.btnDisplayRight)
+        End Using
     End Sub
 
     <Fact>
@@ -101,13 +111,13 @@ Public Class ViewTests
                 Assert.Equal(view, Shown)
             Next
 
-            ' Left of the grid is the mould doctor; its button is enabled only where the boards offer a
-            ' hardware diagnosis (the TR4-CB1 driver offers none), so its click handler is called.
+            ' Left of the grid is the mould doctor; its button is enabled only for a user from Advanced up
+            ' (nobody is logged on here), so its click handler is called.
             Fx.Main.HandleActions(Fx.Main.btnDisplayLeft, Nothing)
             Assert.Equal("SellatorMouldDoctor", Shown)
             Assert.True(ShownViewPaints())
             Assert.Equal(SellatorBase.eOperationMode.DiagnoseStopped, Base.SystemState.OperationMode)
-            Tap(Fx.Main.btnDisplayRight)
+            LeaveTheMouldDoctor()
             Assert.Equal("SellatorGridMain", Shown)
             Assert.Equal(SellatorBase.eOperationMode.RegulationZonesOff, Base.SystemState.OperationMode)
         Finally
