@@ -20,14 +20,6 @@ Public Class DialogTests
     End Sub
 
 #Region "Helpers"
-    ' A press on a Sellator button (its click comes from the mouse release).
-    Private Shared Sub Press(ByVal button As Control)
-        Dim args As New MouseEventArgs(MouseButtons.None, 1, 1, 1, 0)
-        For Each name As String In {"OnMouseDown", "OnMouseUp"}
-            button.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, New Object() {args})
-        Next
-    End Sub
-
     ' A tap on a control that acts on its click (check box, input label).
     Private Shared Sub Tap(ByVal c As Control)
         c.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {EventArgs.Empty})
@@ -40,15 +32,15 @@ Public Class DialogTests
 
     Private Shared Sub Digits(ByVal kb As SellatorNumericKeyboard, ByVal text As String)
         For Each ch As Char In text
-            Press(kb.Controls.Find("btnNum" & ch, False)(0))
+            TelroZoFixture.Press(kb.Controls.Find("btnNum" & ch, False)(0))
         Next
     End Sub
 
     ' A value typed into an input label's number dialog (frmNumberValueInput).
     Private Shared Sub Number(ByVal label As SellatorInputLabel, ByVal text As String)
-        Using Answer(Of frmNumberValueInput)(Sub(f)
+        Using TelroZoFixture.Answer(Of frmNumberValueInput)(Sub(f)
                                                  Digits(f.NumericKeyboard, text)
-                                                 Press(f.NumericKeyboard.btnEnter)
+                                                 TelroZoFixture.Press(f.NumericKeyboard.btnEnter)
                                              End Sub)
             Tap(label)
         End Using
@@ -62,20 +54,6 @@ Public Class DialogTests
         Next
         TapAt(kb, 10 + 11 * 60 + 30, 273)
     End Sub
-
-    ' Answers the first dialog of type T that opens while the returned timer runs (a modal dialog blocks the test).
-    Private Shared Function Answer(Of T As Form)(ByVal action As Action(Of T)) As Timer
-        Dim timer As New Timer With {.Interval = 300}
-        AddHandler timer.Tick, Sub()
-                                   Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                   If f IsNot Nothing AndAlso f.Visible Then
-                                       timer.Stop()
-                                       action(f)
-                                   End If
-                               End Sub
-        timer.Start()
-        Return timer
-    End Function
 
     ' The USB stick: the one there is, or a folder made for the test (deleted by EndStick).
     Private Shared Function UseStick(ByRef made As Boolean) As String
@@ -95,21 +73,21 @@ Public Class DialogTests
         Dim stick As String = UseStick(made)
         Try
             ' the administrator with a wrong password: Enter stays off, Exit leaves the level as it is
-            Using Answer(Of frmLogin)(Sub(f)
+            Using TelroZoFixture.Answer(Of frmLogin)(Sub(f)
                                           f.cmdUserLevel.SelectedIndex = 2
                                           Digits(f.NumericKeyboard, "1111")
-                                          Press(f.NumericKeyboard.btnEnter)
-                                          Press(f.NumericKeyboard.btnExit)
+                                          TelroZoFixture.Press(f.NumericKeyboard.btnEnter)
+                                          TelroZoFixture.Press(f.NumericKeyboard.btnExit)
                                       End Sub)
                 Main.HandleActions(Main.btnLogin, Nothing)
             End Using
             Assert.False(Base.IsUserLoggedOn)
 
             ' the setup man: tool management opens to him, the system dialog does not
-            Using Answer(Of frmLogin)(Sub(f)
+            Using TelroZoFixture.Answer(Of frmLogin)(Sub(f)
                                           f.cmdUserLevel.SelectedIndex = 1
                                           Digits(f.NumericKeyboard, "2222")
-                                          Press(f.NumericKeyboard.btnEnter)
+                                          TelroZoFixture.Press(f.NumericKeyboard.btnEnter)
                                       End Sub)
                 Main.HandleActions(Main.btnLogin, Nothing)
             End Using
@@ -120,14 +98,14 @@ Public Class DialogTests
             Assert.False(Base.IsUserLoggedOn)
 
             ' the user's password changed: the old one first, then the new one twice
-            Using Answer(Of frmLogin)(Sub(f)
+            Using TelroZoFixture.Answer(Of frmLogin)(Sub(f)
                                           f.cmdUserLevel.SelectedIndex = 0
                                           Digits(f.NumericKeyboard, "1111")
                                           Tap(f.chkPassword)
                                           Digits(f.NumericKeyboard, "4321")
                                           Tap(f.txtPasswortNew2)
                                           Digits(f.NumericKeyboard, "4321")
-                                          Press(f.NumericKeyboard.btnEnter)
+                                          TelroZoFixture.Press(f.NumericKeyboard.btnEnter)
                                       End Sub)
                 Main.HandleActions(Main.btnLogin, Nothing)
             End Using
@@ -136,12 +114,12 @@ Public Class DialogTests
 
             ' 1231231 shows the extra information with the central log, exported to the stick
             Dim shown As Integer
-            Using Answer(Of frmLogin)(Sub(f)
-                                          Using Answer(Of frmExtraInformation)(Sub(x)
+            Using TelroZoFixture.Answer(Of frmLogin)(Sub(f)
+                                          Using TelroZoFixture.Answer(Of frmExtraInformation)(Sub(x)
                                                                                    TelroZoFixture.Pump(Function() x.lstLog.Items.Count > 0, 3)
                                                                                    shown = x.lstLog.Items.Count
-                                                                                   Press(x.SellatorButton2)
-                                                                                   Press(x.SellatorButton1)
+                                                                                   TelroZoFixture.Press(x.SellatorButton2)
+                                                                                   TelroZoFixture.Press(x.SellatorButton1)
                                                                                End Sub)
                                               Digits(f.NumericKeyboard, "1231231")
                                           End Using
@@ -166,11 +144,11 @@ Public Class DialogTests
         Dim maxTemp As Double = groupA.MaxTemp
         Try
             ' zones 1 and 2 into group A, stepping forward in the dialog
-            Using Answer(Of frmZoneDialog)(Sub(f)
-                                               Press(f.btnGroupA)
-                                               Press(f.btnForward)
-                                               Press(f.btnGroupA)
-                                               Press(f.btnEnter2)
+            Using TelroZoFixture.Answer(Of frmZoneDialog)(Sub(f)
+                                               TelroZoFixture.Press(f.btnGroupA)
+                                               TelroZoFixture.Press(f.btnForward)
+                                               TelroZoFixture.Press(f.btnGroupA)
+                                               TelroZoFixture.Press(f.btnEnter2)
                                            End Sub)
                 Assert.Equal(DialogResult.OK, New frmZoneDialog().ShowZoneDialog(frmZoneDialog.eDialogType.dtGroup, zones(0)))
             End Using
@@ -179,10 +157,10 @@ Public Class DialogTests
             ' a setpoint for the group, then for all zones
             For Each scope As String In {"btnGroup", "btnAll"}
                 Dim value As String = If(scope = "btnGroup", "230", "240")
-                Using Answer(Of frmZoneDialog)(Sub(f)
+                Using TelroZoFixture.Answer(Of frmZoneDialog)(Sub(f)
                                                    Digits(f.NumericKeyboard, value)
-                                                   Press(f.NumericKeyboard.Controls.Find(scope, False)(0))
-                                                   Press(f.NumericKeyboard.btnEnter)
+                                                   TelroZoFixture.Press(f.NumericKeyboard.Controls.Find(scope, False)(0))
+                                                   TelroZoFixture.Press(f.NumericKeyboard.btnEnter)
                                                End Sub)
                     Call New frmZoneDialog().ShowZoneDialog(frmZoneDialog.eDialogType.dtTempSetPoint, zones(0))
                 End Using
@@ -191,14 +169,14 @@ Public Class DialogTests
             Assert.All(zones, Sub(z) Assert.Equal(240.0, z.TempSetPoint))
 
             ' group A's upper limit through frmMinMaxTempGroup and the number dialog; its zones' range follows
-            Using Answer(Of frmZoneDialog)(Sub(f)
-                                               Using Answer(Of frmMinMaxTempGroup)(Sub(g)
+            Using TelroZoFixture.Answer(Of frmZoneDialog)(Sub(f)
+                                               Using TelroZoFixture.Answer(Of frmMinMaxTempGroup)(Sub(g)
                                                                                        Number(g.txtMinMaxTempUpper, "300")
-                                                                                       Press(g.btnEnter)
+                                                                                       TelroZoFixture.Press(g.btnEnter)
                                                                                    End Sub)
-                                                   Press(f.btnGroupMinMaxTemps)
+                                                   TelroZoFixture.Press(f.btnGroupMinMaxTemps)
                                                End Using
-                                               Press(f.btnExit2)
+                                               TelroZoFixture.Press(f.btnExit2)
                                            End Sub)
                 Call New frmZoneDialog().ShowZoneDialog(frmZoneDialog.eDialogType.dtGroup, zones(0))
             End Using
@@ -223,9 +201,9 @@ Public Class DialogTests
         Try
             zone.GroupKey = "A"
             groupA.isLeakControlled = True
-            Using Answer(Of frmGroupDialog)(Sub(f)
+            Using TelroZoFixture.Answer(Of frmGroupDialog)(Sub(f)
                                                 Digits(f.NumericKeyboard, "40")
-                                                Press(f.NumericKeyboard.btnEnter)
+                                                TelroZoFixture.Press(f.NumericKeyboard.btnEnter)
                                             End Sub)
                 Assert.Equal(DialogResult.OK, New frmGroupDialog().ShowGroupDialog(groupA))
             End Using
@@ -264,28 +242,28 @@ Public Class DialogTests
         Dim ip As String = "", mask As String = "", dhcp As Boolean
         Base.NetTools.GetLocalIPAddress(ip, mask, dhcp)
         Try
-            Using Answer(Of frmSystem)(Sub(f)
+            Using TelroZoFixture.Answer(Of frmSystem)(Sub(f)
                                            f.cmbMainsVoltage.SelectedItem = "240 V"
                                            f.cmbAlarm2Use.SelectedIndex = 2
-                                           Press(f.btnPageRight)
+                                           TelroZoFixture.Press(f.btnPageRight)
                                            f.cmbStartType.SelectedIndex = 1
-                                           Press(f.btnPageRight)
+                                           TelroZoFixture.Press(f.btnPageRight)
                                            ' the panel's own address: written to the registry only
-                                           Using Answer(Of frmIPSettings)(Sub(d)
+                                           Using TelroZoFixture.Answer(Of frmIPSettings)(Sub(d)
                                                                               Number(d.txtIPPart4, "77")
-                                                                              Press(d.btnEnter)
+                                                                              TelroZoFixture.Press(d.btnEnter)
                                                                           End Sub)
-                                               Press(f.btnIpSettings)
+                                               TelroZoFixture.Press(f.btnIpSettings)
                                            End Using
-                                           Press(f.btnPageRight)
-                                           Using Answer(Of frmIPSettings)(Sub(d)
+                                           TelroZoFixture.Press(f.btnPageRight)
+                                           Using TelroZoFixture.Answer(Of frmIPSettings)(Sub(d)
                                                                               Number(d.txtIPPart1, "127")
                                                                               Number(d.txtIPPart4, "1")
-                                                                              Press(d.btnEnter)
+                                                                              TelroZoFixture.Press(d.btnEnter)
                                                                           End Sub)
-                                               Press(f.btnSetServer)
+                                               TelroZoFixture.Press(f.btnSetServer)
                                            End Using
-                                           Press(f.btnEnter)
+                                           TelroZoFixture.Press(f.btnEnter)
                                        End Sub)
                 Main.HandleActions(Main.btnSystem, Nothing)
             End Using
@@ -323,29 +301,29 @@ Public Class DialogTests
         Dim result As DialogResult
         Try
             Assert.True(Base.Logon(SellatorBase.eUserLevel.ulAdmin, Base.SystemSettings.GetPassword(SellatorBase.eUserLevel.ulAdmin)))
-            Using Answer(Of frmSystem)(Sub(f)
+            Using TelroZoFixture.Answer(Of frmSystem)(Sub(f)
                                            ' a year on; the clock (the stand-in's offset) reads it back
-                                           Using Answer(Of frmSystemDateTime)(Sub(d)
-                                                                                  Press(d.btnDateYearAdd)
-                                                                                  Press(d.btnEnter)
+                                           Using TelroZoFixture.Answer(Of frmSystemDateTime)(Sub(d)
+                                                                                  TelroZoFixture.Press(d.btnDateYearAdd)
+                                                                                  TelroZoFixture.Press(d.btnEnter)
                                                                               End Sub)
-                                               Press(f.btnDateTime)
+                                               TelroZoFixture.Press(f.btnDateTime)
                                            End Using
-                                           Using Answer(Of frmSystemDateTime)(Sub(d)
+                                           Using TelroZoFixture.Answer(Of frmSystemDateTime)(Sub(d)
                                                                                   year = d.labYear.Text
-                                                                                  Press(d.btnExit)
+                                                                                  TelroZoFixture.Press(d.btnExit)
                                                                               End Sub)
-                                               Press(f.btnDateTime)
+                                               TelroZoFixture.Press(f.btnDateTime)
                                            End Using
-                                           Using Answer(Of frmMessageBox)(Sub(m) Press(m.btnOK))
-                                               Press(f.btnImportPhaseDefinition)
+                                           Using TelroZoFixture.Answer(Of frmMessageBox)(Sub(m) TelroZoFixture.Press(m.btnOK))
+                                               TelroZoFixture.Press(f.btnImportPhaseDefinition)
                                            End Using
                                            f.cmbProtocolsEthernet.TrySelectItem(f.cmbProtocolsEthernet.Items.First(Function(p) p.ToString().Contains("Moxa")))
-                                           Using Answer(Of frmMessageBox)(Sub(m) Press(m.btnOK))
-                                               Press(f.btnFTPSettings)
+                                           Using TelroZoFixture.Answer(Of frmMessageBox)(Sub(m) TelroZoFixture.Press(m.btnOK))
+                                               TelroZoFixture.Press(f.btnFTPSettings)
                                            End Using
-                                           Using Answer(Of frmMessageBox)(Sub(m) Press(m.btnYes))
-                                               Press(f.btnMasterClear)
+                                           Using TelroZoFixture.Answer(Of frmMessageBox)(Sub(m) TelroZoFixture.Press(m.btnYes))
+                                               TelroZoFixture.Press(f.btnMasterClear)
                                            End Using
                                        End Sub)
                 result = New frmSystem().ShowSystemDialog(True, True, 0)
@@ -378,34 +356,34 @@ Public Class DialogTests
             Base.SystemSettings.DMSIpAdress = "127.0.0.1"
             Assert.True(Base.Logon(SellatorBase.eUserLevel.ulSetupMan, Base.SystemSettings.GetPassword(SellatorBase.eUserLevel.ulSetupMan)))
             ' new tool T91: 4 zones, 2 needle valves, 3 pressure channels, channel 2 on zone 2
-            Using Answer(Of frmToolManagement)(
+            Using TelroZoFixture.Answer(Of frmToolManagement)(
                 Sub(m)
-                    Using typed = Answer(Of frmTextValueInput)(Sub(t) TypeName(t.KeyBoard, 4, "91")),
-                          edited = Answer(Of frmToolSettings)(
+                    Using typed = TelroZoFixture.Answer(Of frmTextValueInput)(Sub(t) TypeName(t.KeyBoard, 4, "91")),
+                          edited = TelroZoFixture.Answer(Of frmToolSettings)(
                             Sub(s)
                                 Number(s.txtZoneCount, "4")
-                                Using Answer(Of frmNVSSettings)(Sub(n)
+                                Using TelroZoFixture.Answer(Of frmNVSSettings)(Sub(n)
                                                                     Number(n.txtChannelCount, "2")
-                                                                    Press(n.btnEnter)
+                                                                    TelroZoFixture.Press(n.btnEnter)
                                                                 End Sub)
-                                    Press(s.btnNVS)
+                                    TelroZoFixture.Press(s.btnNVS)
                                 End Using
-                                Using Answer(Of frmDMSSettings)(
+                                Using TelroZoFixture.Answer(Of frmDMSSettings)(
                                     Sub(d)
                                         Number(d.txtDMSChannelCount, "3")
-                                        Using Answer(Of frmChannelSettings)(Sub(c)
+                                        Using TelroZoFixture.Answer(Of frmChannelSettings)(Sub(c)
                                                                                 c.txtRefZone.Text = "2"
-                                                                                Press(c.btnEnter)
+                                                                                TelroZoFixture.Press(c.btnEnter)
                                                                             End Sub)
                                             TapAt(d, d.panBoxes.Left + d.panBoxes.Width * 3 \ 8, d.panBoxes.Top + 10)
                                         End Using
-                                        Press(d.btnEnter)
+                                        TelroZoFixture.Press(d.btnEnter)
                                     End Sub)
-                                    Press(s.btnDMS)
+                                    TelroZoFixture.Press(s.btnDMS)
                                 End Using
-                                Press(s.btnEnter)
+                                TelroZoFixture.Press(s.btnEnter)
                             End Sub)
-                        Press(m.btnToolNew)
+                        TelroZoFixture.Press(m.btnToolNew)
                     End Using
                 End Sub)
                 Main.HandleActions(Main.btnTool, Nothing)
@@ -419,29 +397,29 @@ Public Class DialogTests
 
             ' exported twice (the second time after the overwrite question), saved as T92, T91 deleted,
             ' then loaded back from the stick through the search
-            Using Answer(Of frmToolManagement)(
+            Using TelroZoFixture.Answer(Of frmToolManagement)(
                 Sub(m)
-                    Press(m.btnToolExport)
-                    Press(m.btnEnter)
-                    Press(m.btnToolExport)
-                    Using Answer(Of frmCopyMessageBox)(Sub(c) Press(c.btnYes))
-                        Press(m.btnEnter)
+                    TelroZoFixture.Press(m.btnToolExport)
+                    TelroZoFixture.Press(m.btnEnter)
+                    TelroZoFixture.Press(m.btnToolExport)
+                    Using TelroZoFixture.Answer(Of frmCopyMessageBox)(Sub(c) TelroZoFixture.Press(c.btnYes))
+                        TelroZoFixture.Press(m.btnEnter)
                     End Using
-                    Using Answer(Of frmTextValueInput)(Sub(t) TypeName(t.KeyBoard, 4, "92"))
-                        Press(m.btnToolSaveAs)
+                    Using TelroZoFixture.Answer(Of frmTextValueInput)(Sub(t) TypeName(t.KeyBoard, 4, "92"))
+                        TelroZoFixture.Press(m.btnToolSaveAs)
                     End Using
-                    Press(m.btnToolDelete)
+                    TelroZoFixture.Press(m.btnToolDelete)
                     m.lstTools.SelectedItem = m.lstTools.Items.Cast(Of ToolFileItem)().First(Function(i) i.Toolname = "T91")
-                    Using Answer(Of frmMessageBox)(Sub(b) Press(b.btnYes))
-                        Press(m.btnEnter)
+                    Using TelroZoFixture.Answer(Of frmMessageBox)(Sub(b) TelroZoFixture.Press(b.btnYes))
+                        TelroZoFixture.Press(m.btnEnter)
                     End Using
-                    Press(m.btnToolLoad)
+                    TelroZoFixture.Press(m.btnToolLoad)
                     m.cmbToolLocations.TrySelectItem(m.cmbToolLocations.Items.First(Function(l) l.ToString().Contains("USB")))
-                    Using Answer(Of frmToolSearch)(Sub(s)
+                    Using TelroZoFixture.Answer(Of frmToolSearch)(Sub(s)
                                                        s.lstTools.SelectedItem = s.lstTools.Items.Cast(Of ToolFileItem)().First(Function(i) i.Toolname = "T91")
-                                                       Press(s.btnEnter)
+                                                       TelroZoFixture.Press(s.btnEnter)
                                                    End Sub)
-                        Press(m.btnSearch)
+                        TelroZoFixture.Press(m.btnSearch)
                     End Using
                 End Sub)
                 Main.HandleActions(Main.btnTool, Nothing)
@@ -483,15 +461,15 @@ Public Class DialogTests
             Main.HandleActions(Main.btnZoneStart, Nothing)
 
             ' the logbook of tool management: the newest entry first, exported as text to the stick
-            Using Answer(Of frmToolManagement)(Sub(m)
-                                                   Using Answer(Of frmLogBook)(Sub(l)
+            Using TelroZoFixture.Answer(Of frmToolManagement)(Sub(m)
+                                                   Using TelroZoFixture.Answer(Of frmLogBook)(Sub(l)
                                                                                    shown = l.lstLogBook.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToList()
-                                                                                   Press(l.btnExport)
-                                                                                   Press(l.btnExit)
+                                                                                   TelroZoFixture.Press(l.btnExport)
+                                                                                   TelroZoFixture.Press(l.btnExit)
                                                                                End Sub)
-                                                       Press(m.btnToolLogBook)
+                                                       TelroZoFixture.Press(m.btnToolLogBook)
                                                    End Using
-                                                   Press(m.btnExit)
+                                                   TelroZoFixture.Press(m.btnExit)
                                                End Sub)
                 Main.HandleActions(Main.btnTool, Nothing)
             End Using
@@ -540,7 +518,7 @@ Public Class DialogTests
         Assert.False(kb.isValueOutOfRange)
         ' an emptied entry counts as the lower bound
         kb.EmptyDefaultValue = SellatorNumericKeyboard.eEmptyDefaultValue.edvLowerRangeValue
-        Press(kb.btnBack)
+        TelroZoFixture.Press(kb.btnBack)
         Assert.Equal(5.0, kb.Value)
         Assert.False(kb.isValueOutOfRange)
     End Sub

@@ -78,16 +78,16 @@ Public Class HeatingTests
 
             ' The start timer dialog: Exit cancels the start.
             Base.SystemSettings.StartType = eStartType.StartWithTimer
-            Using Answer(Of frmStartTimer)(Sub(f) Press(f.btnExit))
+            Using TelroZoFixture.Answer(Of frmStartTimer)(Sub(f) TelroZoFixture.Press(f.btnExit))
                 Main.HandleActions(Main.btnZoneStart, Nothing)
             End Using
             Assert.Equal(eOperationMode.RegulationZonesOff, Base.SystemState.OperationMode)
 
             ' Armed for a start time two seconds ahead, with reduction: the zones start when it comes.
             Base.SystemSettings.StartTimerDateTime = Date.Now.AddSeconds(2)
-            Using Answer(Of frmStartTimer)(Sub(f)
+            Using TelroZoFixture.Answer(Of frmStartTimer)(Sub(f)
                                                f.chkStartWithReduction.Checked = True
-                                               Press(f.btnStart)
+                                               TelroZoFixture.Press(f.btnStart)
                                            End Sub)
                 Main.HandleActions(Main.btnZoneStart, Nothing)
             End Using
@@ -264,24 +264,24 @@ Public Class HeatingTests
         End Try
 
         Dim toolName As String = Nothing
-        Using Answer(Of frmDiagnosticDialog)(Sub(f)
+        Using TelroZoFixture.Answer(Of frmDiagnosticDialog)(Sub(f)
                                                  toolName = f.labToolName.Text
-                                                 Press(f.btnKeepTool)
+                                                 TelroZoFixture.Press(f.btnKeepTool)
                                              End Sub)
-            Press(Main.btnToolDiag)
+            TelroZoFixture.Press(Main.btnToolDiag)
         End Using
         Assert.Contains("'Default'", toolName)
         Dim title As String = Nothing
-        Using Answer(Of frmDiagDetails)(Sub(f)
+        Using TelroZoFixture.Answer(Of frmDiagDetails)(Sub(f)
                                             title = f.HeaderDiagDetails.Text
-                                            Press(f.btnExit)
+                                            TelroZoFixture.Press(f.btnExit)
                                         End Sub)
             Assert.Equal(DialogResult.Cancel, New frmDiagDetails().ShowDiagDetailDialog(Tool.Zones(1)))
         End Using
         Assert.EndsWith(Tool.Zones(1).Caption, title)
 
         ' Back to the grid; leaving an unfinished diagnosis asks first.
-        Using Answer(Of frmMessageBox)(Sub(f) Press(f.btnYes))
+        Using TelroZoFixture.Answer(Of frmMessageBox)(Sub(f) TelroZoFixture.Press(f.btnYes))
             Main.HandleActions(Main.btnDisplayRight, Nothing)
         End Using
         Assert.Equal(eOperationMode.RegulationZonesOff, Base.SystemState.OperationMode)
@@ -307,26 +307,4 @@ Public Class HeatingTests
             f.WriteByte(value)
         End Using
     End Sub
-
-    ' A press on a Sellator button (its click comes from the mouse release).
-    Private Shared Sub Press(ByVal button As Control)
-        Dim args As New MouseEventArgs(MouseButtons.None, 1, 1, 1, 0)
-        For Each name As String In {"OnMouseDown", "OnMouseUp"}
-            button.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, New Object() {args})
-        Next
-    End Sub
-
-    ' Answers the first dialog of type T that opens while the returned timer runs (a modal dialog blocks the test).
-    Private Shared Function Answer(Of T As Form)(ByVal action As Action(Of T)) As Timer
-        Dim timer As New Timer With {.Interval = 300}
-        AddHandler timer.Tick, Sub()
-                                   Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                   If f IsNot Nothing AndAlso f.Visible Then
-                                       timer.Stop()
-                                       action(f)
-                                   End If
-                               End Sub
-        timer.Start()
-        Return timer
-    End Function
 End Class

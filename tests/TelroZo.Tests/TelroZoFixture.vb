@@ -72,7 +72,7 @@ Public Class TelroZoFixture
     End Sub
 
     ''' <summary>Answers the first dialog of type T that shows while the returned timer runs.</summary>
-    Private Shared Function Answer(Of T As Form)(ByVal action As Action(Of T)) As System.Windows.Forms.Timer
+    Public Shared Function Answer(Of T As Form)(ByVal action As Action(Of T)) As System.Windows.Forms.Timer
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
@@ -85,7 +85,7 @@ Public Class TelroZoFixture
     End Function
 
     ''' <summary>A press on a Sellator button (its click comes from the mouse release).</summary>
-    Private Shared Sub Press(ByVal button As Control)
+    Public Shared Sub Press(ByVal button As Control)
         Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
         For Each name As String In {"OnMouseDown", "OnMouseUp"}
             GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, New Object() {args})
