@@ -63,7 +63,6 @@ Partial Public Class frmMain
 
 #Region "Declare API Calls"
     ' Methode zum Speichern von Bitmap Screenshots von Forms
-
 #End Region
 
 #Region "Events"
