@@ -350,7 +350,7 @@ Public Class ProtocolFanuc
                             ZoneReq = New DeviceRequest(Me)
                             For LoopCtr As Integer = StartAddress To StartAddress + NumberOfBytes - 1
                                 Select Case LoopCtr
-                                    Case ZoneRequest.eParameterTyp.ptElotechSoftwareVersion To ZoneRequest.eParameterTyp.ptElotechReserved
+                                    Case ZoneRequest.eParameterTyp.ptElotechDeviceID To ZoneRequest.eParameterTyp.ptElotechReserved
                                         ZoneReq.AddZoneRequest(DestinationID, CType(LoopCtr, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtSendParameter, 0)
                                     Case ZoneRequest.eParameterTyp.ptFanucStateWord1, ZoneRequest.eParameterTyp.ptFanucStateWord2, ZoneRequest.eParameterTyp.ptElotechSensor, ZoneRequest.eParameterTyp.ptFanucTempUnit, ZoneRequest.eParameterTyp.ptFanucLimitValueHigh
                                         ZoneReq.AddZoneRequest(DestinationID, CType(LoopCtr, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtSendParameter, 0)

@@ -191,20 +191,23 @@ Public Class ProtocolTests
     End Sub
 
     <Fact>
-    Public Sub FanucTcpStartsTheZonesAtFirstContactAndAnswersInTenthsWithItsCrc()
+    Public Sub FanucTcpStartsTheZonesAtFirstContactAndAnswersActualAndSetTemperatureInTenthsWithItsCrc()
         Dim port As Integer = FreePort()
         Assert.IsType(Of ProtocolFanuc)(StartEthernet(1, port.ToString))
         Try
             Base.Tools.ActiveTool.Zones(2).TempSetPoint = 200
+            FS.NetDCU.CanPort.SetValue(1, &H2005, 3, 187)
+            Assert.True(TelroZoFixture.Pump(Function() Base.Tools.ActiveTool.Zones(2).TempActualValue = 187, 5))
             Dim r As List(Of Byte()) = Converse(
                 Function()
                     Using c As TcpClient = Connect(port)
-                        ' zone 3: read the setpoint (register 2), then write 235.0 to it; CRC low byte first
-                        Return New List(Of Byte()) From {Exchange(c, {3, 3, 0, 2, 0, 1, &H24, &H28}),
+                        ' zone 3: read the actual temperature and the setpoint (registers 1 and 2), then write 235.0
+                        ' to the setpoint; CRC low byte first
+                        Return New List(Of Byte()) From {Exchange(c, {3, 3, 0, 1, 0, 2, &H94, &H29}),
                                                          Exchange(c, {3, 6, 0, 2, 9, &H2E, &HAF, &HA4})}
                     End Using
                 End Function)
-            Assert.Equal(New Byte() {3, 3, 2, 7, &HD0}, r(0).Take(5).ToArray())
+            Assert.Equal(New Byte() {3, 3, 4, 7, &H4E, 7, &HD0}, r(0).Take(7).ToArray())
             Assert.Equal(New Byte() {3, 6, 0, 2, 9, &H2E, &HAF, &HA4}, r(1))
             Assert.Equal(235.0, Base.Tools.ActiveTool.Zones(2).TempSetPoint)
             Assert.Equal(SellatorBase.eOperationMode.RegulationZonesOn, Base.SystemState.OperationMode)
