@@ -379,14 +379,16 @@ Partial Public Class frmMain
             ' the delay.
             If m_frmWaitFor Is Nothing Then
                 m_frmWaitFor = New frmWaitFor()
-                ' Integer division is used here, e.g. a WaitTime of 2550 gives 25.
-                m_frmWaitFor.ShowDelayed(WaitTime \ 100)
+                ' Integer division is used here, e.g. a WaitTime of 2550 gives 25. A request that
+                ' ended before the wait form listened for its end shows none.
+                If Threading.Interlocked.Decrement(m_ToolClientEnded) < 0 Then m_frmWaitFor.ShowDelayed(WaitTime \ 100)
+                m_frmWaitFor = Nothing
+            Else
+                Threading.Interlocked.Decrement(m_ToolClientEnded)
             End If
         Else
-            If m_frmWaitFor IsNot Nothing Then
-                m_frmWaitFor.Close()
-                m_frmWaitFor = Nothing
-            End If
+            ' Raised on the client's thread; the wait form sees the end itself and closes on the UI thread.
+            Threading.Interlocked.Increment(m_ToolClientEnded)
         End If
 
     End Sub

@@ -259,6 +259,8 @@ Partial Public Class frmMain
     ''' </summary>
     Private m_DoubleReading_LastReadTime As Date            'time of last reading in 'new tool mode'
     Private m_frmWaitFor As frmWaitFor
+    ''' <summary>The tool client's requests that ended, less those whose wait began.</summary>
+    Private m_ToolClientEnded As Integer
 
     ''' <summary>
     ''' Like the other worker thread, this one must reach controls only through Control.Invoke.

@@ -181,7 +181,7 @@ Public Class ToolClient
             End If
             stream.Close()
             serverConnection.Close()
-
+            m_worked = True
         Catch ex As Exception
             Console.WriteLine(ex.Message)
             m_worked = False
@@ -189,7 +189,6 @@ Public Class ToolClient
         Finally
             RaiseEvent ToolClientEvent(0)
         End Try
-        m_worked = True
     End Sub
 
     Friend Function SendToolToServer(ByVal toolname As String, ByVal filename As String) As eSendToServerResult

@@ -443,6 +443,33 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub ToolServerListsLoadsAndTakesToolsAgainAndAgainBehindTheMainWindowsWaitForm()
+        Dim serverFolder As String = Path.Combine(Fx.Folder.FullName, "Server")
+        Dim server As New ToolServer.Server(serverFolder, "127.0.0.1")
+        Dim address As String = Base.SystemSettings.ToolServerIP
+        File.Copy(Path.Combine(Fx.Folder.FullName, "System", "FactoryDefaultTool.FTF"), Path.Combine(serverFolder, "Mould 7.FTF"))
+        server.Start()
+        Try
+            Base.SystemSettings.ToolServerIP = "127.0.0.1"
+            ' each request waits behind frmWaitFor until the client's thread ends it, however soon that is
+            For round As Integer = 1 To 3
+                Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+                Dim mould As ToolFileItem = Base.Tools.GetToolFileItems(SellatorBase.eToolLocation.tlServer).Find(Function(t) t.Filename = "Mould 7.FTF")
+                Assert.True(mould.CopyTo(SellatorBase.eToolLocation.tlLocal, False))
+                Assert.True(Base.Tools.GetToolFileItems(SellatorBase.eToolLocation.tlLocal).Find(Function(t) t.Filename = Base.Tools.ActiveTool.Filename).CopyTo(SellatorBase.eToolLocation.tlServer, False))
+                Assert.InRange(watch.Elapsed.TotalSeconds, 0, 6)
+            Next
+            Assert.True(File.Exists(Path.Combine(Fx.Folder.FullName, "Tools", "Mould 7.FTF")))
+            Assert.True(File.Exists(Path.Combine(serverFolder, Base.Tools.ActiveTool.Filename)))
+        Finally
+            server.Stop()
+            Base.SystemSettings.ToolServerIP = address
+            File.Delete(Path.Combine(Fx.Folder.FullName, "Tools", "Mould 7.FTF"))
+            Directory.Delete(serverFolder, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LogbookRecordsWhileHeatingAndShowsAndExportsIt()
         Dim made As Boolean
         Dim stick As String = UseStick(made)
