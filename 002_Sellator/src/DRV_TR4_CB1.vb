@@ -352,6 +352,10 @@ Public Class DRV_TR4_CB1
             CreateZonesDriverValue(CANBusValue.eValueType.vtZoneMode.ToString)
             DefineCANBusIdentifier(CANBusValue.eValueType.vtZoneMode.ToString, CANBusValue.eCANBusIdentifier.ID_SCAN_NODE, eCANBusCommand.Write, 0, False, 1)
 
+            ' The rate level the board runs at is polled on a value of its own; the public one carries what CANProcess writes.
+            CreateZonesDriverValue(CANBusValue.eValueType.vtRateLevel.ToString)
+            DefineCANBusIdentifier(CANBusValue.eValueType.vtRateLevel.ToString, ID_RATE_LEVEL, eCANBusCommand.ValueUp, eWorkingMode.EnableGetValueFromCanBus, True, 1)
+
             ' The controllers, zones and identifiers are all defined before the lower-level driver
             ' is initialised with the same zone count.
             Dim Ret As Boolean = m_TR4CB1Driver.Init(ZoneCount)
@@ -447,10 +451,11 @@ Public Class DRV_TR4_CB1
     Private m_SentRequests As New Dictionary(Of Long, CANBusValue)
 
     ''' <summary>
-    ''' One beat: the version reads, the polls of the zones' actual temperature, status word and
-    ''' current, the zones' operation modes (Off unless enableAllZonesOutput and the zone is enabled),
-    ''' then every pending read and write goes out, the answers confirm their values, and the zones
-    ''' take the values read. The watchdog goes out once a second.
+    ''' One beat: the version reads, the polls of the zones' actual temperature, status word, current
+    ''' and rate level, the zones' operation modes (a beat with enableAllZonesOutput writes an enabled
+    ''' zone's mode, every beat writes Off to a zone that is off or disabled), then every pending read
+    ''' and write goes out, the answers confirm their values, and the zones take the values read. The
+    ''' watchdog goes out once a second.
     ''' </summary>
     Public Overrides Sub SystemBeat(ByVal enableAllZonesOutput As Boolean)
         If Not m_InitDone Then Exit Sub
@@ -463,11 +468,13 @@ Public Class DRV_TR4_CB1
                     Zone.Values.GetPublicValue(Typ).SendReadRequest()
                 End If
             Next
+            Dim RateLevel As CANBusValue = Zone.Values.GetDriverValue(CANBusValue.eValueType.vtRateLevel.ToString)
+            If RateLevel.ValueRequestState = CANBusValue.eValueRequestState.rsReady Then RateLevel.SendReadRequest()
 
             Dim Mode As DeviceZone.eOperationMode = DeviceZone.eOperationMode.Off
-            If enableAllZonesOutput And Zone.IsEnabled Then Mode = Zone.OperationMode
+            If Zone.IsEnabled Then Mode = Zone.OperationMode
             Dim ModeValue As CANBusValue = Zone.Values.GetDriverValue(CANBusValue.eValueType.vtZoneMode.ToString)
-            If ModeValue.Value(False) <> Mode Then ModeValue.SendWriteRequest(Mode)
+            If (enableAllZonesOutput Or Mode = DeviceZone.eOperationMode.Off) And ModeValue.Value(False) <> Mode Then ModeValue.SendWriteRequest(Mode)
         Next
 
         For Each Ctrl As DeviceController In Controller
@@ -518,6 +525,11 @@ Public Class DRV_TR4_CB1
                 UpdateZoneRuntimeValueCurrent(Zone, Current.Value)
             End If
 
+            Dim RateLevel As CANBusValue = Zone.Values.GetDriverValue(CANBusValue.eValueType.vtRateLevel.ToString)
+            If RateLevel.ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
+                UpdateZoneRuntimeValueRateLevel(Zone, RateLevel.Value)
+            End If
+
             Dim Status As CANBusValue = Zone.Values.GetPublicValue(CANBusValue.eValueType.vtZoneRuntimeStatusWord2)
             If Status.ValueRequestState = CANBusValue.eValueRequestState.rsConfirmed Then
                 UpdateZoneRuntimeValueStatusWort2(Zone, CInt(Status.Value))
@@ -556,10 +568,11 @@ Public Class DRV_TR4_CB1
     End Sub
 
     ''' <summary>
-    ''' Controller number, object (bytes 1-2) and sub-index (byte 3) of a request or its answer.
+    ''' Controller number, object (bytes 1-2) and sub-index (byte 3) of a request or its answer, and
+    ''' whether it is a read (&H4x in byte 0), so a write and a read of one object can be under way together.
     ''' </summary>
     Private Function RequestKey(ByVal CtrlNo As Integer, ByVal Frame As Byte()) As Long
-        Return (CLng(CtrlNo) << 24) Or (CLng(Frame(2)) << 16) Or (CLng(Frame(1)) << 8) Or Frame(3)
+        Return If(Frame(0) >> 4 = 4, 1L << 32, 0L) Or (CLng(CtrlNo) << 24) Or (CLng(Frame(2)) << 16) Or (CLng(Frame(1)) << 8) Or Frame(3)
     End Function
 
     Private Sub SendWatchDogCmd()

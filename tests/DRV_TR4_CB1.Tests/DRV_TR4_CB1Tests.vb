@@ -26,13 +26,21 @@ Public Class DRV_TR4_CB1Tests
     End Sub
 
     <Fact>
-    Public Sub ActualTemperatureSetAtTheBoardArrivesInTheZone()
+    Public Sub ActualTemperatureAndRateLevelSetAtTheBoardArriveInTheZone()
         Dim Drv = NewDevice(8)
         CanPort.SetValue(2, CANBusValue.eCANBusIdentifier.ID_ERROR_SWITCH_ON_LIMIT_EXCEEDED, 3, 231)
+        CanPort.SetValue(2, &H2010, 3, 53)
         Drv.SystemBeat(False)
         Drv.SystemBeat(False)
         Assert.Equal(231.0, Drv.Zones.GetZoneByNo(7).TempActual)
+        Assert.Equal(53, Drv.Zones.GetZoneByNo(7).RatelevelActual)
         Assert.Equal(0.0, Drv.Zones.GetZoneByNo(3).TempActual)
+        ' A rate level the program writes goes out in the same beat as the poll of the one the board runs at.
+        Dim RateLevel = Drv.Zones.GetZoneByNo(7).Values.GetPublicValue(CANBusValue.eValueType.vtRateLevel)
+        RateLevel.SendWriteRequest(40)
+        Drv.SystemBeat(False)
+        Assert.Equal(CANBusValue.eValueRequestState.rsConfirmed, RateLevel.ValueRequestState)
+        Assert.Equal(40, CanPort.GetValue(2, &H2010, 3))
     End Sub
 
     <Fact>
@@ -47,7 +55,7 @@ Public Class DRV_TR4_CB1Tests
     End Sub
 
     <Fact>
-    Public Sub ZonesRunTheirModeOnlyWhileOutputsAreEnabledAndTheStatusWordSetsTheirErrors()
+    Public Sub ZonesStartTheirModeOnABeatThatEnablesTheOutputsKeepItTillSwitchedOffAndTheStatusWordSetsTheirErrors()
         Dim Drv = NewDevice(4)
         Dim Zone = Drv.Zones.GetZoneByNo(4)
         Zone.IsEnabled = True
@@ -58,6 +66,10 @@ Public Class DRV_TR4_CB1Tests
         Assert.Null(CanPort.GetValue(1, CANBusValue.eCANBusIdentifier.ID_SCAN_NODE, 4))
         Drv.SystemBeat(enableAllZonesOutput:=True)
         Assert.Equal(2, CanPort.GetValue(1, CANBusValue.eCANBusIdentifier.ID_SCAN_NODE, 4))
+        ' A beat that does not enable the outputs keeps the mode (the mould doctor's zone under test), a zone put to Off goes off.
+        Drv.SystemBeat(enableAllZonesOutput:=False)
+        Assert.Equal(2, CanPort.GetValue(1, CANBusValue.eCANBusIdentifier.ID_SCAN_NODE, 4))
+        Zone.OperationMode = DeviceZone.eOperationMode.Off
         Drv.SystemBeat(enableAllZonesOutput:=False)
         Assert.Equal(0, CanPort.GetValue(1, CANBusValue.eCANBusIdentifier.ID_SCAN_NODE, 4))
 

@@ -20,11 +20,12 @@ Public Class HeatingTests
     Private ReadOnly Tool As Tool
 
     ' The boards' objects (DRV_TR4_CB1): setpoint (x100), actual temperature, status word, zone mode,
-    ' current and installed current (x100).
+    ' rate level, current and installed current (x100).
     Private Const SETPOINT As Integer = &H2004
     Private Const ACTUAL As Integer = &H2005
     Private Const STATUS As Integer = &H2002
     Private Const MODE As Integer = &H200C
+    Private Const RATELEVEL As Integer = &H2010
     Private Const CURRENT As Integer = &H2015
     Private Const INSTALLED As Integer = &H2012
 
@@ -45,6 +46,7 @@ Public Class HeatingTests
             z.TempSetPoint = 0
             z.CurrentSetPoint = 0
             Board(z.No, STATUS, 0)
+            Board(z.No, RATELEVEL, 0)
             Board(z.No, CURRENT, 0)
             Board(z.No, INSTALLED, 0)
         Next
@@ -186,7 +188,8 @@ Public Class HeatingTests
         ' Alarm 1 (port 2, &H40) is set while the zones are off and clears once they regulate in their band.
         Assert.True(TelroZoFixture.Pump(Function() Not Contact(2, &H40), 10))
         Board(1, ACTUAL, 150)
-        Assert.True(TelroZoFixture.Pump(Function() Tool.Zones(0).TempActualValue = 150 AndAlso Contact(2, &H40), 5))
+        Board(1, RATELEVEL, 53)
+        Assert.True(TelroZoFixture.Pump(Function() Tool.Zones(0).TempActualValue = 150 AndAlso Tool.Zones(0).RateLevelActual = 53 AndAlso Contact(2, &H40), 5))
         Assert.True(Tool.Zones(0).isUnderTemperature)
         Assert.Equal(2.5, Tool.Zones(0).CurrentActualValue)
         Board(1, ACTUAL, 200)
@@ -247,6 +250,10 @@ Public Class HeatingTests
         Assert.True(TelroZoFixture.Pump(Function() Base.SystemState.SystemDiagMode = eSystemDiagMode.DiagnoseInProccess, 10))
         Assert.Equal(Device.eDiagnosticStateMachine.NormalModeRunning, Base.Hardware.DiagnosticStateMachine)
         Assert.True(Contact(3, &H4))
+        ' The zone under test runs in adjuster mode on its board, and stays in it between the passes.
+        Dim underTest As Integer = Base.SystemState.DiagZonesSortedByCurrent.Item(Base.SystemState.DiagZoneIdx).No
+        Assert.True(TelroZoFixture.Pump(Function() Board(underTest, MODE) = DeviceZone.eOperationMode.Manual, 5))
+        Assert.False(TelroZoFixture.Pump(Function() Board(underTest, MODE) <> DeviceZone.eOperationMode.Manual, 2.5))
         Main.HandleActions(Main.btnDiagStop, Nothing)
         Assert.Equal(eOperationMode.DiagnoseStopped, Base.SystemState.OperationMode)
         Assert.True(TelroZoFixture.Pump(Function() Not Contact(3, &H4) AndAlso Main.btnToolDiag.Enabled, 3))
