@@ -500,12 +500,12 @@ Public Class ProtocolFanuc
                 m_TCPClient.Close()
             Catch ex As Exception
             End Try
-            Try 'Thread-Server beenden
-                m_TCPServer.Stop()
-            Catch ex As Exception
-            End Try
             Try 'Thread-Prozess beenden
                 m_TCPServerThread.Abort()
+            Catch ex As Exception
+            End Try
+            Try 'Thread-Server beenden
+                m_TCPServer.Stop()
             Catch ex As Exception
             End Try
         End If

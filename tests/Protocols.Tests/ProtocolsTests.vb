@@ -123,21 +123,24 @@ End Class
 Public Class FrameCheckTests
 
     <Fact>
-    Public Sub FanucTcpAnswersOnlyAFrameWithAGoodCrcAndSignsItsReply()
-        Dim Answer As New DeviceRequestAnswer With {.Answer = Sub(z) z.Value = 230.5}
-        Dim Port As Integer = FreePort()
-        Dim Prot = Start(FanucTcp, Port.ToString, Answer)
-        Try
-            Using Client As TcpClient = Connect(Port)
-                ' zone 2 with a wrong CRC, then zone 1 read of register 2 (setpoint) with its CRC
-                Dim Frames As Byte() = {2, 3, 0, 2, 0, 1, 0, 0, 1, 3, 0, 2, 0, 1, &H25, &HCA}
-                Client.GetStream().Write(Frames, 0, Frames.Length)
-                Assert.Equal(New Byte() {1, 3, 2, &H9, &H1, &H7F, &HD4}, ReadBytes(Client.GetStream(), 7))
-            End Using
-            Assert.Equal(1, Assert.Single(Answer.Seen).ZoneNo)
-        Finally
-            Prot.Close()
-        End Try
+    Public Sub FanucTcpAnswersOnlyAFrameWithAGoodCrcAndSignsItsReplyAndStopsAndStartsAgain()
+        ' stopped and started again, as a change of the system settings does
+        For Round As Integer = 1 To 5
+            Dim Answer As New DeviceRequestAnswer With {.Answer = Sub(z) z.Value = 230.5}
+            Dim Port As Integer = FreePort()
+            Dim Prot = Start(FanucTcp, Port.ToString, Answer)
+            Try
+                Using Client As TcpClient = Connect(Port)
+                    ' zone 2 with a wrong CRC, then zone 1 read of register 2 (setpoint) with its CRC
+                    Dim Frames As Byte() = {2, 3, 0, 2, 0, 1, 0, 0, 1, 3, 0, 2, 0, 1, &H25, &HCA}
+                    Client.GetStream().Write(Frames, 0, Frames.Length)
+                    Assert.Equal(New Byte() {1, 3, 2, &H9, &H1, &H7F, &HD4}, ReadBytes(Client.GetStream(), 7))
+                End Using
+                Assert.Equal(1, Assert.Single(Answer.Seen).ZoneNo)
+            Finally
+                Prot.Close()
+            End Try
+        Next
     End Sub
 
     <Fact>
