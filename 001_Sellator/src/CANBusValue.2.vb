@@ -139,16 +139,16 @@ Public Class CANBusValue
             Case Device.eControllerType.Typ_TR4
                 Select Case m_ValueTyp
                     Case eValueType.vtBootLoaderVersion
-                        Return CType(Mid(VersionsString(True), 5), Integer)
+                        Return CType(Mid(VersionsString(False), 5), Integer)
 
                     Case eValueType.vtSoftwareVersion
-                        If VersionsString(True).Substring(0, 1) = "ß" Then
-                            Return Convert.ToInt16(Mid(VersionsString(True), 3), 16)
+                        If VersionsString(False).Substring(0, 1) = "ß" Then
+                            Return Convert.ToInt16(Mid(VersionsString(False), 3), 16)
                         End If
-                        Return Convert.ToInt16(Mid(VersionsString(True), 2), 16)
+                        Return Convert.ToInt16(Mid(VersionsString(False), 2), 16)
 
                     Case eValueType.vtHardwareVersion
-                        Return CType(Mid(VersionsString(True), 2), Integer)
+                        Return CType(Mid(VersionsString(False), 2), Integer)
 
                     Case Else
                         Return 0
@@ -156,11 +156,11 @@ Public Class CANBusValue
 
             Case Device.eControllerType.Typ_TRM
                 ' The local variable hides the VersionsString method, so Me. is needed to call it.
-                Dim VersionsString = Me.VersionsString(True)
+                Dim VersionsString = Me.VersionsString(False)
                 ' A leading "ß", "R" or "B" is stripped before the character positions are
                 ' counted.
                 If Left(VersionsString, 1) = "ß" Or Left(VersionsString, 1) = "R" Or Left(VersionsString, 1) = "B" Then
-                    VersionsString = Me.VersionsString(True).Substring(1)
+                    VersionsString = Me.VersionsString(False).Substring(1)
                 End If
                 Select Case m_ValueTyp
                     Case eValueType.vtBootLoaderVersion
@@ -187,9 +187,9 @@ Public Class CANBusValue
                         Return 0
                 End Select
             Case Device.eControllerType.Typ_TR16
-                Dim VersionsString = Me.VersionsString(True)
+                Dim VersionsString = Me.VersionsString(False)
                 If Left(VersionsString, 1) = "ß" Or Left(VersionsString, 1) = "R" Or Left(VersionsString, 1) = "B" Then
-                    VersionsString = Me.VersionsString(True).Substring(1)
+                    VersionsString = Me.VersionsString(False).Substring(1)
                 End If
                 Select Case m_ValueTyp
                     Case eValueType.vtBootLoaderVersion
