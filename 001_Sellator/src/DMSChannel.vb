@@ -38,7 +38,7 @@ Public Class DMSChannel
         With xmlWriter
             .WriteStartElement("DMSChannel")
             .WriteAttributeString("No", No.ToString())
-            .WriteAttributeString("Sensitivity ", m_Settings.Sensitivity)
+            .WriteAttributeString("Sensitivity", m_Settings.Sensitivity)
             .WriteAttributeString("RefZone", m_Settings.RefZoneNo)
 
             ' Reference values are written in the current culture's number format. Reading them
@@ -277,6 +277,8 @@ Public Class DMSChannel
     Public Sub ClearReference()
         SyncLock m_MyLock
             m_ReferenceValues = New List(Of Decimal)
+            CalculateBounds()
+            m_isReferenceSet = False
         End SyncLock
         m_ChangesMade = True
     End Sub

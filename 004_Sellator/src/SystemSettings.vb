@@ -1539,7 +1539,7 @@ Public Class SystemSettings
             .WriteAttributeString("Alarm2ContactInverse", m_Alarm2ContactInverse.ToString)
 
             .WriteAttributeString("Alarm2ContactUse", CInt(m_Alarm2ContactUse).ToString)
-            .WriteAttributeString("ExternalReductionInverse ", m_ExternalReductionInverse.ToString)
+            .WriteAttributeString("ExternalReductionInverse", m_ExternalReductionInverse.ToString)
             .WriteAttributeString("ExternalReductionLockIn", m_ExternalReductionLockIn)
 
             .WriteAttributeString("AlarmContactOnLeak", m_AlarmContactOnLeak.ToString)
