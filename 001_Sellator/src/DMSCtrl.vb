@@ -195,7 +195,9 @@ Public Class DMSCtrl
             ' Frames a command as "$" + name + "," + value + "," + CRLF; Running becomes
             ' "$IHMRUN,1,\r\n". While not connected the request is dropped, not queued for
             ' later.
-            m_ToSend.Enqueue(START_String & "IHMRUN" & DELIMITER_String & CInt(dmsRunMode) & DELIMITER_String & STOP_String)
+            SyncLock m_ToSend
+                m_ToSend.Enqueue(START_String & "IHMRUN" & DELIMITER_String & CInt(dmsRunMode) & DELIMITER_String & STOP_String)
+            End SyncLock
             If dmsRunMode = DMSCtrl.eDMSMode.Off Then m_DataCount = 0
         End If
         ' In simulation, Off stops the curve and restarts it at tick 0 with new random values;
@@ -214,7 +216,9 @@ Public Class DMSCtrl
         If Not m_Connected Then
             Return
         End If
-        m_ToSend.Enqueue(START_String & "IHMSET" & DELIMITER_String & CStr(OutputNO) & DELIMITER_String & IIf(close, 1, 0) & DELIMITER_String & STOP_String)
+        SyncLock m_ToSend
+            m_ToSend.Enqueue(START_String & "IHMSET" & DELIMITER_String & CStr(OutputNO) & DELIMITER_String & IIf(close, 1, 0) & DELIMITER_String & STOP_String)
+        End SyncLock
     End Sub
 
     Private Sub DMSServer()
@@ -245,7 +249,10 @@ Public Class DMSCtrl
                     ' All outgoing commands are written only from this thread. Callers just
                     ' enqueue.
                     While m_ToSend.Count > 0
-                        Dim message As String = m_ToSend.Dequeue
+                        Dim message As String
+                        SyncLock m_ToSend
+                            message = m_ToSend.Dequeue
+                        End SyncLock
                         m_TextWriter.Write(message)
                         m_TextWriter.Flush()
 
@@ -268,7 +275,9 @@ Public Class DMSCtrl
                     ' a keep-alive; any reply refreshes m_LastPingRecieved.
                     If m_LastPingRecieved.AddSeconds(1) < DateTime.Now AndAlso Environment.TickCount - m_LastPingSent > 1000 Then
                         m_LastPingSent = Environment.TickCount
-                        m_ToSend.Enqueue(START_String & "IHMVER" & DELIMITER_String & "?" & DELIMITER_String & STOP_String)
+                        SyncLock m_ToSend
+                            m_ToSend.Enqueue(START_String & "IHMVER" & DELIMITER_String & "?" & DELIMITER_String & STOP_String)
+                        End SyncLock
                     End If
                 End While
 
@@ -380,8 +389,8 @@ Public Class DMSCtrl
                     ' A reported value of 0 means the input is active. The ID from the device
                     ' is 1-based and DIs is 0-based.
                     Dim Aktive As Boolean = Convert.ToInt32(parts(2)) = 0
-                    RaiseEvent ChangedValues(False)
                     m_DMSData.DIs(ID - 1) = Aktive
+                    RaiseEvent ChangedValues(False)
 
                 Case "$IHMIP"
                     m_ChangeIPWorked = True
@@ -401,7 +410,9 @@ Public Class DMSCtrl
     Private Sub TestTimerTick() Handles Test_Timer.Tick
 
         ' In simulation nothing is sent, so queued commands are discarded each tick.
-        m_ToSend.Clear()
+        SyncLock m_ToSend
+            m_ToSend.Clear()
+        End SyncLock
 
         Try
             Dim n As Integer = 0
@@ -554,8 +565,10 @@ Public Class DMSCtrl
     Public Function SetNewIP(ByVal newIp As String, ByVal newSubnet As String) As Boolean
         m_ChangeIPWorked = False
 
-        m_ToSend.Enqueue(START_String & "IHMIP" & DELIMITER_String & PadIPAddr(newIp) & DELIMITER_String & STOP_String)
-        m_ToSend.Enqueue(START_String & "IHMSUB" & DELIMITER_String & PadIPAddr(newSubnet) & DELIMITER_String & STOP_String)
+        SyncLock m_ToSend
+            m_ToSend.Enqueue(START_String & "IHMIP" & DELIMITER_String & PadIPAddr(newIp) & DELIMITER_String & STOP_String)
+            m_ToSend.Enqueue(START_String & "IHMSUB" & DELIMITER_String & PadIPAddr(newSubnet) & DELIMITER_String & STOP_String)
+        End SyncLock
 
         ' Blocks the caller for at most 1001 sleeps of 2 ms (about 2 s or more) while the
         ' connection thread waits for the "$IHMIP" reply.
