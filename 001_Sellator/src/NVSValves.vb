@@ -29,8 +29,7 @@ Public Class NVSValves
         'Offset bis 49 für Kopfdaten später
         Dim ArrayIndex As Integer = 50
         ' Each valve takes 2 bytes plus 3 bytes for each of its 20 steps, 62 in all.
-        ' ConfigData needs 50 + 62 per valve bytes, and one more when the last step carries a
-        ' time, or an IndexOutOfRangeException is thrown.
+        ' ConfigData needs 50 + 62 per valve bytes, or an IndexOutOfRangeException is thrown.
         For Each i As NVSValve In Me
             If i.IsActive Then
                 ConfigData(ArrayIndex) = 1
@@ -44,7 +43,8 @@ Public Class NVSValves
             ' skipped.
             For Each iOp As ValveOnOffDefinition In i.OnOffOperations
                 If (ControlType = NVSController.eControlType.Time_WithEndContacts) Or (ControlType = NVSController.eControlType.Time_WithoutEndContacts) Then
-                    ' Time is sent in hundredths as a 32-bit value, e.g. 1.5 becomes 150.
+                    ' Time is sent in hundredths as 16 bits, e.g. 1.5 becomes 150. Values above
+                    ' 655.35 throw OverflowException.
                     ' Convert.ToInt32 rounds halves to even and throws OverflowException
                     ' outside the Int32 range.
                     Dim TimeData() As Byte = BitConverter.GetBytes(Convert.ToInt32(iOp.WayTime * 100D))
@@ -55,10 +55,10 @@ Public Class NVSValves
                     ElseIf iOp.WayTime = 0D Then
                         ConfigData(ArrayIndex + 2) = 1
                     Else
-                        ' The copy writes four bytes from ArrayIndex, so the code byte at
-                        ' ArrayIndex+2 must be set after it or the time data would overwrite
-                        ' it.
-                        TimeData.CopyTo(ConfigData, ArrayIndex)
+                        ' The copy writes the two low bytes from ArrayIndex, and the code
+                        ' byte follows at ArrayIndex+2.
+                        If BitConverter.ToInt32(TimeData, 0) > UInt16.MaxValue Then Throw New OverflowException()
+                        Array.Copy(TimeData, 0, ConfigData, ArrayIndex, 2)
                         ConfigData(ArrayIndex + 2) = &H11
                     End If
 
