@@ -32,7 +32,7 @@ Class DIOBase
     Friend Shared Function CEReadFile(ByVal hObject As IntPtr, ByVal lpBuffer() As Byte, ByVal NumberOfBytesToRead As UInt32, ByRef lpNumberOfBytesRead As UInt32, ByVal lpOverLapped As IntPtr) As Int32
     End Function
     <DllImportAttribute("coredll.dll", EntryPoint:="SetFilePointer", SetLastError:=True)> _
-    Friend Shared Function CESetFilePointer(ByVal hObject As IntPtr, ByVal lDistanceToMove As Integer, ByVal ipDistanceToMoveHigh As IntPtr, ByVal dMovedMethod As ULong) As UInt32
+    Friend Shared Function CESetFilePointer(ByVal hObject As IntPtr, ByVal lDistanceToMove As Integer, ByVal ipDistanceToMoveHigh As IntPtr, ByVal dMovedMethod As UInt32) As UInt32
     End Function
 
 #End Region
@@ -92,8 +92,8 @@ Class DIOBase
     End Function
 
     Public Function SetPort(ByVal port As Integer) As Boolean
-        Dim ret As Integer = CESetFilePointer(hPort, port, IntPtr.Zero, CULng(FILE_BEGIN))
-        If ret = 0 Then
+        Dim ret As UInt32 = CESetFilePointer(hPort, port, IntPtr.Zero, CUInt(FILE_BEGIN))
+        If ret = &HFFFFFFFFUI Then
             Return False
         Else
             Return True

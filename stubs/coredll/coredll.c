@@ -52,7 +52,7 @@ intptr_t CreateFileW(const char *name, uint32_t access, uint32_t share, void *sa
 
 int32_t CloseHandle(intptr_t h) { return close((int)h) == 0; }
 
-uint32_t SetFilePointer(intptr_t h, int32_t distance, int32_t *high, uint64_t method)
+uint32_t SetFilePointer(intptr_t h, int32_t distance, int32_t *high, uint32_t method)
 {
     off_t pos = lseek((int)h, distance, SEEK_SET);
     return pos < 0 ? 0xFFFFFFFFu : (uint32_t)pos;
