@@ -289,10 +289,10 @@ Public Class DRV_TR4_CB1
 
         Try
 
-            ' The "/" operator divides as Double and CType rounds half to even, so a zone count
+            ' The controller count is the zone count divided by four and rounded up, so a zone count
             ' that is not a multiple of four still makes whole controllers of four zones. 8 gives
-            ' 2 controllers, 6 gives 2 (8 zones), 10 gives 2 (8 zones), and 2 gives none.
-            For ControllerNo As Integer = 1 To CType(clsMain.DeviceZoneCount / 4, Integer)
+            ' 2 controllers, 6 gives 2 (8 zones), 10 gives 3 (12 zones), and 2 gives 1 (4 zones).
+            For ControllerNo As Integer = 1 To (clsMain.DeviceZoneCount + 3) \ 4
                 Dim Ctrl As DeviceController = CreateController(ControllerNo, False)
 
                 For ZoneNo As Integer = 1 To 4

@@ -331,7 +331,7 @@ Public Class NetworkPairing
 #Region "CanBusDriver"
     Public Function WriteTransmitData(ByVal fmt As CanPort.CanTransmitFormat, ByVal id As UInt32, ByVal rtr As Byte, ByVal msg As Byte()) As Integer
         Dim TelIdCalc As Integer = id Mod 128
-        Dim LocalZone As Integer = Me.LocalZoneCount / 4
+        Dim LocalZone As Integer = (Me.LocalZoneCount + 3) \ 4
 
         If id = 0 Then
             'Global Messages to all
@@ -366,7 +366,7 @@ Public Class NetworkPairing
             If m_EventQueue.Count > 0 Then
                 CanEvent = m_EventQueue.Dequeue
 
-                Dim LocalZone As Integer = Me.LocalZoneCount / 4
+                Dim LocalZone As Integer = (Me.LocalZoneCount + 3) \ 4
                 Dim id As Integer = CanEvent.data.id Mod 128
                 If id > 0 Then
                     CanEvent.data.id = CanEvent.data.id + LocalZone
