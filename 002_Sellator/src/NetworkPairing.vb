@@ -168,6 +168,7 @@ Public Class NetworkPairing
         While m_Running
             Try
                 m_Listener.Start()
+                If m_Client IsNot Nothing Then m_Client.Close()
                 m_Client = m_Listener.AcceptTcpClient()
 
                 m_RemoteZoneCount = m_Client.GetStream().ReadByte()
@@ -200,6 +201,7 @@ Public Class NetworkPairing
                 End While
                 Thread.Sleep(1)
             Catch ex As Exception
+                m_Connected = False
                 If m_Running Then
                     RaiseEvent StatusChange(NetworkPairingStatus.Disconnected, 0)
                 End If
@@ -238,6 +240,7 @@ Public Class NetworkPairing
 
 
         Catch ex As Exception
+            m_Connected = False
             RaiseEvent StatusChange(NetworkPairingStatus.Disconnected, 0)
         End Try
 
@@ -253,7 +256,11 @@ Public Class NetworkPairing
         Dim RecBytes As Integer = 0
         'Read buffer
         While RecBytes < len
-            RecBytes = RecBytes + ns.Read(temp, RecBytes, len - RecBytes)
+            Dim ReadCount As Integer = ns.Read(temp, RecBytes, len - RecBytes)
+            If ReadCount = 0 Then
+                Throw New IO.IOException()
+            End If
+            RecBytes = RecBytes + ReadCount
         End While
         RaiseEvent NewDataIn(RecBytes)
 
@@ -265,7 +272,9 @@ Public Class NetworkPairing
                     m_CanPort.WriteTransmitData(.fmt, .id, .rtr, .msg)
                 End With
             Case FunctionType.ReadEventData
-                m_EventQueue.Enqueue(netData.ev)
+                SyncLock m_EventQueue
+                    m_EventQueue.Enqueue(netData.ev)
+                End SyncLock
             Case FunctionType.SendDO
                 With netData.doData
                     SetOutputContact(.Port, .BitVal, .ResetBitVal, .State)
@@ -278,6 +287,10 @@ Public Class NetworkPairing
         m_Running = False
         Try
             m_Listener.Stop()
+        Catch ex As Exception
+        End Try
+        Try
+            If m_Client IsNot Nothing Then m_Client.Close()
         Catch ex As Exception
         End Try
     End Sub
@@ -349,9 +362,9 @@ Public Class NetworkPairing
                     netData.func = FunctionType.WriteTransmitData
                     netData.can = New CanData(fmt, id - LocalZone, rtr, msg)
                     SendData(netData)
-                    Return 1
-                Else
                     Return 0
+                Else
+                    Return 1
                 End If
             Else
                 Return m_CanPort.WriteTransmitData(fmt, id, rtr, msg)
@@ -363,8 +376,14 @@ Public Class NetworkPairing
         If m_CanPort.ReadEventData(CanEvent) = 0 Then
             Return 0
         Else
-            If m_EventQueue.Count > 0 Then
-                CanEvent = m_EventQueue.Dequeue
+            Dim HasEvent As Boolean = False
+            SyncLock m_EventQueue
+                If m_EventQueue.Count > 0 Then
+                    CanEvent = m_EventQueue.Dequeue
+                    HasEvent = True
+                End If
+            End SyncLock
+            If HasEvent Then
 
                 Dim LocalZone As Integer = (Me.LocalZoneCount + 3) \ 4
                 Dim id As Integer = CanEvent.data.id Mod 128

@@ -128,7 +128,7 @@ Public Class SlaveModeTests
 
             ' Board 3 of the master is board 1 behind the slave: a read request goes there and its answer comes back.
             CanPort.SetValue(1, &H2005, 3, 231)
-            Assert.Equal(1, master.WriteTransmitData(CanPort.CanTransmitFormat.eSTANDART, &H603UI, 0, New Byte() {&H40, &H5, &H20, 3, 0, 0, 0, 0}))
+            Assert.Equal(0, master.WriteTransmitData(CanPort.CanTransmitFormat.eSTANDART, &H603UI, 0, New Byte() {&H40, &H5, &H20, 3, 0, 0, 0, 0}))
             Dim ev As CanPort.CanEvent = Nothing
             Assert.True(Pump(Function() master.ReadEventData(ev) = 0, 5))
             Assert.Equal(&H583UI, ev.data.id)
