@@ -78,9 +78,9 @@ Public Class SellatorDiagnose
         Me.m_Grids_Width = CInt(Me.m_CtrlSize.Width * clsMain.GlobalScale.Width - (30 * clsMain.GlobalScale.Width))
         ' Each of the 32 columns gets an equal step, and the zone bar fills 7/8 of it.
         ' Example: grid width 610 gives a step of 19 and a zone width of 17.
-        Dim ZoneStep As Integer = CInt(Me.m_Grids_Width / CONSTMaxVisibleZones)
+        Dim ZoneStep As Integer = Me.m_Grids_Width \ CONSTMaxVisibleZones
         Me.m_ZoneWidth = CInt(ZoneStep / 8 * 7)
-        Me.m_ZoneDelimiterWidth = 2.5
+        Me.m_ZoneDelimiterWidth = ZoneStep - Me.m_ZoneWidth
     End Sub
     ''' <summary>
     ''' The first call sizes the control to its parent, so Parent must already be set. It also
@@ -145,8 +145,8 @@ Public Class SellatorDiagnose
         If e.X < Me.m_GridsBorderLeft Or e.X > Me.m_GridsBorderLeft + Me.m_Grids_Width Then Exit Sub
         'Get the ZoneNo
         Pos_X = e.X - Me.m_GridsBorderLeft
-        ' The column comes from the zone pitch, zone width plus delimiter. Example: pitch 19.5
-        ' and Pos_X 40 give Floor(2.05 + 1) = 3, the third visible column.
+        ' The column comes from the zone pitch, zone width plus delimiter. Example: pitch 19
+        ' and Pos_X 40 give Floor(2.1 + 1) = 3, the third visible column.
         ZoneI = CInt(Math.Floor(Pos_X / (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth) + 1))
 
         If ZoneI < 1 Or ZoneI > Me.m_Tool.Zones.Count Then Exit Sub
@@ -219,8 +219,8 @@ Public Class SellatorDiagnose
     ''' and reused afterwards.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-        Me.InitValues()
         If Not Me.m_Tool Is Nothing Then
+            Me.InitValues()
             If Me.m_Buffer Is Nothing Then
                 Me.m_Buffer = New Bitmap(MyBase.Width, Me.Height)
             End If
@@ -228,10 +228,14 @@ Public Class SellatorDiagnose
 
             g.Clear(MyBase.BackColor)
 
+            If Not Me.m_FontGridZoneNoLables Is Nothing Then
+                Me.m_FontGridZoneNoLables.Dispose()
+            End If
             Me.m_FontGridZoneNoLables = clsPlattformDependent.CreateRotatedFont("Arial", 12 * clsMain.GlobalScale.Height, g)
 
             Me.PaintTool(g)
             e.Graphics.DrawImage(Me.m_Buffer, 0, 0)
+            g.Dispose()
 
             MyBase.OnPaint(e)
         End If
@@ -301,6 +305,7 @@ Public Class SellatorDiagnose
             .DrawString("75", Me.m_FontGridLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft / 2), Me.m_Start_Y3 - (Me.m_Grid_Height_3 / 4) * (3), Me.m_StdStringFormat)
             .DrawString("100", Me.m_FontGridLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft / 2), Me.m_Start_Y3 - (Me.m_Grid_Height_3), Me.m_StdStringFormat)
             'Draw Zone Numbers
+            Dim ZoneNoFormat As New StringFormat(StringFormatFlags.NoClip Or StringFormatFlags.NoWrap)
             For i As Integer = ZoneStart To (CONSTMaxVisibleZones + (ZoneStart - 1))
                 ZonePosIdx = i - ZoneStart
                 Offset_Y = 18
@@ -312,8 +317,8 @@ Public Class SellatorDiagnose
                 Else
                     Offset_Y = 15
                 End If
-                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), CInt(Me.m_Start_Y1 + Offset_Y), New StringFormat(StringFormatFlags.NoClip Or StringFormatFlags.NoWrap))
-                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), CInt(Me.m_Start_Y3 + Offset_Y), New StringFormat(StringFormatFlags.NoClip Or StringFormatFlags.NoWrap))
+                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), CInt(Me.m_Start_Y1 + Offset_Y), ZoneNoFormat)
+                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), CInt(Me.m_Start_Y3 + Offset_Y), ZoneNoFormat)
 
                 If i <= Me.m_Tool.Zones.Count Then
                     Zone10i = Me.m_Tool.GetZoneByNo(i).GroupKey
@@ -321,6 +326,7 @@ Public Class SellatorDiagnose
                 End If
 
             Next
+            ZoneNoFormat.Dispose()
         End With
         Dim CZone As Zone
         For Each CZone In Me.m_Tool.Zones
