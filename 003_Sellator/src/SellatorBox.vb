@@ -75,7 +75,7 @@ Public Class SellatorBox
                 m_Columns = CType(Math.Sqrt(CInt(m_BoxType)) + 1, Integer)
         End Select
 
-        m_FontTemplate = New Font("Arial", 16, FontStyle.Bold)
+        If m_FontTemplate Is Nothing Then m_FontTemplate = New Font("Arial", 16, FontStyle.Bold)
         ' The heating level bar is drawn only for layouts of up to 96 zones.
         m_ShowRateLevelBar = (CInt(m_BoxType) <= 96)
 
@@ -168,9 +168,10 @@ Public Class SellatorBox
 
         InitValues()
 
-        ' The buffer is created once, at the control's size on the first paint, and later
-        ' paints reuse it.
-        If m_Buffer Is Nothing Then
+        ' The buffer is created at the control's size and recreated when that size changes;
+        ' other paints reuse it.
+        If m_Buffer Is Nothing OrElse m_Buffer.Size <> Me.Size Then
+            If m_Buffer IsNot Nothing Then m_Buffer.Dispose()
             m_Buffer = New System.Drawing.Bitmap(Width, Height)
         End If
 
@@ -196,6 +197,7 @@ Public Class SellatorBox
         ' The buffered image covers the whole control, which is why background painting is
         ' suppressed.
         e.Graphics.DrawImage(m_Buffer, 0, 0)
+        g.Dispose()
 
     End Sub
 
@@ -216,6 +218,7 @@ Public Class SellatorBox
                 Return NewFont
             End If
 
+            NewFont.Dispose()
             FontSize -= 1
         Loop While FontSize >= 4
 
@@ -362,6 +365,7 @@ Public Class SellatorBox
 
 
             '<Main> Temperatur/Sensor:
+            If Myfont IsNot m_FontTemplate Then Myfont.Dispose()
             Myfont = MinimizeFontSize(Graphics, m_FontTemplate, New Size(m_ColWidth, m_TopPartHeight - 8), "AAA")
 
             ' The font is fitted to "AAA" rather than to the real value, so every tile gets
@@ -459,6 +463,7 @@ Public Class SellatorBox
 
                 End If
             Else
+                If Myfont IsNot m_FontTemplate Then Myfont.Dispose()
                 Myfont = MinimizeFontSize(Graphics, m_FontTemplate, New Size(m_ColWidth, m_TopPartHeight - 8), "OFF")
                 x_Center = (Spalte * m_ColWidth) + (m_ColWidth / 2)
                 ' Inactive zones show only "OFF", with no values and no level bar.
@@ -468,6 +473,20 @@ Public Class SellatorBox
             End If
 
         End With
+
+        If Myfont IsNot m_FontTemplate Then Myfont.Dispose()
+        Pen.Dispose()
+        sf.Dispose()
+        SBG.Dispose()
+        SBT.Dispose()
+        SBA.Dispose()
+        SBE.Dispose()
+        SBS.Dispose()
+        SBSB.Dispose()
+        SBSX.Dispose()
+        SBCC.Dispose()
+        SBCB.Dispose()
+        SBL.Dispose()
 
     End Sub
 

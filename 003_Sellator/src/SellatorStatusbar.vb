@@ -61,7 +61,8 @@ Public Class SellatorStatusbar
             sizeText = e.Graphics.MeasureString(strText, fontText)
             strText = "Design-Mode"
             xpos = m_BarSize.Width - 10 - sizeText.Width
-            e.Graphics.DrawString(strText, fontText, New SolidBrush(Color.Black), xpos, 7)
+            e.Graphics.DrawString(strText, fontText, Brushes.Black, xpos, 7)
+            fontText.Dispose()
             MyBase.OnPaint(e)
         Else
 
@@ -111,7 +112,7 @@ Public Class SellatorStatusbar
 
         'Toolname:
         If Not clsMain.Base.Tools.ActiveTool Is Nothing Then
-            e.Graphics.DrawString(clsMain.Base.Tools.ActiveTool.StatusName, fontText, New SolidBrush(Color.Black), 10, 7)
+            e.Graphics.DrawString(clsMain.Base.Tools.ActiveTool.StatusName, fontText, Brushes.Black, 10, 7)
         End If
 
 
@@ -148,7 +149,8 @@ Public Class SellatorStatusbar
         ' cut off at the left. The Single width is rounded when it is stored in the Integer xpos.
         sizeText = e.Graphics.MeasureString(strText, fontText)
         xpos = m_BarSize.Width - 10 - sizeText.Width
-        e.Graphics.DrawString(strText, fontText, New SolidBrush(Color.Black), xpos, 7)
+        e.Graphics.DrawString(strText, fontText, Brushes.Black, xpos, 7)
+        fontText.Dispose()
         MyBase.OnPaint(e)
     End Sub
 
@@ -182,9 +184,9 @@ Public Class SellatorStatusbar
 
         'Toolname:
         If clsMain.Base IsNot Nothing AndAlso clsMain.Base.Tools.ActiveTool IsNot Nothing Then
-            e.Graphics.DrawString(clsMain.Base.Tools.ActiveTool.StatusName, fontText, New SolidBrush(Color.Black), 10, 7)
+            e.Graphics.DrawString(clsMain.Base.Tools.ActiveTool.StatusName, fontText, Brushes.Black, 10, 7)
         Else
-            e.Graphics.DrawString("Design-Mode", fontText, New SolidBrush(Color.Black), 10, 7)
+            e.Graphics.DrawString("Design-Mode", fontText, Brushes.Black, 10, 7)
         End If
 
 
@@ -322,7 +324,8 @@ Public Class SellatorStatusbar
         ' wider than the bar.
         sizeText = e.Graphics.MeasureString(strText, fontText)
         xpos = m_BarSize.Width - 10 - sizeText.Width
-        e.Graphics.DrawString(strText, fontText, New SolidBrush(Color.Black), xpos, 7)
+        e.Graphics.DrawString(strText, fontText, Brushes.Black, xpos, 7)
+        fontText.Dispose()
         MyBase.OnPaint(e)
     End Sub
 End Class
