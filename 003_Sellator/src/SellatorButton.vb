@@ -186,8 +186,8 @@ Public Class SellatorButton
     ''' The deferred release from OnMouseUpInternal, run after 100 ms without a new press.
     ''' </summary>
     Private Sub m_GraceTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_GraceTimer.Tick
-        MyMouseUp(m_GraceEvent)
         m_GraceTimer.Enabled = False
+        MyMouseUp(m_GraceEvent)
         m_GraceEvent = Nothing
     End Sub
 
@@ -280,7 +280,7 @@ Public Class SellatorButton
                 .DrawRectangle(l_pen, 0, 0, Me.ClientSize.Width, Me.ClientSize.Height)
             End With
 
-            l_pen = Nothing
+            l_pen.Dispose()
         End If
 
         If m_Text <> "" Then
@@ -294,10 +294,10 @@ Public Class SellatorButton
                 For i = LBound(lines) To UBound(lines)
                     Dim tt As String = lines(i)
                     tSize = e.Graphics.MeasureString(tt, Me.Font)
-                    e.Graphics.DrawString(tt, Me.Font, New SolidBrush(Color.Black), (Me.ClientSize.Width - tSize.Width) / 2, x + tSize.Height * i)
+                    e.Graphics.DrawString(tt, Me.Font, Brushes.Black, (Me.ClientSize.Width - tSize.Width) / 2, x + tSize.Height * i)
                 Next
             Else
-                e.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Color.Black), (Me.ClientSize.Width - tSize.Width) / 2, (Me.ClientSize.Height - tSize.Height) / 2)
+                e.Graphics.DrawString(Me.Text, Me.Font, Brushes.Black, (Me.ClientSize.Width - tSize.Width) / 2, (Me.ClientSize.Height - tSize.Height) / 2)
             End If
         End If
 

@@ -179,13 +179,17 @@ Public Class SellatorInputLabel
         If Not Me.Enabled Then TextColor = Color.Gray
 
         With e.Graphics
-            .FillRectangle(New SolidBrush(Color.White), Me.ClientRectangle)
+            .FillRectangle(Brushes.White, Me.ClientRectangle)
             If m_hasFocus Then
-                .DrawRectangle(New Pen(Color.Orange, 3), 1, 1, Me.ClientSize.Width - 3, Me.ClientSize.Height - 3)
+                Using FocusPen As New Pen(Color.Orange, 3)
+                    .DrawRectangle(FocusPen, 1, 1, Me.ClientSize.Width - 3, Me.ClientSize.Height - 3)
+                End Using
             Else
-                .DrawRectangle(New Pen(Color.Black, 1), 0, 0, Me.ClientSize.Width - 1, Me.ClientSize.Height - 1)
+                .DrawRectangle(Pens.Black, 0, 0, Me.ClientSize.Width - 1, Me.ClientSize.Height - 1)
             End If
-            .DrawString(ShowText, Me.Font, New SolidBrush(TextColor), New RectangleF(0, 0, Me.ClientSize.Width, Me.ClientSize.Height), m_StdStringFormat)
+            Using TextBrush As New SolidBrush(TextColor)
+                .DrawString(ShowText, Me.Font, TextBrush, New RectangleF(0, 0, Me.ClientSize.Width, Me.ClientSize.Height), m_StdStringFormat)
+            End Using
         End With
     End Sub
 

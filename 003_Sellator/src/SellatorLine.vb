@@ -5,7 +5,9 @@ Public Class SellatorLine
     Inherits Control
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-        e.Graphics.FillRectangle(New SolidBrush(Me.ForeColor), Me.ClientRectangle)
+        Using LineBrush As New SolidBrush(Me.ForeColor)
+            e.Graphics.FillRectangle(LineBrush, Me.ClientRectangle)
+        End Using
     End Sub
 
 End Class
