@@ -77,17 +77,17 @@ Public Class SellatorComboBox
     ''' items return EmptyText.
     ''' </summary>
     Public Function GetItemCountText(ByVal EmptyText As String, ByVal IgnoreFirstEntry As Boolean) As String
-        If m_ItemList.Count = 1 And IgnoreFirstEntry = True Then Return EmptyText
-        If m_ItemList.Count = 0 And IgnoreFirstEntry = True Then Return EmptyText
+        If ItemsCount = 1 And IgnoreFirstEntry = True Then Return EmptyText
+        If ItemsCount = 0 And IgnoreFirstEntry = True Then Return EmptyText
 
         If IgnoreFirstEntry = True Then
             If m_SelectedIndex = 0 Then
-                Return "-/" & (m_ItemList.Count - (1)).ToString
+                Return "-/" & (ItemsCount - (1)).ToString
             Else
-                Return m_SelectedIndex.ToString & "/" & (m_ItemList.Count - (1)).ToString
+                Return m_SelectedIndex.ToString & "/" & (ItemsCount - (1)).ToString
             End If
         Else
-            Return (m_SelectedIndex + 1).ToString & "/" & m_ItemList.Count.ToString
+            Return (m_SelectedIndex + 1).ToString & "/" & ItemsCount.ToString
         End If
     End Function
 
@@ -123,9 +123,9 @@ Public Class SellatorComboBox
                     If m_ItemList.Count = 0 Then
                         m_SelectedIndex = -1
                     Else
-                        ' After a removal the selection moves back one place, or to -1 if that
-                        ' falls below zero or the list is now empty.
-                        m_SelectedIndex = m_SelectedIndex - 1
+                        ' After removing the selected item or one before it, the selection moves
+                        ' back one place, or to -1 if that falls below zero or the list is now empty.
+                        If I <= m_SelectedIndex Then m_SelectedIndex = m_SelectedIndex - 1
                         If m_SelectedIndex < 0 Then m_SelectedIndex = -1
                     End If
 
@@ -243,8 +243,9 @@ Public Class SellatorComboBox
 
             ' Centred horizontally by m_StdStringFormat, and raised 12 scaled units above the
             ' vertical middle.
-            e.Graphics.DrawString(Text, Me.Font, New SolidBrush(Color.Black), Me.ClientSize.Width / 2, (Me.ClientSize.Height / 2) - (12 * clsMain.GlobalScale.Height), m_StdStringFormat)
+            e.Graphics.DrawString(Text, Me.Font, Brushes.Black, Me.ClientSize.Width / 2, (Me.ClientSize.Height / 2) - (12 * clsMain.GlobalScale.Height), m_StdStringFormat)
         End With
+        TouchArea.Dispose()
     End Sub
 
 
