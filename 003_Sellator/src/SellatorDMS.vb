@@ -434,7 +434,8 @@ Partial Public Class SellatorDMS
     Private Sub PaintCrosshairAndTopRightInfos(ByVal graphics As Graphics)
         If DisplayMode = eDisplayMode.Details And Not m_SelectedChannel Is Nothing Then
 
-            graphics.DrawString("max: " & m_SelectedChannel.MaximumPressure & " bar", m_12BFont, m_BrushBlack, m_BtnRight.Left - 58, 8)
+            Dim MaxMulti As Decimal = m_SelectedChannel.Settings.Sensitivity / 10
+            graphics.DrawString("max: " & If(MaxMulti = Decimal.Zero, 0, CInt(m_SelectedChannel.MaximumPressure / MaxMulti)) & " bar", m_12BFont, m_BrushBlack, m_BtnRight.Left - 58, 8)
 
         End If
 
@@ -452,7 +453,8 @@ Partial Public Class SellatorDMS
             ' Samples are treated as 50 per second here, as in NameAxis, LimitOffset and the
             ' export's 20 ms steps. Sample 250 reads as 5 sec.
             graphics.DrawString(String.Format("{0:0.# sec}", (m_CrosshairValues.X / 50)), m_12BFont, m_BrushBlack, m_BtnRight.Left - 12, 40)
-            graphics.DrawString(String.Format("{0:0.# bar}", (m_CrosshairValues.Y)), m_12BFont, m_BrushBlack, m_BtnRight.Left - 12, 65)
+            Dim SensorMulti As Decimal = m_SelectedChannel.Settings.Sensitivity / 10
+            graphics.DrawString(String.Format("{0:0.# bar}", If(SensorMulti = Decimal.Zero, 0D, m_CrosshairValues.Y / SensorMulti)), m_12BFont, m_BrushBlack, m_BtnRight.Left - 12, 65)
 
         End If
     End Sub
@@ -496,8 +498,10 @@ Partial Public Class SellatorDMS
                 HistoricCount += 1
             Next
             If m_SelectedChannel.GoodBadIsActive Then
-                PrintChannel(m_SelectedChannel.LowerBound, m_SelectedChannel.Settings.Sensitivity / 10, New Pen(Color.Red), graphics)
-                PrintChannel(m_SelectedChannel.UpperBound, m_SelectedChannel.Settings.Sensitivity / 10, New Pen(Color.Red), graphics)
+                Using BoundPen As New Pen(Color.Red)
+                    PrintChannel(m_SelectedChannel.LowerBound, m_SelectedChannel.Settings.Sensitivity / 10, BoundPen, graphics)
+                    PrintChannel(m_SelectedChannel.UpperBound, m_SelectedChannel.Settings.Sensitivity / 10, BoundPen, graphics)
+                End Using
             End If
 
             m_RedrawStaticCurves = False
@@ -554,16 +558,16 @@ Partial Public Class SellatorDMS
             If m_ZoomCombine > 1 Then 'Dann verdichten
                 ' A trailing group with fewer than m_ZoomCombine samples is dropped instead of
                 ' being averaged short.
-                If Index + m_ZoomCombine >= Values.Count Then Exit For
+                If Index + m_ZoomCombine > Values.Count Then Exit For
                 Dim AvarageValue As Integer = 0
                 For j As Integer = 0 To m_ZoomCombine - 1
                     AvarageValue += Values(Index + j)
                 Next
 
                 AvarageValue /= SensorMulti
+                AvarageValue /= m_ZoomCombine
                 AvarageValue -= m_ZoomOffsetY
                 AvarageValue /= m_ZoomFactorY
-                AvarageValue /= m_ZoomCombine
                 Index += m_ZoomCombine
                 PixelPoints.Add(New Point(i, AvarageValue))
 
@@ -879,10 +883,13 @@ Partial Public Class SellatorDMS
     End Sub
 
     Public Sub SetDataRef()
+        If m_DMSCtrl IsNot Nothing Then RemoveHandler m_DMSCtrl.ChangedValues, AddressOf NewData
         m_DMSCtrl = clsMain.Base.Hardware.DMSCtrl
         m_DMSCtrl.m_DmsData = m_DMSData
         AddHandler m_DMSCtrl.ChangedValues, AddressOf NewData
+        RemoveHandler clsMain.Base.Tools.ActiveTool.DmsData.ChangedValues, AddressOf NewData
         AddHandler clsMain.Base.Tools.ActiveTool.DmsData.ChangedValues, AddressOf NewData
+        RemoveHandler m_DMSData.GoodBadChanged, AddressOf CheckGoodBad
         AddHandler m_DMSData.GoodBadChanged, AddressOf CheckGoodBad
 
         AdaptLayout()
@@ -938,6 +945,10 @@ Partial Public Class SellatorDMS
     ''' </summary>
     Public Sub SetTool(ByVal activeTool As Tool)
         m_Tool = activeTool
+        If m_DMSData IsNot Nothing Then
+            RemoveHandler m_DMSData.ChangedValues, AddressOf NewData
+            RemoveHandler m_DMSData.GoodBadChanged, AddressOf CheckGoodBad
+        End If
         m_DMSData = m_Tool.DmsData
 
         SetDataRef()
@@ -968,10 +979,12 @@ Partial Public Class SellatorDMS
                 If fSavefile.Exists Then fSavefile.Delete()
                 Dim writer As System.IO.StreamWriter
                 writer = fSavefile.AppendText()
-
-                writer.Write(BuildLines())
-                writer.Flush()
-                writer.Close()
+                Try
+                    writer.Write(BuildLines())
+                    writer.Flush()
+                Finally
+                    writer.Close()
+                End Try
                 Return True
 
             End If
@@ -1002,6 +1015,8 @@ Partial Public Class SellatorDMS
             ' RefZoneNo is 1-based, and 0 means no zone. Only numbers within Zones get a caption.
             If m_DMSData.Channels(i).Settings.RefZoneNo > 0 AndAlso CInt(m_Tool.Zones.Count) > m_DMSData.Channels(i).Settings.RefZoneNo - 1 Then
                 z.Append(m_Tool.Zones(m_DMSData.Channels(i).Settings.RefZoneNo - 1).Caption & ";")
+            Else
+                z.Append(";")
             End If
             For k As Integer = 0 To 1
                 z.Append(";")

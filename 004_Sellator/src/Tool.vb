@@ -544,9 +544,12 @@ Public Class Tool
                     Dim Line As String = "Zones;"
 
                     Dim sw As StreamWriter = fiCurveFile.AppendText()
-                    sw.Write(BuildLines())
-                    sw.Flush()
-                    sw.Close()
+                    Try
+                        sw.Write(BuildLines())
+                        sw.Flush()
+                    Finally
+                        sw.Close()
+                    End Try
                 End If
                 Return True
             ElseIf clsMain.Base.Tools.isToolServerAvailable = True Then
