@@ -355,7 +355,9 @@ Public Class SellatorGrid
             ' row 0 becomes index 4.
             Rownumber += m_ZoneScrollBar.Value - 1
 
-            SelectedZone = m_Tool.Zones(Rownumber)
+            If Anzahl > 0 Then
+                SelectedZone = m_Tool.Zones(Rownumber)
+            End If
 
         End If
 
@@ -503,8 +505,12 @@ Public Class SellatorGrid
         Dim locX As Integer = 0
         Dim locY As Integer = 0
 
-        ' The buffer is created once, at the control's size during the first paint.
-        If m_Buffer Is Nothing Then
+        ' The buffer is created at the control's size and created again when that size changes.
+        If m_Buffer Is Nothing OrElse m_Buffer.Width <> Me.Width OrElse m_Buffer.Height <> Me.Height Then
+
+            If m_Buffer IsNot Nothing Then
+                m_Buffer.Dispose()
+            End If
 
             m_Buffer = New Bitmap(Me.Width, Me.Height)
 
@@ -1070,6 +1076,8 @@ Public Class SellatorGrid
             Next
 
         End With
+
+        g.Dispose()
 
         ' The finished frame is copied in one step, so no partial frame appears on screen.
         e.Graphics.DrawImage(m_Buffer, 0, 0)

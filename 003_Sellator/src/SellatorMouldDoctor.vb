@@ -209,7 +209,7 @@ Public Class SellatorMouldDoctor
             'RowClick muss inkl. Index der Grid Vertical Scrolling abgeglichen werden
             RowClick = RowClick + Me.m_ZoneScrollBar.Value - 1
 
-            tmpZone = Me.m_Tool.Zones.Item(RowClick)
+            If MaxZones > 0 Then tmpZone = Me.m_Tool.Zones.Item(RowClick)
 
         End If
 

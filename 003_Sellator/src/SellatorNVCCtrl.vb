@@ -90,7 +90,8 @@ Public Class SellatorNVCCtrl
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-        If m_Buffer Is Nothing Then
+        If m_Buffer Is Nothing OrElse m_Buffer.Size <> Me.Size Then
+            If m_Buffer IsNot Nothing Then m_Buffer.Dispose()
             m_Buffer = New Bitmap(Me.Width, Me.Height)
         End If
         ' The whole frame is drawn off-screen and copied to the control in one DrawImage.
@@ -98,6 +99,7 @@ Public Class SellatorNVCCtrl
         Gx.Clear(Me.BackColor)
         PaintNVSCtrl(Gx)
         e.Graphics.DrawImage(m_Buffer, 0, 0)
+        Gx.Dispose()
         MyBase.OnPaint(e)
     End Sub
 
