@@ -198,9 +198,9 @@ Public Class SellatorMouldDoctor
                 MaxZones = Me.m_Zones.Count
 
             End If
-            ' VB "/" yields a Double, and assigning it to an Integer rounds to nearest. Example at
-            ' scale 1: Y = 113 gives 63 / 21 = 3, which becomes row 2 after the next line.
-            Dim RowClick As Integer = (e.Y - Me.CONSTZoneAreaStartY) / Me.CONSTRowHeight
+            ' VB "\" truncates to a whole row. Example at
+            ' scale 1: Y = 113 gives 58 \ 21 + 1 = 3, which becomes row 2 after the next line.
+            Dim RowClick As Integer = (e.Y - Me.CONSTFirstZoneStartY) \ Me.CONSTRowHeight + 1
             RowClick = RowClick - 1
             If RowClick < 0 Then RowClick = 0
             ' Clicks below the last visible row are clamped to that row.
@@ -300,8 +300,9 @@ Public Class SellatorMouldDoctor
         Dim y0 As Integer = 0
 
         'Buffer 
-        If Me.m_Buffer Is Nothing Then
-            ' The buffer is created once, at the control size of the first paint.
+        If Me.m_Buffer Is Nothing OrElse Me.m_Buffer.Width <> Me.Width OrElse Me.m_Buffer.Height <> Me.Height Then
+            ' The buffer is created at the current control size and recreated when the size changes.
+            If Me.m_Buffer IsNot Nothing Then Me.m_Buffer.Dispose()
             Me.m_Buffer = New Bitmap(Me.Width, Me.Height)
         End If
         g = Graphics.FromImage(Me.m_Buffer)
@@ -533,6 +534,8 @@ Public Class SellatorMouldDoctor
             End If
 
         End With
+
+        g.Dispose()
 
         ' The frame is composed off-screen and copied in one draw.
         e.Graphics.DrawImage(Me.m_Buffer, 0, 0)
