@@ -196,7 +196,7 @@ Public Class SellatorNumericKeyboard
     ''' </summary>
     Private Sub HandleSpezialButtons(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGroup.Click, btnAll.Click, btnOnOff.Click, btnEnter.Click, btnAdaption.Click, btnExit.Click
         Dim ASB As eExtendedKey
-        Select Case CType(sender, Control).Name.ToUpper
+        Select Case CType(sender, Control).Name.ToUpperInvariant
             Case "BTNALL" : ASB = eExtendedKey.skAll
             Case "BTNGROUP" : ASB = eExtendedKey.skGroup
             Case "BTNONOFF" : ASB = eExtendedKey.skOnOff
@@ -218,7 +218,7 @@ Public Class SellatorNumericKeyboard
     Private Sub HandleNumberButtons(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPlus.Click, btnMinus.Click, btnNum9.Click, btnNum8.Click, btnNum7.Click, btnNum6.Click, btnNum5.Click, btnNum4.Click, btnNum3.Click, btnNum2.Click, btnNum1.Click, btnNum0.Click, btnBack.Click
         Dim UpdatedText As String = m_ValueText
         Dim ValueChar As String
-        Select Case CType(sender, Control).Name.ToUpper
+        Select Case CType(sender, Control).Name.ToUpperInvariant
             Case "BTNADAPTION"
                 If m_ShowDecimalDelimiter Then
                     ' The separator as first key replaces the value with a leading zero, e.g. "0,"

@@ -1085,7 +1085,7 @@ Public Class SellatorTempWriter
     ''' "RIGH". The zone index is the single digit after "ZONE_", which covers buttons 1 to 6.
     ''' </summary>
     Private Sub HandleActions(sender As Object, e As EventArgs)
-        Dim Pressed As String = (TryCast(sender, SellatorButton)).Name.ToUpper.Substring(0, 4)
+        Dim Pressed As String = (TryCast(sender, SellatorButton)).Name.ToUpperInvariant.Substring(0, 4)
         Dim Index As Integer
 
         Select Case Pressed

@@ -82,7 +82,7 @@ Private Structure SYSTEMTIME
 
         ' Dispatch is by control name, so renaming a button in the designer silently disables its
         ' case.
-        Select Case CType(sender, Sellator.SellatorButton).Name.ToUpper
+        Select Case CType(sender, Sellator.SellatorButton).Name.ToUpperInvariant
             Case "BTNDATEYEARADD"
                 ' 29 Feb plus one year gives 28 Feb.
                 m_NewDateTime = m_NewDateTime.AddYears(1)

@@ -146,7 +146,7 @@ Partial Public Class frmChannelDialog
             m_IgnoreError = True
         End If
 
-        Select Case DirectCast(sender, SellatorButton).Name.ToUpper
+        Select Case DirectCast(sender, SellatorButton).Name.ToUpperInvariant
             Case "BTNVALVEOPEN"
                 ' Manual mode needs a controller, so it must be opened with NVSCtrl set. The label
                 ' shows the requested state at once, and a later GetChannel status overwrites it.

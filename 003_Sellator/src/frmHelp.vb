@@ -58,7 +58,7 @@ Public Class frmHelp
 
     Private Sub UpDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUp.Click, btnDown.Click
         ' Dispatch relies on the control names, so renaming either button stops its scrolling.
-        Select Case (DirectCast(sender, SellatorButton).Name.ToUpper)
+        Select Case (DirectCast(sender, SellatorButton).Name.ToUpperInvariant)
             Case "BTNUP"
                 ' Each click moves a tenth of the scroll range. For example, a 1000 px picture in
                 ' the 381 px panel gives a maximum of 619, so one step from 0 goes to CInt(61.9) =

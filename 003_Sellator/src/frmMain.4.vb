@@ -10,7 +10,7 @@ Partial Public Class frmMain
 
     ' Drops the three-letter prefix, so "btnZoneStart" gives "ZONESTART". The sender must be a
     ' SellatorButton, or the cast throws; its name must have at least three characters.
-    Dim senderName As String = CType(sender, SellatorButton).Name.ToUpper.Substring(3)
+    Dim senderName As String = CType(sender, SellatorButton).Name.ToUpperInvariant.Substring(3)
 
     If senderName = "SELECT" Then
       If CheckLeavingDiagnosticButtons() = False Then Return

@@ -43,7 +43,7 @@ Public Class frmStartTimer
     ''' its action.
     ''' </summary>
     Private Sub HandleMainAction(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDateAdd.Click, btnDateMinus.Click, btnTimeAdd.Click, btnTimeMinus.Click, btnExit.Click, btnStart.Click, btnDirectStart.Click
-        Select Case CType(sender, SellatorButton).Name.ToUpper
+        Select Case CType(sender, SellatorButton).Name.ToUpperInvariant
             Case "BTNDATEADD"
                 m_StartTime = m_StartTime.AddDays(1)
                 ShowAndCheckStartTime()

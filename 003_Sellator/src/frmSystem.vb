@@ -580,7 +580,7 @@ Public Class frmSystem
     Private Sub HandlePanels(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPageRight.Click, btnPageLeft.Click
 
         If Not sender Is Nothing Then
-            Select Case CType(sender, SellatorButton).Name.ToUpper
+            Select Case CType(sender, SellatorButton).Name.ToUpperInvariant
                 Case "BTNPAGERIGHT"
                     m_ActualPage += 1
                 Case "BTNPAGELEFT"

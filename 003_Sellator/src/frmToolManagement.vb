@@ -72,7 +72,7 @@ Public Class frmToolManagement
     Private Sub HandleMainAction(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnToolNew.Click, btnToolLoad.Click, btnToolSaveAs.Click, btnToolEdit.Click, btnToolExport.Click, btnToolDelete.Click, btnExit.Click, btnEnter.Click, btnToolLogBook.Click
         ' Dispatch is by the control's Name in upper case, so renaming a button in the designer
         ' silently disconnects its action here.
-        Select Case DirectCast(sender, Sellator.SellatorButton).Name.ToUpper
+        Select Case DirectCast(sender, Sellator.SellatorButton).Name.ToUpperInvariant
             Case "BTNEXIT"
                 ' Exit closes the dialog only from the menu; from a sub-panel it returns to the
                 ' menu.
@@ -169,7 +169,7 @@ Public Class frmToolManagement
 
                         ' The export search button calls this handler with itself as sender, so
                         ' the tool comes from the search result, not from the list selection.
-                        If DirectCast(sender, Sellator.SellatorButton).Name.ToUpper = "BTNSEARCHEXPORT" Then
+                        If DirectCast(sender, Sellator.SellatorButton).Name.ToUpperInvariant = "BTNSEARCHEXPORT" Then
                             ToolFileItem = Me.m_SelectedTool
                         Else
                             ToolFileItem = Me.lstTools.SelectedItem

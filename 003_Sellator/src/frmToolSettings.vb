@@ -325,7 +325,7 @@ Public Class frmToolSettings
             Dim ActualButtonName As String
             ' The direction is taken from the upper-cased control name, so renaming either button
             ' stops paging.
-            ActualButtonName = CType(sender, SellatorButton).Name.ToUpper
+            ActualButtonName = CType(sender, SellatorButton).Name.ToUpperInvariant
             If ActualButtonName = "BTNPAGERIGHT" Then
                 m_ActualPage += 1
             ElseIf ActualButtonName = "BTNPAGELEFT" Then

@@ -1003,7 +1003,7 @@ Public Class frmZoneDialog
     End Sub
 
     Private Sub HandleOnOffClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOff.Click, btnOn.Click
-        Select Case CType(sender, SellatorButton).Name.ToUpper
+        Select Case CType(sender, SellatorButton).Name.ToUpperInvariant
             Case "BTNON"
                 m_ActualZone.DialogTempValues.AdjusterMode = True
             Case "BTNOFF"
@@ -1014,7 +1014,7 @@ Public Class frmZoneDialog
 
 
     Private Sub HandleExitEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEnter1.Click, btnEnter2.Click, btnEnter3.Click, btnEnter4.Click, btnExit1.Click, btnExit2.Click, btnExit3.Click, btnExit4.Click
-        Select Case CType(sender, SellatorButton).Name.ToUpper
+        Select Case CType(sender, SellatorButton).Name.ToUpperInvariant
             Case "BTNENTER1", "BTNENTER2", "BTNENTER3", "BTNENTER4"
                 HandleSpezialButtons(SellatorNumericKeyboard.eExtendedKey.skEnter)
             Case "BTNEXIT1", "BTNEXIT2", "BTNEXIT3", "BTNEXIT4"
