@@ -220,7 +220,7 @@ Public Class SellatorTextKeyboard
             Me.m_KeysNoShift(0) = Me.m_KeysShift(0)
             If Me.m_IsOnlyFileSystemCharacters = True Then
                 Me.m_KeysNoShift(1) = "a,z,e,r,t,y,u,i,o,p,"
-                Me.m_KeysNoShift(2) = "q,s,d,f,g,h,j,k,l,+,"
+                Me.m_KeysNoShift(2) = "q,s,d,f,g,h,j,k,l,m,"
             Else
                 Me.m_KeysNoShift(1) = "a,z,e,r,t,y,u,i,o,p,:"
                 Me.m_KeysNoShift(2) = "q,s,d,f,g,h,j,k,l,m,?"
