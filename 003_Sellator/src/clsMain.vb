@@ -131,15 +131,17 @@ Public Module clsMain
                 Try 'write a file if a USB stick is connected
                     If Base.isUSBStickAvailable = True Then
                         With New IO.FileInfo(IO.Path.Combine(Base.USBStickDirName, "SystemError.txt"))
-                            With .AppendText
-                                .WriteLine("-------------------------------------------------------------------------------")
-                                .WriteLine("System Error: " & dt.ToString)
-                                .WriteLine("Exeption:")
+                            Using sw As IO.StreamWriter = .AppendText
+                                With sw
+                                    .WriteLine("-------------------------------------------------------------------------------")
+                                    .WriteLine("System Error: " & dt.ToString)
+                                    .WriteLine("Exeption:")
 
-                                .WriteLine(e.ExceptionObject.ToString)
-                                .WriteLine("-------------------------------------------------------------------------------")
-                                .Close()
-                            End With
+                                    .WriteLine(e.ExceptionObject.ToString)
+                                    .WriteLine("-------------------------------------------------------------------------------")
+                                    .Close()
+                                End With
+                            End Using
                         End With
                     Else
                         ShowMessagebox("No USB stick found! Please note this error message!" & Chr(13) & Chr(10) & _
@@ -224,13 +226,13 @@ Public Module clsMain
             ' The old backup is removed first because CopyTo without overwrite throws if the
             ' target exists.
             fi = New IO.FileInfo(IO.Path.Combine(systemDir.FullName, "TelroZo.old"))
-            If fi.Exists Then fi.Delete()
+            If fi.Exists AndAlso IO.File.Exists(IO.Path.Combine(systemDir.FullName, "TelroZo.ini")) Then fi.Delete()
 
             'make a Copy of the old settings
             fi = New IO.FileInfo(IO.Path.Combine(systemDir.FullName, "TelroZo.ini"))
             ' This copy of the previous settings is read back after Base is created, to carry
             ' site-specific values over to the factory defaults.
-            fi.CopyTo(IO.Path.Combine(systemDir.FullName, "TelroZo.old"))
+            If fi.Exists Then fi.CopyTo(IO.Path.Combine(systemDir.FullName, "TelroZo.old"))
 
             'delete current TelroZo.ini
             fi.Delete()
