@@ -291,11 +291,15 @@ Partial Public Class frmChannelDialog
                 If sellatorON.Value <> 0 Then
                     m_CurrentValues(((Ind - 1) * 2)) = sellatorON.Value + alter
                     alter += sellatorON.Value
+                Else
+                    m_CurrentValues(((Ind - 1) * 2)) = 0
                 End If
 
                 If sellatorOFF.Value <> 0 Then
                     m_CurrentValues(((Ind - 1) * 2) + 1) = sellatorOFF.Value + alter
                     alter += sellatorOFF.Value
+                Else
+                    m_CurrentValues(((Ind - 1) * 2) + 1) = 0
                 End If
             End If
 
@@ -594,7 +598,7 @@ Partial Public Class frmChannelDialog
         ' Dieser Aufruf ist für den Windows Form-Designer erforderlich.
         InitializeComponent()
         'init AbsRel
-        If Not m_LastStateWasAbs Then PictureBox_Absolute_Click(Nothing, Nothing)
+        If m_LastStateWasAbs IsNot Nothing AndAlso Not m_LastStateWasAbs Then PictureBox_Absolute_Click(Nothing, Nothing)
 
     End Sub
 
