@@ -89,7 +89,7 @@ Public Class frmDMSSettings
         btnRight.Enabled = False
         ' this is just in case we have deleted a channel...
 
-        If (m_CurrentPage * m_BoxesPerPage) > m_BoxCount Then m_CurrentPage = 0
+        If (m_CurrentPage * m_BoxesPerPage) >= m_BoxCount Then m_CurrentPage = 0
         If m_CurrentPage > 0 Then
             btnLeft.Enabled = True
         End If
@@ -127,6 +127,7 @@ Public Class frmDMSSettings
 
         ' Draw buffer to screen
         e.Graphics.DrawImage(m_Buffer, 0, 0)
+        Gx.Dispose()
 
         MyBase.OnPaint(e)
 
@@ -202,6 +203,7 @@ Public Class frmDMSSettings
                              m_TopPartHeight - CONSTBorderWidth)
         Graphics.FillRectangle(BrushPartTop, Rect)
         Graphics.DrawString(Header, PaintFont, BrushText, Rect, m_StdStringFormat)
+        If PaintFont IsNot m_FontTemplate Then PaintFont.Dispose()
 
         ' Draw the lower part
         PaintFont = frmDMSSettings.MinimizeFontSize(Graphics, m_FontTemplate, Rect.Size, Message0)
@@ -213,9 +215,11 @@ Public Class frmDMSSettings
         ' The lower part is split in half, with Message0 on top and Message1 below.
         Rect.Height = Rect.Height / 2
         Graphics.DrawString(Message0, PaintFont, BrushText, Rect, m_StdStringFormat)
+        If PaintFont IsNot m_FontTemplate Then PaintFont.Dispose()
         PaintFont = frmDMSSettings.MinimizeFontSize(Graphics, m_FontTemplate, Rect.Size, Message1)
         Rect.Y = Rect.Y + Rect.Height
         Graphics.DrawString(Message1, PaintFont, BrushText, Rect, m_StdStringFormat)
+        If PaintFont IsNot m_FontTemplate Then PaintFont.Dispose()
 
     End Sub
 
@@ -291,6 +295,7 @@ Public Class frmDMSSettings
             If (TestSize.Width <= MaxSize.Width) And (TestSize.Height <= MaxSize.Height) Then
                 Return CurrentFont
             End If
+            CurrentFont.Dispose()
         Next ' i – size by size
         Return SourceFont
     End Function
