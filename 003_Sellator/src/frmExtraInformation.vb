@@ -51,6 +51,11 @@ Public Class frmExtraInformation
         Me.Close()
     End Sub
 
+    Private Sub frmExtraInformation_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
+        ' The form is shown once; its timer must not tick after it closes.
+        m_Timer.Stop()
+    End Sub
+
     ''' <summary>
     ''' The filter buttons only set these fields. The timer tick and the "Export Shown" export read
     ''' them.
@@ -99,7 +104,7 @@ Public Class frmExtraInformation
     Private Sub SellatorButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SellatorButton2.Click
 
         If clsMain.Base.isUSBStickAvailable Then
-            Dim writer As IO.TextWriter
+            Dim writer As IO.TextWriter = Nothing
             Try
                 ' File.Create overwrites an existing file. Both exports use this name, so each
                 ' export replaces the last one.
@@ -110,7 +115,9 @@ Public Class frmExtraInformation
                 Next
                 writer.Close()
             Catch ex As Exception
-
+                clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen"), "Export", MessageBoxButtons.AbortRetryIgnore)
+            Finally
+                If writer IsNot Nothing Then writer.Close()
             End Try
         End If
 
@@ -131,7 +138,7 @@ Public Class frmExtraInformation
 
     Private Sub SellatorButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SellatorButton3.Click
         If clsMain.Base.isUSBStickAvailable Then
-            Dim writer As IO.TextWriter
+            Dim writer As IO.TextWriter = Nothing
             Try
                 writer = New IO.StreamWriter(IO.File.Create(IO.Path.Combine(clsMain.Base.USBStickDirName, "SellatorLogFile.txt")))
 
@@ -142,7 +149,9 @@ Public Class frmExtraInformation
                 Next
                 writer.Close()
             Catch ex As Exception
-
+                clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen"), "Export", MessageBoxButtons.AbortRetryIgnore)
+            Finally
+                If writer IsNot Nothing Then writer.Close()
             End Try
         End If
 
