@@ -47,11 +47,12 @@ Public Class frmGroupDialog
             ' All groups are confirmed, not only the one shown last, because Forward and Back let
             ' the operator change several groups in one session.
             For Each Grp As Group In m_Tool.Groups
+                Dim isChanged As Boolean = Grp.RateLevel <> Grp.RateLevelDialogTemp
                 Grp.ConfirmDialogTempValues()
+                If (isChanged OrElse Grp Is m_ActualGroup) AndAlso isLOGBOOKFeatureEnabled AndAlso Base.SystemState.isSystemReadyToLOG Then
+                    Base.Tools.ActiveTool.Logbook.LogLeakGroupValueChanged(Grp, Grp.RateLevel)
+                End If
             Next
-            If isLOGBOOKFeatureEnabled AndAlso Base.SystemState.isSystemReadyToLOG Then
-                Base.Tools.ActiveTool.Logbook.LogLeakGroupValueChanged(m_ActualGroup, m_ActualGroup.RateLevel)
-            End If
             ' Saving comes after the confirm loop so the saved values include the edited ones.
             m_Tool.Save()
         End If
@@ -68,6 +69,8 @@ Public Class frmGroupDialog
 
             If .isLeakControlledDialogTemp Then
                 labAvgValue.Text = m_ActualGroup.LeckargeControlRateLevelAvg.ToString("#0.0") & " %"
+            Else
+                labAvgValue.Text = ""
             End If
 
             NumericKeyboard.ValueText = .RateLevelDialogTemp.ToString
@@ -133,7 +136,7 @@ Public Class frmGroupDialog
         Try
             ' Empty or non-numeric text makes the conversion throw; the exception is ignored so
             ' the group keeps its last working value.
-            m_ActualGroup.RateLevelDialogTemp = CInt(Convert.ToDouble(txtValue.Text))
+            If Not NumericKeyboard.isValueOutOfRange Then m_ActualGroup.RateLevelDialogTemp = CInt(Convert.ToDouble(txtValue.Text))
         Catch ex As Exception
         End Try
 
