@@ -63,7 +63,7 @@ Public Class frmHelp
                 ' Each click moves a tenth of the scroll range. For example, a 1000 px picture in
                 ' the 381 px panel gives a maximum of 619, so one step from 0 goes to CInt(61.9) =
                 ' 62.
-                m_OffSet = CInt(m_OffSet - m_MaxOffSet / 10)
+                m_OffSet = m_OffSet - Math.Max(1, CInt(m_MaxOffSet / 10))
                 If m_OffSet < 0 Then
                     m_OffSet = 0
                     btnUp.Enabled = False
@@ -71,7 +71,7 @@ Public Class frmHelp
                     btnDown.Enabled = True
                 End If
             Case "BTNDOWN"
-                m_OffSet = CInt(m_OffSet + m_MaxOffSet / 10)
+                m_OffSet = m_OffSet + Math.Max(1, CInt(m_MaxOffSet / 10))
                 If m_OffSet > m_MaxOffSet Then
                     m_OffSet = m_MaxOffSet
                     btnDown.Enabled = False
