@@ -114,7 +114,7 @@ Public Class frmIPSettings
         End With
 
 
-        If subNetmask = "" Or ip.Split(".").Count <> 4 Then
+        If subNetmask = "" Or subNetmask.Split(".").Count <> 4 Then
             subNetmask = "255.255.255.000"
         End If
 
@@ -223,7 +223,7 @@ Public Class frmIPSettings
 
         localSubNetMask = clsMain.Base.SystemSettings.NVSSubNetMask
 
-        If localSubNetMask = "" Or localIP.Split(".").Count <> 4 Then
+        If localSubNetMask = "" Or localSubNetMask.Split(".").Count <> 4 Then
             localSubNetMask = "000.000.000.000"
         End If
         NewSubNetMask = localSubNetMask.Split(".")
@@ -334,7 +334,7 @@ Public Class frmIPSettings
 
         localSubNetMask = SubNetMask
 
-        If localSubNetMask = "" Or localIP.Split(".").Count <> 4 Then
+        If localSubNetMask = "" Or localSubNetMask.Split(".").Count <> 4 Then
             localSubNetMask = "000.000.000.000"
         End If
         NewSubNetMask = localSubNetMask.Split(".")
@@ -642,7 +642,7 @@ Public Class frmIPSettings
 
         localSubnetMask = SubNetMask
 
-        If localSubnetMask = "" Or localIP.Split(".").Count <> 4 Then
+        If localSubnetMask = "" Or localSubnetMask.Split(".").Count <> 4 Then
             localSubnetMask = "000.000.000.000"
         End If
         NewSubNetMask = localSubnetMask.Split(".")

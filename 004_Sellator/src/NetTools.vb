@@ -102,7 +102,7 @@ Public Class NetTools
             End Try
         End Try
 
-        If SubNetMask = "" Or IP.Split("."c).Count <> 4 Then
+        If SubNetMask = "" Or SubNetMask.Split("."c).Count <> 4 Then
             SubNetMask = "255.255.255.0"
         End If
 
