@@ -39,7 +39,7 @@ Public Class frmLogBook
 			End If
 		End With
 
-		Me.ShowDialog()
+		Return Me.ShowDialog()
 
 	End Function
 
