@@ -164,8 +164,9 @@ Partial Public Class frmLogin
 
         Try
             If CDbl(ValueText) = 1231231 Then
-                Dim frmExtraInformation As New frmExtraInformation
-                frmExtraInformation.ShowDialog()
+                Using frmExtraInformation As New frmExtraInformation
+                    frmExtraInformation.ShowDialog()
+                End Using
                 Me.Close()
             End If
         Catch ex As Exception
