@@ -395,8 +395,11 @@ Partial Public Class frmMain
     ''' key is open for writing, and the caller must close it.
     ''' </summary>
     Private Function CreateAndGetRegKeyWritable(ByVal Keyname) As RegistryKey
-        If (Registry.LocalMachine.OpenSubKey(Keyname) Is Nothing) Then
-            Registry.LocalMachine.CreateSubKey(Keyname)
+        Dim ExistingKey As RegistryKey = Registry.LocalMachine.OpenSubKey(Keyname)
+        If (ExistingKey Is Nothing) Then
+            Registry.LocalMachine.CreateSubKey(Keyname).Close()
+        Else
+            ExistingKey.Close()
         End If
 
         Return Registry.LocalMachine.OpenSubKey(Keyname, True)

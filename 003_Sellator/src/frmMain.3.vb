@@ -62,20 +62,20 @@ Partial Public Class frmMain
 
             '---------------------------------
             sName = "Drivers\USB\LoadClients\"
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
             sName = "Drivers\USB\LoadClients\1027"
             ' The LoadClients path is created one level at a time, parent first, before the leaf
             ' key that gets the values.
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
 
             sName = "Drivers\USB\LoadClients\1027\Default"
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
 
             sName = "Drivers\USB\LoadClients\1027\Default\255"
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
             sName = "Drivers\USB\LoadClients\1027\Default\255\FTDI_DEVICE"
             rk = CreateAndGetRegKeyWritable(sName)
@@ -85,18 +85,18 @@ Partial Public Class frmMain
             '---------------------------------
 
             sName = "Drivers\USB\LoadClients\"
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
             sName = "Drivers\USB\LoadClients\1027_24577"
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
 
             sName = "Drivers\USB\LoadClients\1027_24577\Default"
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
 
             sName = "Drivers\USB\LoadClients\1027_24577\Default\255"
-            CreateAndGetRegKeyWritable(sName)
+            CreateAndGetRegKeyWritable(sName).Close()
             '---------------------------------
             sName = "Drivers\USB\LoadClients\1027_24577\Default\255\FTDI_DEVICE"
             rk = CreateAndGetRegKeyWritable(sName)
@@ -321,7 +321,7 @@ Partial Public Class frmMain
 
         ' if we have only down-right the default tool: base.tools.activetool.name=base.tools.DefaultToolname
         ' In this case, we may take the DeviceDefaultTool! (That should be the default medium tool)
-        If Base.Tools.ActiveTool.Name.ToUpper <> Base.Tools.DefaultToolName.ToUpper Then Dim at As Tool = Base.Tools.DeviceDefaultTool
+        If Base.Tools.ActiveTool.Name.ToUpper = Base.Tools.DefaultToolName.ToUpper Then Base.Tools.ActiveTool = Base.Tools.DeviceDefaultTool
         If base.SystemSettings.UseOnlyServerTools then
             Base.Tools.UpdateActiveToolFromServer
         End If
