@@ -136,9 +136,8 @@ Partial Public Class frmMain
             If .isConnected Then
               ' This combines three conditions: no alarm-1 contact condition, the controller error
               ' code, and the tool needing no more channels than the controller reports. With
-              ' Option Strict Off the Boolean terms become -1/0 and are combined bitwise with the
-              ' error code into an Integer.
-              Dim myCleareance As Integer = Not clsMain.Base.SystemState.isAlarm1ContactCondition And Not .ErrorType And clsMain.Base.Tools.ActiveTool.NVSChannels.Count <= .ChannelCount
+              ' Option Strict Off the combined Boolean result is stored as -1/0 in an Integer.
+              Dim myCleareance As Integer = Not clsMain.Base.SystemState.isAlarm1ContactCondition And .ErrorType = NVSController.eErrorCode.NoError And clsMain.Base.Tools.ActiveTool.NVSChannels.Count <= .ChannelCount
               ' The configuration goes out only when the controller reports no state or after tool
               ' changes. The ready signal goes out on every beat while connected.
               If .NVSCurrentStatus.currentState = NVSController.eNVSState.NotSet Or m_ForceConfig Then
