@@ -46,6 +46,7 @@ Public Class frmPannelSelect
                 g.DrawImage(m_Bitmaps(cnt), box, New Rectangle(0, 0, 150, 150), GraphicsUnit.Pixel)
             End If
         Next
+        g.Dispose()
         ' Paint the image to the screen
         e.Graphics.DrawImage(m_Buffer, 0, 0)
     End Sub
@@ -67,6 +68,10 @@ Public Class frmPannelSelect
     Private Sub frmPannelSelect_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         Dim nX As Integer = (e.X - Panel1.Left) \ BoxSize.Width
         Dim nY As Integer = (e.Y - Panel1.Top) \ BoxSize.Height
+        If e.X < Panel1.Left OrElse e.Y < Panel1.Top Then
+            nY = -1
+            nX = 0
+        End If
 
         ' Tiles are numbered row by row, four per row, in eSource order, so the index matches the
         ' drawing loop. Example: a tap in column 2 of row 1 gives 1*4+2 = 6, TBD, which yields -1.
@@ -100,6 +105,7 @@ Public Class frmPannelSelect
     End Sub
 
     Public Sub ShowPannelDialog(ByRef selected As Integer)
+        m_Selected = -1
         m_isVisible = True
         ' Enable the timer.
         m_CloseTimer.Enabled = True
