@@ -382,6 +382,7 @@ Partial Public Class frmMain
                 ' Integer division is used here, e.g. a WaitTime of 2550 gives 25. A request that
                 ' ended before the wait form listened for its end shows none.
                 If Threading.Interlocked.Decrement(m_ToolClientEnded) < 0 Then m_frmWaitFor.ShowDelayed(WaitTime \ 100)
+                m_frmWaitFor.Dispose()
                 m_frmWaitFor = Nothing
             Else
                 Threading.Interlocked.Decrement(m_ToolClientEnded)

@@ -77,10 +77,11 @@ Public Class frmWaitFor
 
     End Sub
 
-    Private Sub frmWaitFor_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+    Private Sub frmWaitFor_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed, Me.Disposed
         m_BackupCloseTimer.Enabled = False
         m_ShowTimer.Enabled = False
         m_CountDown = -1
+        RemoveHandler clsMain.Base.ToolClient.ToolClientEvent, AddressOf NewMethod
     End Sub
 
 End Class
