@@ -225,7 +225,7 @@ Public Class AdvancedSettings
                             Me.m_isDefiniedIgnoreAtError = True
                             Me.m_IgnoreAtError = CBool(resultset(1).Trim())
                         Case "HideTempWriter"
-                            Me.m_isDefiniedHideTempWriter = False
+                            Me.m_isDefiniedHideTempWriter = True
                             ' The result is True whenever the A9 check reports True, whatever the
                             ' file says. For example, HideTempWriter=False on such a unit still
                             ' yields True.
@@ -279,6 +279,9 @@ Public Class AdvancedSettings
             End If
             If Me.IsDefiniedIgnoreAtError Then
                 sw.WriteLine("IgnoreAtError=" & CStr(m_IgnoreAtError))
+            End If
+            If m_DetectOnlyUnderCurrent Then
+                sw.WriteLine("DetectOnlyUnderCurrent=" & CStr(m_DetectOnlyUnderCurrent))
             End If
 
             If Me.isDefiniedHideTempWriter Then
@@ -340,8 +343,12 @@ Public Class AdvancedSettings
             ListOfValues.Add(New String() {"DetectOnlyUnderCurrent", CStr(m_DetectOnlyUnderCurrent)})
         End If
 
-        If Me.isDefinedAlarmOnInterfaceErrror Then
-            ListOfValues.Add(New String() {"AlarmOnInterfaceErrror", CStr(m_AlarmOnInterfaceErrror)})
+        If Me.IsDefiniedIgnoreAtError Then
+            ListOfValues.Add(New String() {"IgnoreAtError", CStr(m_IgnoreAtError)})
+        End If
+
+        If Me.isDefiniedHideTempWriter Then
+            ListOfValues.Add(New String() {"HideTempWriter", CStr(m_HideTempWriter)})
         End If
         Return ListOfValues.ToArray
     End Function
