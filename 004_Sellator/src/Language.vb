@@ -492,6 +492,7 @@ Public Class DiagInformations
           End If
         Loop
         Add(New DiagInfomation(CType(lIdx, SellatorBase.eZoneDiagStatus), Titel, Reason, Solution))
+        Reader.Close()
         Reader = Nothing
       Else
         MyEnum = lIdx
