@@ -169,12 +169,14 @@ Public Class LogBook
             Dim s As String
             Dim Data(RAW_DATA_RECORD_LENGHT - 1) As Byte
             FSRead = LogFile.FileInfo.Open(FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            Dim SW As StreamWriter = Nothing
+            Try
 
             ' The replace is case-sensitive, so only an upper-case ".RAW" becomes ".LOG".
             s = NewFileNameTXT.FullName.Replace(".RAW", ".LOG")
-            ' AppendText adds to an existing file, so exporting the same log twice repeats its
+            ' CreateText replaces an existing file, so exporting the same log again overwrites its
             ' content.
-            Dim SW As StreamWriter = New FileInfo(s).AppendText
+            SW = New FileInfo(s).CreateText
 
             With SW
                 .WriteLine("Device       : TelroZo (SN" & clsMain.Base.SystemSettings.SerialNumber & ")")
@@ -194,8 +196,11 @@ Public Class LogBook
                 Next
             End With
 
-            SW.Close() : SW = Nothing
-            FSRead.Close()
+            Finally
+                If Not SW Is Nothing Then SW.Close()
+                SW = Nothing
+                FSRead.Close()
+            End Try
 
             Return True
         Else
@@ -226,12 +231,14 @@ Public Class LogBook
                 m_LoggingPossible = False
             End Try
 
-            ' Only the temperature and current states are cleared. Leak, boost and reduction flags
-            ' keep their values from the previous process.
+            ' All zone, boost and reduction states are cleared for the new process.
             For i As Integer = 0 To 256
                 m_ZoneTempError(i) = False
                 m_ZoneCurrentError(i) = False
+                m_ZoneLeakError(i) = False
             Next
+            m_BoostError = False
+            m_ReductionError = False
 
             AddLogBookEntry(eLogBookEntryType.ProcessStart, eLogEntryDirection.Comes, Nothing, Nothing, Nothing, Nothing, Nothing)
         Catch ex As Exception
@@ -273,8 +280,8 @@ Public Class LogBook
         Try
             If m_LoggingPossible Then
                 AddLogBookEntry(eLogBookEntryType.ProcessEnd, eLogEntryDirection.Comes, Nothing, Nothing, Nothing, Nothing, Nothing)
-                If Not m_FSWrite Is Nothing Then m_FSWrite.Close()
             End If
+            If Not m_FSWrite Is Nothing Then m_FSWrite.Close()
             ' Clearing the name makes isActualLogAvailable false, and no listed file is marked as
             ' current any more.
             m_ActualLogFilename = ""
