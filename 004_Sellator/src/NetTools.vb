@@ -130,6 +130,7 @@ Public Class NetTools
         pr.StartInfo.Arguments = "adapter rebind ETHNETA1"
         pr.StartInfo.FileName = "ndisconfig"
         pr.Start()
+        pr.Dispose()
 
     End Sub
     Public Function ReadDefaultGateway() As String
@@ -149,6 +150,7 @@ Public Class NetTools
             End Try
         End Try
 
+        TCPIP.Close()
         Return str
     End Function
     Public Function ReadIsDHCP() As Boolean
@@ -156,7 +158,9 @@ Public Class NetTools
         TCPIP = Registry.LocalMachine.CreateSubKey("Comm\\ETHNETA1\\Parms\\TcpIp")
 
         ' A missing EnableDHCP value gives False, because CInt(Nothing) is 0.
-        Return (CInt(TCPIP.GetValue("EnableDHCP")) = 1)
+        Dim result As Boolean = (CInt(TCPIP.GetValue("EnableDHCP")) = 1)
+        TCPIP.Close()
+        Return result
     End Function
 
     Public Sub SetNewDefaultGateway(ByVal newDefaultGateway As String)
@@ -165,8 +169,12 @@ Public Class NetTools
 
         TCPIP.SetValue("DefaultGateway", newDefaultGateway)
 
+        TCPIP.Flush()
+        TCPIP.Close()
+
         ' Unlike SetLocalIPAddress, this starts no adapter rebind; it only asks ndcucfg to save
         ' the registry.
-        System.Diagnostics.Process.Start("ndcucfg.exe", "-c ""reg save""")
+        Using saveProcess As Process = System.Diagnostics.Process.Start("ndcucfg.exe", "-c ""reg save""")
+        End Using
     End Sub
 End Class
