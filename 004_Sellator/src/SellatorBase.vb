@@ -458,10 +458,12 @@ Public Class SellatorBase
             If KeyContend.IndexOf("<MASTER_KEY_CONTENT>") = 0 Then
                 m_ActualUserLevel = eUserLevel.ulMasterKey
                 m_IsUserLoggedOn = True
+                CalculateAutoLogOffTime()
                 Return True
             ElseIf KeyContend.IndexOf("<ADMIN_KEY_CONTENT>") = 0 Then
                 m_ActualUserLevel = eUserLevel.ulAdmin
                 m_IsUserLoggedOn = True
+                CalculateAutoLogOffTime()
                 Return True
             End If
 
