@@ -802,8 +802,14 @@ Public Class SystemSettings
 
     Public Sub New(ByVal language As Integer)
         m_DeviceZoneCount = 999
+        ReDim m_DMS_MultipleIPList(DMS_Max_IPs)
+        ReDim m_DMS_MultipleSubList(DMS_Max_IPs)
+        For count As Integer = 0 To DMS_Max_IPs - 1
+            m_DMS_MultipleIPList(count) = m_DMS_IPAdress
+            m_DMS_MultipleSubList(count) = m_DMS_SubNetMask
+        Next
         Dim vfi As String
-        vfi = System.Reflection.Assembly.GetExecutingAssembly().GetName.CodeBase
+        vfi = System.Reflection.Assembly.GetExecutingAssembly().Location
 
         m_Filename = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(vfi), "System")
         LanguageNo = language
@@ -1037,8 +1043,9 @@ Public Class SystemSettings
     ''' <returns></returns>
     ''' <remarks></remarks>
     Friend Function ImportJETmasterV1SystemFile(ByVal OldSysINIFile As FileInfo) As Boolean
+        Dim xmlr As XmlTextReader = Nothing
         Try
-            Dim xmlr As New XmlTextReader(OldSysINIFile.FullName)
+            xmlr = New XmlTextReader(OldSysINIFile.FullName)
             xmlr.XmlResolver = Nothing
             While xmlr.Read
                 Select Case xmlr.NodeType
@@ -1096,6 +1103,9 @@ Public Class SystemSettings
             Save()
             Return True
         Catch ex As Exception
+            If xmlr IsNot Nothing Then
+                xmlr.Close()
+            End If
             Return False
         End Try
 
