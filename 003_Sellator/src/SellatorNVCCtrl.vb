@@ -160,7 +160,7 @@ Public Class SellatorNVCCtrl
             If (m_Tool.NVSType = Tool.eNVSType.Time_WithEndContacts) Or (m_Tool.NVSType = Tool.eNVSType.Time_WithoutEndContacts) Then
                 ' Equals MaxSize * m_Way / maximum, e.g. 600 px, maximum 120 and way 30 give 150
                 ' px; the Integer assignment rounds it.
-                PixelZumMittelstrahl = (MaxSize / (m_Tool.NVSMaxInputValue * 10)) * (m_Way * 10)
+                PixelZumMittelstrahl = (MaxSize / (m_Tool.NVSCycleTime * 10)) * (m_Way * 10)
             Else
                 PixelZumMittelstrahl = (MaxSize / (m_Tool.NVSMaximumWayTimeEntryToDisplay * 10)) * (m_Way * 10)
             End If

@@ -221,7 +221,7 @@ Public Class Tool
     Public Function NVSGetPixelPerWayOrTimeUnit(ByVal PixelMaxLenght As Integer) As Double
         Select Case m_NVSType
             Case eNVSType.Time_WithoutEndContacts, eNVSType.Time_WithEndContacts
-                Return PixelMaxLenght / m_NVSCycleTime
+                Return PixelMaxLenght / NVSCycleTime
             Case eNVSType.Way_WithoutEndContacts, eNVSType.Way_WithEndContacts
                 Return CDbl(PixelMaxLenght / NVSMaximumWayTimeEntryToDisplay)
         End Select
@@ -230,7 +230,7 @@ Public Class Tool
     ''' <summary>
     ''' Takes the largest open or close value over all channels and the five steps, plus a margin.
     ''' Above 100 the result is rounded to tens, so 120 gives 132 and then 130, while 50 gives 55
-    ''' unrounded. With no channels, or only zeros, the sensor length field is used.
+    ''' unrounded. With no channels, or only zeros, the sensor length (400 when unset) is used.
     ''' </summary>
     Public Function NVSMaximumWayTimeEntryToDisplay() As Decimal
 
@@ -244,7 +244,7 @@ Public Class Tool
         If max > 100 Then
             max = Math.Round(max / 10) * 10
         End If
-        If max = 0 Then max = m_NVSWaySensorLenght
+        If max = 0 Then max = NVSWaySensorLenght
 
         Return max
     End Function
@@ -1491,6 +1491,7 @@ Public Class Tool
         End Get
         Set(ByVal Value As Integer)
             m_StartupTime = Value
+            m_StartupTimeSeconds_OPCUA = m_StartupTime * 60
             m_ChangesMade = True
         End Set
     End Property
