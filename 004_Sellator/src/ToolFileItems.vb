@@ -152,6 +152,7 @@ Public Class ToolFileItem
             End If
 
             If CheckOnlyIfPossible Then
+                If newLocation = eToolLocation.tlServer AndAlso File.Exists(destName) Then File.Delete(destName)
                 Return Not fileExist Or newLocation = eToolLocation.tlServer
             End If
 
@@ -190,20 +191,23 @@ Public Class ToolFileItem
                     Dim res = clsMain.Base.ToolClient.GetToolFromServer(Filename, destName)
                 End If
 
-                Dim containerFile As New ZipFile(If(Location = eToolLocation.tlServer, destName, srcDir))
-                For Each item As ZipEntry In containerFile
-                    If item.IsFile Then
-                        Dim fi As Stream = containerFile.GetInputStream(item)
-                        Dim fs As New FileStream(GetExtractPath(clsMain.ToolsPath.FullName, item.Name), FileMode.Create, FileAccess.Write)
-                        Dim tmp(item.Size - 1) As Byte
-                        fi.Read(tmp, 0, tmp.Length)
-                        fs.Write(tmp, 0, tmp.Length)
-                        fi.Close()
-                        fs.Close()
-                        Exit For
-                    End If
-                Next
-                containerFile.Close()
+                Using containerFile As New ZipFile(If(Location = eToolLocation.tlServer, destName, srcDir))
+                    For Each item As ZipEntry In containerFile
+                        If item.IsFile Then
+                            Using fi As Stream = containerFile.GetInputStream(item)
+                                Using fs As New FileStream(GetExtractPath(clsMain.ToolsPath.FullName, item.Name), FileMode.Create, FileAccess.Write)
+                                    Dim tmp(item.Size - 1) As Byte
+                                    fi.Read(tmp, 0, tmp.Length)
+                                    fs.Write(tmp, 0, tmp.Length)
+                                    fi.Close()
+                                    fs.Close()
+                                End Using
+                            End Using
+                            Exit For
+                        End If
+                    Next
+                    containerFile.Close()
+                End Using
                 If Location = eToolLocation.tlServer Then
                     If IO.File.Exists(destName) Then
                         File.Delete(destName)
