@@ -378,6 +378,7 @@ Public Class Tools
         Dim XmlReader As New XmlTextReader(V1ToolFile.FullName)
         ' With no resolver, DTDs and external entities referenced by the file are not fetched.
         XmlReader.XmlResolver = Nothing
+        Try
         While XmlReader.Read
             Select Case XmlReader.NodeType
                 Case XmlNodeType.Element
@@ -584,7 +585,9 @@ Public Class Tools
                     End Select
             End Select
         End While
-        XmlReader.Close()
+        Finally
+            XmlReader.Close()
+        End Try
         ' The tool is saved only if at least one zone was read. Otherwise the file stays as
         ' CreateNewTool saved it: the template with the new name and zone count.
         If Not D Is Nothing Then
