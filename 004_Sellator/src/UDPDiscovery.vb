@@ -120,7 +120,11 @@ Public Class UDPDiscovery
                     Dim RemoteEndpoint As New IPEndPoint(IPAddress.Any, m_UPDPort)
                     Dim recievedBytes As Byte() = m_UDPReciever.Receive(RemoteEndpoint)
 
-                    HandleData(recievedBytes, RemoteEndpoint)
+                    Try
+                        HandleData(recievedBytes, RemoteEndpoint)
+                    Catch ex As Exception
+                        CentralLog.Log(CentralLog.eSeverity.High, CentralLog.eCategory.ExternalInterface, "Discovery data error: " + ex.Message)
+                    End Try
                 Else
                     Thread.Sleep(100)
                 End If
