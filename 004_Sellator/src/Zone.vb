@@ -253,7 +253,7 @@ Public Class Zone
 
     Public ReadOnly Property hasOPCUAParallelZone() As Boolean
         Get
-            Return (ParallelZoneNoOPCUABuffer <> No)
+            Return (ParallelZoneNoOPCUABuffer <> 0 AndAlso ParallelZoneNoOPCUABuffer <> No)
         End Get
     End Property
 
@@ -542,7 +542,7 @@ Public Class Zone
             If LeckargeControlReady Then
                 If Group Is Nothing Then Return False
                 If LeckargeControlRateLevelAvg <= Group.RateLevel Then Return False
-                If LeckargeControlRateLevelAvg < Group.RateLevel + 5 And Group.IncreasedLeakLimit Then Return True
+                If LeckargeControlRateLevelAvg <= Group.RateLevel + 5 And Group.IncreasedLeakLimit Then Return True
                 Return False
             Else
                 Return False
@@ -1608,7 +1608,6 @@ Public Class Zone
                 For Each AZone As Zone In m_Parent.Zones
                     If AZone.hasParallelZone AndAlso AZone.ParallelZoneNo = No Then
                         AZone.ParallelZoneNo = AZone.No
-                        Exit For
                     End If
                 Next
             End If
@@ -2328,12 +2327,12 @@ Public Class Zone
         ReDim TempActualPointArray(3600 - 1)
         ReDim RateLevelArray(3600 - 1)
 
-        Array.Copy(m_TempSetPointValues, m_WritePointer, TempSetPointArray, 0, 3600 - 1 - m_WritePointer)
-        Array.Copy(m_TempSetPointValues, 0, TempSetPointArray, 3600 - 1 - m_WritePointer, m_WritePointer)
-        Array.Copy(m_TempValues, m_WritePointer, TempActualPointArray, 0, 3600 - 1 - m_WritePointer)
-        Array.Copy(m_TempValues, 0, TempActualPointArray, 3600 - 1 - m_WritePointer, m_WritePointer)
-        Array.Copy(m_RateLevelValues, m_WritePointer, RateLevelArray, 0, 3600 - 1 - m_WritePointer)
-        Array.Copy(m_RateLevelValues, 0, RateLevelArray, 3600 - 1 - m_WritePointer, m_WritePointer)
+        Array.Copy(m_TempSetPointValues, m_WritePointer, TempSetPointArray, 0, 3600 - m_WritePointer)
+        Array.Copy(m_TempSetPointValues, 0, TempSetPointArray, 3600 - m_WritePointer, m_WritePointer)
+        Array.Copy(m_TempValues, m_WritePointer, TempActualPointArray, 0, 3600 - m_WritePointer)
+        Array.Copy(m_TempValues, 0, TempActualPointArray, 3600 - m_WritePointer, m_WritePointer)
+        Array.Copy(m_RateLevelValues, m_WritePointer, RateLevelArray, 0, 3600 - m_WritePointer)
+        Array.Copy(m_RateLevelValues, 0, RateLevelArray, 3600 - m_WritePointer, m_WritePointer)
     End Sub
 #End Region
 
