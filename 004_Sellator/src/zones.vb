@@ -65,6 +65,7 @@ Public Class ZoneConnectors
                 Dim fi As New System.IO.FileInfo(filename)
                 f = fi.OpenText
 
+                Try
                 Do Until f.EndOfStream
                     LineText = f.ReadLine
                     If LineText <> "" Then
@@ -92,7 +93,9 @@ Public Class ZoneConnectors
                     End If
                 Loop
 
-                f.Close()
+                Finally
+                    f.Close()
+                End Try
                 f = Nothing
 
                 Return True
