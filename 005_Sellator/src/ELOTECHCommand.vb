@@ -867,18 +867,23 @@ Public Class ELOTECHCommand
                         BufferCode = CShort(BufferCode - Me.m_CommandResult)
 
                     Case eCommandCode.cmdSendParameter, eCommandCode.cmdSendParameters
-                        Dim Parameter As ELOTechParameter
-                        For Each Parameter In Me.Parameters
-                            'Parameter
-                            BufferCode = CShort(BufferCode - CInt("&h" & Parameter.ParameterHex))
+                        If Me.m_CommandResult <> eCommandResult.NoError Then
+                            ' Without NoError the frame carries only the result code.
+                            BufferCode = CShort(BufferCode - Me.m_CommandResult)
+                        Else
+                            Dim Parameter As ELOTechParameter
+                            For Each Parameter In Me.Parameters
+                                'Parameter
+                                BufferCode = CShort(BufferCode - CInt("&h" & Parameter.ParameterHex))
 
-                            'VALUE
-                            Dim sValueHex As String
-                            sValueHex = Parameter.ValueHex
-                            BufferCode = CShort(BufferCode - CInt("&h" & sValueHex.Substring(0, 2)))
-                            BufferCode = CShort(BufferCode - CInt("&h" & sValueHex.Substring(2, 2)))
-                            BufferCode = CShort(BufferCode - CInt("&h" & sValueHex.Substring(4, 2)))
-                        Next
+                                'VALUE
+                                Dim sValueHex As String
+                                sValueHex = Parameter.ValueHex
+                                BufferCode = CShort(BufferCode - CInt("&h" & sValueHex.Substring(0, 2)))
+                                BufferCode = CShort(BufferCode - CInt("&h" & sValueHex.Substring(2, 2)))
+                                BufferCode = CShort(BufferCode - CInt("&h" & sValueHex.Substring(4, 2)))
+                            Next
+                        End If
                 End Select
 
             Case eCommandDirection.GUI_AnswerFromDevice
