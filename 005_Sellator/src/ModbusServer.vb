@@ -94,6 +94,9 @@ Public Class ModbusServer
                                 conn.Buffer.AddRange(receiveBuffer.Take(read))
                                 ExtractPackets(conn.Buffer, conn.Client.GetStream)
                             End While
+                            If conn.Client.Client.Poll(0, SelectMode.SelectRead) AndAlso conn.Client.Available = 0 Then 'Peer closed the connection
+                                toRemove.Add(conn)
+                            End If
                         Catch ex As Exception 'When something goes wrong with the connection
                             toRemove.Add(conn)
                         End Try
@@ -103,7 +106,12 @@ Public Class ModbusServer
                     SyncLock ListLock
                         m_ClientList.Remove(conn)
                     End SyncLock
+                    Try
+                        conn.Client.Close()
+                    Catch exe As Exception
+                    End Try
                 Next
+                toRemove.Clear()
                 Thread.Sleep(100)
             End While
         Catch ex As ThreadAbortException
