@@ -177,7 +177,7 @@ Public Class ProtocolARBURG
                 Index = -1
 
                 If m_Buffer.Length > 4 Then
-                    For i As Integer = 0 To m_Buffer.Length - 5
+                    For i As Integer = 4 To m_Buffer.Length - 5
                         If (m_Buffer(i) = Asc("A")) Then
                             Index = i
                             blockType = eBlockType.Undefine
