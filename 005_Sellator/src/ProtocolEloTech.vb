@@ -99,6 +99,13 @@ Public Class ProtocolEloTech
         Try
             If m_InterfaceTyp <> Protocols.eInterfaceTyp.itTCP Then
                 'COM
+                Try
+                    If Not m_IO Is Nothing Then
+                        If m_IO.IsOpen Then m_IO.Close()
+                    End If
+                Catch ex As Exception
+
+                End Try
                 m_IO = New Ports.SerialPort(Port.ToString)
                 With m_IO
                     .BaudRate = SettingString.Split(",")(0)
