@@ -110,6 +110,7 @@ Public Class ProtocolEngelTCP
                 Try
                     If m_EthernetThread IsNot Nothing Then
                         m_EthernetThread.Abort()
+                        m_EthernetThread.Join()
                         m_EthernetThread = Nothing
                     End If
                 Catch ex As Exception
@@ -141,6 +142,9 @@ Public Class ProtocolEngelTCP
                 RaiseEvent LogMoxaConnection(True)
                 While True
                     BytesRead = m_TCPClient.GetStream.Read(Buffer, 0, 1500)
+                    If BytesRead = 0 Then
+                        Throw New IO.IOException("Connection closed by remote host")
+                    End If
                     If BytesRead > 0 Then
                         If m_Buffer Is Nothing Then
                             ReDim m_Buffer(BytesRead - 1)
@@ -318,7 +322,7 @@ Public Class ProtocolEngelTCP
                                 Case ZoneRequest.eParameterTyp.ptElotechDeviceID
                                     GetValueBytes(z.Value).CopyTo(Message, 5)
                                     Message(TempOffset + 1) = BitsToByte(New Boolean() {z.hasSensorError, z.hasOverCurrent, False, False, False, z.IsTempWarning, True, False})
-                                    HasSensorError = z.hasSensorError And z.hasOverCurrent And z.IsTempWarning
+                                    HasSensorError = z.hasSensorError
                                     AttribHasOverCurrent = z.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 Case ZoneRequest.eParameterTyp.ptElotechClampsTemp '114
                                     Message(TempOffset + 3) = CByte(Asc("r"))
@@ -371,7 +375,7 @@ Public Class ProtocolEngelTCP
         Try
             Dim MessageSize As Integer = 7
             Dim Message(MessageSize - 1) As Byte
-            Message(0) = DeviceID
+            Message(0) = CByte(DeviceID + Asc("0"))
 
             Dim LenBytes As Byte() = GetPseudoAsciiBytes(MessageSize, 3)
             Message(1) = LenBytes(0)
