@@ -137,6 +137,7 @@ Public Class ProtocolFanuc
                 End Try
                 m_TCPPort = CInt(SettingString)
                 m_TCPServer = New System.Net.Sockets.TcpListener(System.Net.IPAddress.Any, m_TCPPort)
+                m_TCPServer.Start()
                 m_TCPServerThread = New System.Threading.Thread(AddressOf TCPServerWorker)
                 m_TCPServerThread.Start()
                 RaiseEvent LogEntry("Init UDP port successfull")
@@ -152,7 +153,6 @@ Public Class ProtocolFanuc
     Dim m_EventStatus As Integer = 0
     Private Sub TCPServerWorker()
         Dim TempRXBuffer(255) As Byte
-        m_TCPServer.Start()
         While (True)
             Try
                 m_TCPClient = m_TCPServer.AcceptTcpClient
@@ -195,6 +195,9 @@ Public Class ProtocolFanuc
                 End While
                 m_TCPClient.Close()
             Catch ex As Exception
+                If Not (m_TCPClient Is Nothing) Then
+                    m_TCPClient.Close()
+                End If
             End Try
         End While
     End Sub
@@ -400,8 +403,8 @@ Public Class ProtocolFanuc
                                                 TransmitArray((3 + LoopCtr * 2)) = &HFF
                                                 TransmitArray((3 + (LoopCtr * 2)) + 1) = &HF6
                                             Else
-                                                TransmitArray((3 + LoopCtr * 2)) = CByte(Int(ZoneReq.ZoneRequests(LoopCtr).Value * &HA / &H100))
-                                                TransmitArray((3 + (LoopCtr * 2)) + 1) = CByte(ZoneReq.ZoneRequests(LoopCtr).Value * &HA Mod &H100)
+                                                TransmitArray((3 + LoopCtr * 2)) = (CInt(ZoneReq.ZoneRequests(LoopCtr).Value * &HA) And &HFFFF) \ &H100
+                                                TransmitArray((3 + (LoopCtr * 2)) + 1) = CInt(ZoneReq.ZoneRequests(LoopCtr).Value * &HA) And &HFF
                                             End If
                                     End Select
                                 Next
@@ -473,6 +476,15 @@ Public Class ProtocolFanuc
             Loop
         Catch ex As Exception
             RaiseEvent LogEntry("Main Process: " & ex.ToString)
+            If ProtocolStartIndex <> -1 AndAlso Not (m_Buffer Is Nothing) AndAlso m_Buffer.Length > ProtocolEndIndex Then
+                If (m_Buffer.Length = ProtocolEndIndex + 1) Then
+                    m_Buffer = Nothing
+                Else
+                    Dim RemainingAfterError(m_Buffer.Length - ProtocolEndIndex - 2) As Byte
+                    System.Array.Copy(m_Buffer, ProtocolEndIndex + 1, RemainingAfterError, 0, RemainingAfterError.Length)
+                    m_Buffer = RemainingAfterError
+                End If
+            End If
         End Try
 #End Region
     End Sub
