@@ -326,7 +326,7 @@ Public Class ProtocolFanucOldNurRS485
                         DeviceRequest = New DeviceRequest(Me)
                         Select Case CType(Fanuc_StartingParameterOffset, ZoneRequest.eParameterTyp)
                             Case ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eParameterTyp.ptFanucLimitValueHigh, ZoneRequest.eParameterTyp.ptElotechSensor, ZoneRequest.eParameterTyp.ptFanucTempUnit, ZoneRequest.eParameterTyp.ptFanucAdaption
-                                If TestMessage(2) = 255 And TestMessage(3) = 236 Then ReplayValue = -2
+                                If TestMessage(4) = 255 And TestMessage(5) = 236 Then ReplayValue = -2
                                 DeviceRequest.AddZoneRequest(Fanuc_ZoneNo, CType(Fanuc_StartingParameterOffset, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ReplayValue)
                             Case Else
                                 Fanuc_ErrorCode = eFanucError.errIllegalParameter
@@ -397,8 +397,8 @@ Public Class ProtocolFanucOldNurRS485
                                             ReplyMessage(3 + I * 2) = 255
                                             ReplyMessage(3 + I * 2 + 1) = 246
                                         Else
-                                            ReplyMessage(3 + I * 2) = Int(DeviceRequest.ZoneRequests.Item(I).Value * 10 / 256)
-                                            ReplyMessage(3 + I * 2 + 1) = (DeviceRequest.ZoneRequests.Item(I).Value * 10) Mod 256
+                                            ReplyMessage(3 + I * 2) = (CInt(DeviceRequest.ZoneRequests.Item(I).Value * 10) And &HFFFF) \ 256
+                                            ReplyMessage(3 + I * 2 + 1) = CInt(DeviceRequest.ZoneRequests.Item(I).Value * 10) And &HFF
                                         End If
                                 End Select
                             Next
