@@ -101,7 +101,7 @@ Public Class ProtocolModbus
             m_FTP_Setting_Username = SettingString.Split(",")(1)
             m_FTP_Setting_UserPassword = SettingString.Split(",")(2)
             m_FTP_Setting_StartDirectory = SettingString.Split(",")(3)
-        ElseIf SettingString <> "" AndAlso Not SettingString.Contains(SettingString) Then
+        ElseIf SettingString <> "" AndAlso Not m_SettingStrings.Contains(SettingString) Then
             Return False
         End If
 
@@ -154,6 +154,7 @@ Public Class ProtocolModbus
         With Command
             If .Offset = 0 Then
                 Command.ExceptionCode = 2        'illegal address
+                Exit Sub
             End If
         End With
         ' Port 503 is used only for OPC UA (see Init), so the port alone marks these requests
@@ -519,10 +520,9 @@ Public Class ProtocolModbus
         Select Case Command.FunctionCode
             Case 3 'Holding Register
                 Dim ReqestIndex As Integer = 0
-                ' ReqestIndex indexes both Request.ZoneRequests and Command.Data, so the Nth
-                ' request answers the Nth register. The order in which requests were added is
-                ' therefore the register order of the reply. Parameter itself is not used as
-                ' an index.
+                ' ReqestIndex indexes Request.ZoneRequests, and the position of Parameter in
+                ' the range indexes Command.Data. The order in which requests were added is
+                ' therefore the register order of the reply.
                 For Parameter As Integer = Command.Offset - 1 To Command.Offset + Command.Count - 2                        'Achtung: Modbus start mit 0; Profinet startet mit 1
                     If ReqestIndex >= Request.ZoneRequests.Count OrElse ReqestIndex >= Command.Data.Length Then
                         Command.ExceptionCode = 2        'illegal address
@@ -552,7 +552,7 @@ Public Class ProtocolModbus
                             Buffer.BlockCopy(StringByte, 0, Command.Data, 0, Math.Min(Math.Min(StringByte.Length, 200), Command.Data.Length * 2))
                             ' Keeps the 50-register string span in step with the skip used
                             ' when building the request.
-                            ReqestIndex += 50
+                            ReqestIndex += 1
                             Parameter += 49
                             Continue For
                         Case ZoneRequest.eParameterTyp.ptModbusDeviceMappingNumber
@@ -567,7 +567,7 @@ Public Class ProtocolModbus
                             Parameter += 2
                             Continue For
                     End Select
-                    Command.Data(ReqestIndex) = Value
+                    Command.Data(Parameter - Command.Offset + 1) = Value
                     ReqestIndex += 1
                 Next
         End Select
@@ -595,7 +595,9 @@ Public Class ProtocolModbus
                     m_FTP_Server.RemoteDirectory = m_FTP_Setting_StartDirectory
                     ' The remote file is named after the tool number, not after the local
                     ' transfer file.
-                    m_FTP_Server.SendFile(Remote_FTF_File.OpenRead, m_FTP_ToolNo.ToString & ".FTF")
+                    Using FTF_Stream As FileStream = Remote_FTF_File.OpenRead
+                        m_FTP_Server.SendFile(FTF_Stream, m_FTP_ToolNo.ToString & ".FTF")
+                    End Using
                     m_FTP_Server.Disconnect()
                     Remote_FTF_File = Nothing
                 Case eFTPDirection.DownLoad

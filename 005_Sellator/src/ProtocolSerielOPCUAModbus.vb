@@ -101,6 +101,7 @@ Public Class ProtocolSerielOPCUAModbus
         With Command
             If .Offset = 0 Then
                 Command.ExceptionCode = 2
+                Exit Sub
             End If
         End With
 
@@ -384,9 +385,9 @@ Public Class ProtocolSerielOPCUAModbus
             Case 3
 
                 Dim j As Integer = 0
-                ' Here i only bounds the number of registers. The index j selects both the
-                ' ZoneRequest and the Data word, so the requests must have been added in the same
-                ' order as the registers they answer.
+                ' The index j selects the ZoneRequest, and the position of i in the range selects
+                ' the Data word, so the requests must have been added in the same order as the
+                ' registers they answer.
                 For i As Integer = Command.Offset - 1 To Command.Offset + Command.Count - 2
 
                     ' The read is refused if the handler returned fewer results than registers
@@ -428,9 +429,9 @@ Public Class ProtocolSerielOPCUAModbus
                             ' beyond the text keep their previous content.
                             Buffer.BlockCopy(byte_array, 0, Command.Data, 0, Math.Min(Math.Min(byte_array.Length, 200), Buffer.ByteLength(Command.Data)))
 
-                            ' A text parameter fills a block of 50 registers, so both counters
-                            ' step past the whole block.
-                            j = j + 50
+                            ' A text parameter fills a block of 50 registers with one request, so
+                            ' i steps past the whole block and j to the next request.
+                            j = j + 1
                             i = i + 49
 
                             Continue For
@@ -455,7 +456,7 @@ Public Class ProtocolSerielOPCUAModbus
                     ' CType to UInt16 rounds to the nearest even integer (234.5 gives 234) and
                     ' throws OverflowException for results below 0 or above 65535. Every scaling
                     ' above must therefore land in that range.
-                    Command.Data(j) = CType(value, UInt16)
+                    Command.Data(i - Command.Offset + 1) = CType(value, UInt16)
 
                     j += 1
 
