@@ -80,6 +80,7 @@ Public Class clsMain
             Dim rkOpenSubKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(
             "drivers\builtin\Serial1", True)
             If rkOpenSubKey IsNot Nothing Then
+                rkOpenSubKey.Close()
                 isPicoMOD_A9 = False
             Else
                 isPicoMOD_A9 = True

@@ -31,6 +31,7 @@ Friend Class clsMain
         If Not (isPicoMOD_Modell_AlreadyDetected) Then
             Dim PicoRegistry As RegistryKey = Registry.LocalMachine.OpenSubKey("drivers\builtin\Serial1", True)
             If Not (PicoRegistry Is Nothing) Then
+                PicoRegistry.Close()
                 isPicoMOD_A9 = False
             Else
                 isPicoMOD_A9 = True
