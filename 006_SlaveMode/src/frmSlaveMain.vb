@@ -93,9 +93,9 @@ Public Class frmSlaveMain
         End Select
 
         If m_NetworkWrapper.isConnected Then
-            ' Matched by prefix of the remote address. If no discovered entry matches, Info stays
+            ' Matched by the remote address. If no discovered entry matches, Info stays
             ' empty and the label is cleared, status line included.
-            Dim Remote As Sellator.DiscoveryData = Sellator.clsMain.Base.UdpDiscovery.Discoverd.FirstOrDefault(Function(x) m_NetworkWrapper.RemoteIp.StartsWith(x.IpAddress))
+            Dim Remote As Sellator.DiscoveryData = Sellator.clsMain.Base.UdpDiscovery.Discoverd.FirstOrDefault(Function(x) m_NetworkWrapper.RemoteIp = x.IpAddress)
             If Remote IsNot Nothing Then
                 Info &= "Status:" & vbTab & vbTab & Status & vbNewLine
                 Info &= "Device:" & vbTab & vbTab & Remote.Name & vbNewLine
@@ -134,10 +134,12 @@ Public Class frmSlaveMain
             Sellator.clsMain.Base.UdpDiscovery.stopRunning()
             ' StatusChange may be raised off the UI thread, so controls are touched through
             ' Invoke.
-            If Not Panel1.InvokeRequired Then
-                Panel1.Visible = True
-            Else
-                Me.Invoke(Sub() Panel1.Visible = True)
+            If Not Me.IsDisposed Then
+                If Not Panel1.InvokeRequired Then
+                    Panel1.Visible = True
+                Else
+                    Me.Invoke(Sub() Panel1.Visible = True)
+                End If
             End If
         End If
 
