@@ -149,7 +149,9 @@ Public Class frmMain
                                 dirTarget.Create()
                             End If
 
-                            Dim uz As New ZipFile(Path.Combine(sUpdateDir, m_OEMInfo.UpdateFileName))
+                            Dim uz As ZipFile = Nothing
+                            Try
+                            uz = New ZipFile(Path.Combine(sUpdateDir, m_OEMInfo.UpdateFileName))
 
                             For Each ze As ZipEntry In uz
                                 If Not IsEntryInsideTarget(ze.Name) Then
@@ -166,21 +168,40 @@ Public Class frmMain
                                         File.Delete(Path.Combine(dirTarget.FullName, ze.Name))
                                     End If
 
+                                    Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(dirTarget.FullName, ze.Name)))
                                     Dim inputStream As Stream = uz.GetInputStream(ze)
-                                    Dim outputStream As New FileStream(Path.Combine(dirTarget.FullName, ze.Name), FileMode.Create, FileAccess.Write)
+                                    Dim outputStream As FileStream = Nothing
+                                    Try
+                                        outputStream = New FileStream(Path.Combine(dirTarget.FullName, ze.Name), FileMode.Create, FileAccess.Write)
 
-                                    Dim data(CInt(ze.Size) - 1) As Byte
-                                    inputStream.Read(data, 0, data.Length)
-                                    outputStream.Write(data, 0, data.Length)
-                                    inputStream.Close()
-                                    outputStream.Close()
+                                        Dim data(CInt(ze.Size) - 1) As Byte
+                                        Dim offset As Integer = 0
+                                        Dim count As Integer
+                                        Do While offset < data.Length
+                                            count = inputStream.Read(data, offset, data.Length - offset)
+                                            If count <= 0 Then Exit Do
+                                            offset += count
+                                        Loop
+                                        outputStream.Write(data, 0, offset)
+                                    Finally
+                                        inputStream.Close()
+                                        If outputStream IsNot Nothing Then
+                                            outputStream.Close()
+                                        End If
+                                    End Try
                                 End If
                             Next
 
-                            uz.Close()
-
                             Me.panUpdate.Visible = True
                             m_RunningState = eRunningState.WaitforUpdateStart
+                            Catch ex As Exception
+                                MsgBox(ex.ToString)
+                                m_RunningState = eRunningState.WaitForPairing
+                            Finally
+                                If uz IsNot Nothing Then
+                                    uz.Close()
+                                End If
+                            End Try
                         Else
                             m_RunningState = eRunningState.WaitForPairing
                         End If
