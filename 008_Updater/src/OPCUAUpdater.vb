@@ -52,10 +52,11 @@ Public Class OPCUAUpdater
         ' A timeout or an unopened port throws inside the Try, so the check returns False.
         m_SerialPort.ReadTimeout = 5000
         Try
-            Dim ReadSize As Integer = m_SerialPort.Read(TmpBuffer, 0, 1500)
-            Debug.WriteLine("New Data! " & ReadSize)
-
-            Buffer.AddRange(TmpBuffer.Take(ReadSize))
+            Do
+                Dim ReadSize As Integer = m_SerialPort.Read(TmpBuffer, 0, 1500)
+                Debug.WriteLine("New Data! " & ReadSize)
+                Buffer.AddRange(TmpBuffer.Take(ReadSize))
+            Loop While Buffer.Count < 11
             If EvalMessages() = False Then
                 Return False
             End If
@@ -173,7 +174,10 @@ Public Class OPCUAUpdater
 
         'Wait for ok answer
         m_SerialPort.ReadTimeout = 20000
-        Dim ReadSize As Integer = m_SerialPort.Read(TmpBuffer, 0, 7)
+        Dim ReadSize As Integer = 0
+        Do While ReadSize < 7
+            ReadSize += m_SerialPort.Read(TmpBuffer, ReadSize, 7 - ReadSize)
+        Loop
 
         ' The answer must be at least 7 bytes, and its fifth byte must be the FileRecieved code.
         If ReadSize < 7 OrElse TmpBuffer(4) <> eFileTrans.FileRecieved Then
