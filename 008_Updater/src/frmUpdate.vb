@@ -81,7 +81,7 @@ Public Class frmUpdate
         Else
             cmdRepairConfig.Visible = False
         End If
-        btnUpdate.Enabled = Not cmdRepairConfig.Visible
+        btnUpdate.Enabled = Not res.Exists
 
         ' The version is read from a copy, so the loaded assembly is the copy rather than the main
         ' program file that the update replaces. The old copy is deleted first because CopyTo
