@@ -26,6 +26,15 @@ Public Class DRV_TR4_CB1Tests
     End Sub
 
     <Fact>
+    Public Sub AZoneCountThatIsNoMultipleOfFourGetsABoardForItsLastZones()
+        Dim Drv = NewDevice(10)
+        CanPort.SetValue(3, CANBusValue.eCANBusIdentifier.ID_ERROR_SWITCH_ON_LIMIT_EXCEEDED, 2, 214)
+        Drv.SystemBeat(False)
+        Drv.SystemBeat(False)
+        Assert.Equal(214.0, Drv.Zones.GetZoneByNo(10).TempActual)
+    End Sub
+
+    <Fact>
     Public Sub ActualTemperatureAndRateLevelSetAtTheBoardArriveInTheZone()
         Dim Drv = NewDevice(8)
         CanPort.SetValue(2, CANBusValue.eCANBusIdentifier.ID_ERROR_SWITCH_ON_LIMIT_EXCEEDED, 3, 231)

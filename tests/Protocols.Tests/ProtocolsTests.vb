@@ -158,13 +158,69 @@ Public Class FrameCheckTests
                 ' device 1: read parameter 10h (actual temperature) of zone 3 with a wrong checksum, then of zone 2
                 Dim Frames As Byte() = Encoding.ASCII.GetBytes(vbLf & "01031010DD" & vbCr & vbLf & "01021010DD" & vbCr)
                 Client.GetStream().Write(Frames, 0, Frames.Length)
-                Assert.Equal(vbLf & "01031002", Encoding.ASCII.GetString(ReadBytes(Client.GetStream(), 12), 0, 9))
+                Assert.Equal(vbLf & "01031002EA" & vbCr, Encoding.ASCII.GetString(ReadBytes(Client.GetStream(), 12)))
                 Assert.Equal(vbLf & "010210100901FFD4" & vbCr, Encoding.ASCII.GetString(ReadBytes(Client.GetStream(), 18)))
             End Using
             Assert.Equal(2, Assert.Single(Answer.Seen).ZoneNo)
         Finally
             Prot.Close()
             Moxa.Stop()
+        End Try
+    End Sub
+    Private Shared Function EngelFrame(Zone As Integer) As Byte()
+        Dim frame As Byte() = {CByte(176 + Zone), Asc("0"), Asc("0"), Asc("E"), Asc(" "), Asc("2"), Asc("4"), Asc("5"), Asc("0"), Asc("0"), Asc("r"), Asc(" "), 0, 0}
+        Dim sum As Integer = frame.Take(12).Sum(Function(b) CInt(b)) Mod 256
+        frame(12) = CByte(sum \ 16 + 48)
+        frame(13) = CByte(sum Mod 16 + 48)
+        Return frame
+    End Function
+
+    <Fact>
+    Public Sub EngelOverMoxaConnectsAgainAfterTheGatewayClosed()
+        Dim Answer As New DeviceRequestAnswer
+        Dim Moxa As New TcpListener(IPAddress.Loopback, 0)
+        Moxa.Start()
+        Dim Prot = Start(4, "127.0.0.1," & CType(Moxa.LocalEndpoint, IPEndPoint).Port, Answer)
+        Try
+            Dim Accept = Moxa.AcceptTcpClientAsync()
+            Assert.True(Accept.Wait(10000))
+            Using Client As TcpClient = Accept.Result
+                Client.ReceiveTimeout = 10000
+                Dim Frame = EngelFrame(2)
+                Client.GetStream().Write(Frame, 0, Frame.Length)
+                Assert.Equal(Asc("2"), CInt(ReadBytes(Client.GetStream(), 19)(0)))
+            End Using
+            Assert.True(Moxa.AcceptTcpClientAsync().Wait(10000))
+        Finally
+            Prot.Close()
+            Moxa.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FanucTcpInitFailsOnAPortInUseAndAnswersAZoneBelowZeroAndTheFramesAfterIt()
+        Dim Busy As New TcpListener(IPAddress.Any, 0)
+        Busy.Start()
+        Dim Refused As IProtocol = New Sellator.Protocols().GetEthernetProtocolByIndex(FanucTcp)
+        Assert.False(Refused.Init(1, 4, "", CType(Busy.LocalEndpoint, IPEndPoint).Port.ToString, 1))
+        Refused.Close()
+        Busy.Stop()
+        ' zone 2 reads below zero (-1.0, sent as FF F6), zone 1 reads 230.5
+        Dim Answer As New DeviceRequestAnswer With {.Answer = Sub(z) z.Value = If(z.ZoneNo = 2, -1, 230.5)}
+        Dim Port As Integer = FreePort()
+        Dim Prot = Start(FanucTcp, Port.ToString, Answer)
+        Try
+            Using Client As TcpClient = Connect(Port)
+                ' zone 2, then zone 1: read register 2 (setpoint)
+                Dim Zone2 As Byte() = {2, 3, 0, 2, 0, 1, &H25, &HF9}
+                Client.GetStream().Write(Zone2, 0, Zone2.Length)
+                Assert.Equal(New Byte() {2, 3, 2, &HFF, &HF6, &H3D, &HF2}, ReadBytes(Client.GetStream(), 7))
+                Dim Zone1 As Byte() = {1, 3, 0, 2, 0, 1, &H25, &HCA}
+                Client.GetStream().Write(Zone1, 0, Zone1.Length)
+                Assert.Equal(New Byte() {1, 3, 2, &H9, &H1, &H7F, &HD4}, ReadBytes(Client.GetStream(), 7))
+            End Using
+        Finally
+            Prot.Close()
         End Try
     End Sub
 End Class

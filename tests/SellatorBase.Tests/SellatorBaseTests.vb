@@ -84,6 +84,27 @@ Public Class SellatorBaseTests
     End Sub
 
     <Fact>
+    Public Sub ANewToolsNVSViewIsScaledByTheDefaultCycleTimeAndSensorLength()
+        Assert.True(Base.Tools.CreateNewTool("Nvs1", False))
+        Dim t As Tool = Base.Tools.GetLocalToolByFilename("Nvs1")
+        t.NVSType = Tool.eNVSType.Time_WithEndContacts
+        Assert.Equal(20.0, t.NVSGetPixelPerWayOrTimeUnit(600)) ' 600 pixels over the 30 s default cycle
+        t.NVSType = Tool.eNVSType.Way_WithoutEndContacts
+        Assert.Equal(400D, t.NVSMaximumWayTimeEntryToDisplay())
+    End Sub
+
+    <Fact>
+    Public Sub ALeadZoneMadeAMonitoringZoneLetsGoOfAllItsFollowers()
+        Assert.True(Base.Tools.CreateNewTool("Lead1", False))
+        Dim t As Tool = Base.Tools.GetLocalToolByFilename("Lead1")
+        t.Zones(1).ParallelZoneNo = 1
+        t.Zones(2).ParallelZoneNo = 1
+        t.Zones(0).ZoneTyp = Sellator.SellatorBase.eZoneTyp.ztMonitoring
+        Assert.False(t.Zones(1).hasParallelZone)
+        Assert.False(t.Zones(2).hasParallelZone)
+    End Sub
+
+    <Fact>
     Public Sub ToolIsSavedAndLoadedBackWithItsZonesAndGroupsAndABrokenFileFallsBackToItsBackup()
         Assert.True(Base.Tools.CreateNewTool("Mould1", True))
         Assert.True(Base.Tools.CreateNewTool("Mould1", False))

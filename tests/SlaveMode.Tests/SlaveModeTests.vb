@@ -103,6 +103,26 @@ Public Class SlaveModeTests
     End Sub
 
     <Fact>
+    Public Sub SlaveTakesAMasterAgainAfterOneDroppedInTheMiddleOfAFrame()
+        Dim slave As New NetworkPairing(8)
+        slave.StartSlave()
+        Thread.Sleep(500)
+        Try
+            Using first As New Net.Sockets.TcpClient("127.0.0.1", 2601)
+                first.GetStream().WriteByte(4)
+                Assert.Equal(8, first.GetStream().ReadByte())
+                first.GetStream().Write(New Byte() {30, 1, 2, 3}, 0, 4) ' 3 bytes of a 30-byte frame
+            End Using
+            Using second As New Net.Sockets.TcpClient("127.0.0.1", 2601) With {.ReceiveTimeout = 5000}
+                second.GetStream().WriteByte(4)
+                Assert.Equal(8, second.GetStream().ReadByte())
+            End Using
+        Finally
+            slave.StopAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SlaveWaitsForTheMasterForwardsItsCanFramesAndShowsTheLostConnection()
         Dim form As New SlaveMode.frmSlaveMain()
         form.Show() ' Load: SellatorBase as slave, NetworkPairing.StartSlave on TCP 2601

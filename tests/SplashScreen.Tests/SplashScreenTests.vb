@@ -71,6 +71,14 @@ Public Class SplashScreenTests
     End Sub
 
     <Fact>
+    Public Sub UpdateWithoutFolderEntriesIsUnzippedIntoItsFolders()
+        StickUpdate(False)
+        Start()
+        TickUntil("WaitforUpdateStart")
+        Assert.Equal("read me", File.ReadAllText(Path.Combine(m_Dir, "Update/doc/readme.txt")))
+    End Sub
+
+    <Fact>
     Public Sub MasterKeyCheckStaysAndStartAsSlaveStartsSlaveMode()
         Directory.CreateDirectory(Path.Combine(Stick, "Key"))
         File.WriteAllText(Path.Combine(Stick, "Key/Master.Key"), "no key")
@@ -106,8 +114,8 @@ Public Class SplashScreenTests
         Assert.Equal(target, State())
     End Sub
 
-    ' An update zip on the stick holding Updater.exe and a folder with a file.
-    Private Sub StickUpdate()
+    ' An update zip on the stick holding Updater.exe and a folder with a file, with or without the folder's own entry.
+    Private Sub StickUpdate(Optional ByVal FolderEntry As Boolean = True)
         Dim source = Directory.CreateDirectory(Path.Combine(m_Dir, "zipsource")).FullName
         Program("Updater.exe", source)
         File.WriteAllText(Path.Combine(source, "readme.txt"), "read me")
@@ -115,7 +123,7 @@ Public Class SplashScreenTests
         Using zip = ZipFile.Create(Path.Combine(Stick, "Update/Update.zip"))
             zip.BeginUpdate()
             zip.Add(Path.Combine(source, "Updater.exe"), "Updater.exe")
-            zip.AddDirectory("doc")
+            If FolderEntry Then zip.AddDirectory("doc")
             zip.Add(Path.Combine(source, "readme.txt"), "doc/readme.txt")
             zip.CommitUpdate()
         End Using

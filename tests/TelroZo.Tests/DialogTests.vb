@@ -491,6 +491,7 @@ Public Class DialogTests
             Using TelroZoFixture.Answer(Of frmToolManagement)(Sub(m)
                                                    Using TelroZoFixture.Answer(Of frmLogBook)(Sub(l)
                                                                                    shown = l.lstLogBook.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToList()
+                                                                                   TelroZoFixture.Press(l.btnExport) ' twice: the second export replaces the first
                                                                                    TelroZoFixture.Press(l.btnExport)
                                                                                    TelroZoFixture.Press(l.btnExit)
                                                                                End Sub)

@@ -86,7 +86,8 @@ Public Class NVSDMSTests
             Assert.Equal(8, nvs.ChannelCount)
 
             ' a cycle: the controller stays Ready while its cycle start input is on
-            Assert.True(peer.StartCycle())
+            ' the configuration's own ready may be withdrawn by the next beat until the panel clears the controller
+            Assert.True(TelroZoFixture.Pump(Function() peer.StartCycle(), 5))
             Assert.True(TelroZoFixture.Pump(Function() nvs.isCycleStarted, 3))
             Assert.Equal(NVSController.eNVSState.Ready, nvs.NVSCurrentStatus.currentState)
             Assert.True(TelroZoFixture.Pump(Function() Not nvs.isCycleStarted, 5))
@@ -107,9 +108,11 @@ Public Class NVSDMSTests
             Assert.True(opened)
             Assert.Contains("channel 1 open", peer.Received)
 
-            ' an error of the controller, acknowledged on the main window
+            ' an error of the controller takes the ready signal away until it is acknowledged on the main window
+            Dim sentBeforeError As Integer = peer.Received.Length
             peer.SetError(NVSController.eErrorCode.MissingOpenValve, 2, 0)
             Assert.True(TelroZoFixture.Pump(Function() nvs.ErrorType = NVSController.eErrorCode.MissingOpenValve AndAlso nvs.ErrorChannel = 2, 3))
+            Assert.True(TelroZoFixture.Pump(Function() peer.Received.Skip(sentBeforeError).Contains("ready 0"), 3))
             Fx.Main.HandleActions(Fx.Main.btnNVSAcknowledge, EventArgs.Empty)
             Assert.True(TelroZoFixture.Pump(Function() peer.Received.Contains("reset error"), 3))
             TelroZoFixture.Pump(Function() False, 1)

@@ -132,6 +132,24 @@ Public Class ViewTests
     End Sub
 
     <Fact>
+    Public Sub ATapOnAMouldDoctorRowPicksThatRowsZone()
+        BackToTheGrid()
+        Fx.Main.HandleActions(Fx.Main.btnDisplayLeft, Nothing)
+        Try
+            Dim doctor As SellatorMouldDoctor = CType(Fx.Main.panMain.Controls(Shown), SellatorMouldDoctor)
+            Dim tapped As Zone = Nothing
+            Dim handler As SellatorMouldDoctor.ZoneClickEventHandler = Sub(z, c) tapped = z
+            AddHandler doctor.ZoneClick, handler
+            ' the second row (at the fixture's scale 1 the rows start at 55, 21 high), one pixel below its top
+            Tap(doctor, 1, 55 + 21 + 1)
+            RemoveHandler doctor.ZoneClick, handler
+            Assert.Equal(2, tapped.No)
+        Finally
+            LeaveTheMouldDoctor()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheTilePickerOpensTheTappedView()
         BackToTheGrid()
         ' The tiles stand four in a row: grid, box, diagnose, temperature writer.
@@ -140,6 +158,12 @@ Public Class ViewTests
         diagnose.Dispose()
         Assert.Equal("SellatorDiagnose", Shown)
         Assert.True(ShownViewPaints())
+        BackToTheGrid()
+        ' The NVS tile, first of the second row, is not offered without NVS channels: a tap on it opens nothing.
+        Dim hidden As Windows.Forms.Timer = WhenShown(Of frmPannelSelect)(Sub(f) Tap(f, f.Panel1.Left + 20, f.Panel1.Top + f.Panel1.Height \ 2 + 20))
+        Tap(Fx.Main.btnSelect)
+        hidden.Dispose()
+        Assert.Equal("SellatorGridMain", Shown)
         Dim grid As Windows.Forms.Timer = WhenShown(Of frmPannelSelect)(Sub(f) Tap(f, f.Panel1.Left + 20, f.Panel1.Top + 20))
         Tap(Fx.Main.btnSelect)
         grid.Dispose()
@@ -310,6 +334,13 @@ Public Class ViewTests
         Assert.Contains("StartUserLevel=""1""", restored)
         Assert.Contains("Language=""2""", restored) ' kept from the old settings
         Assert.Contains("SerialNumber=""SN1234""", restored)
+        ' The power went off during a master clear, after the old settings were kept and TelroZo.ini deleted: the next start clears again.
+        File.Copy(ini, Path.Combine(folder, "System", "TelroZo.old"), True)
+        File.Delete(ini)
+        File.Delete(Path.Combine(folder, "NVSIPInitDone.txt"))
+        File.WriteAllText(Path.Combine(folder, "DoMasterClear.txt"), "")
+        Assert.True(RunTelroZo(folder, "", Function() File.Exists(Path.Combine(folder, "NVSIPInitDone.txt"))))
+        Assert.Contains("Language=""2""", File.ReadAllText(ini))
         Directory.Delete(folder, True)
     End Sub
 End Class
