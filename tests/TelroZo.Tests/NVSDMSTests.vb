@@ -7,7 +7,7 @@ Imports Sellator
 Imports Xunit
 
 ''' <summary>
-''' The NVS needle-valve controller (job 16) and the DMS controller (job 17) as TelroZo runs them, against the
+''' The NVS needle-valve controller and the DMS controller as TelroZo runs them, against the
 ''' stand-in peers on 127.0.0.1 (stubs/NVSPeer, stubs/DMSPeer), reached through the program's own settings.
 ''' </summary>
 <Collection("TelroZo")>
