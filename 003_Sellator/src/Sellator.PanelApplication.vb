@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Threading
-Imports Sellator.iButton.iButtonClass
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,3 @@
-Imports Sellator.Hardware
-Imports Sellator.Hardware.Ethernet
-Imports Sellator.Hardware.Serial
 Imports Microsoft.Win32
 
 Partial Public Class frmMain
@@ -49,10 +46,10 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ThreadBufferForms()
-        Dim RunAB As New DelBufferForms(AddressOf BufferFormsEx)
+        
         ' Forms must be created on the UI thread. Invoke runs BufferFormsEx there and waits until
         ' it is done.
-        Me.Invoke(RunAB)
+        Me.Invoke(New DelBufferForms(AddressOf BufferFormsEx))
     End Sub
 #End Region
 
@@ -164,10 +161,10 @@ Partial Public Class frmMain
                 m_RFID_ToolFilename = ""
                 clsMain.LastReadRFID = ""
             End If
-            Dim RunAB As New DelegateHandleRFIDReceive(AddressOf HandleRFIDReceive)
+            
             ' This runs after every received chunk, not only after a complete frame. Invoke runs
             ' HandleRFIDReceive on the UI thread and waits for it to return.
-            Me.Invoke(RunAB)
+            Me.Invoke(New DelegateHandleRFIDReceive(AddressOf HandleRFIDReceive))
         End If
 
     End Sub
@@ -237,8 +234,8 @@ Partial Public Class frmMain
 
                                     ' Repeated reads and empty results never reach the UI thread.
                                     If ((m_RFID <> "") Or (clsMain.LastReadRFID <> "")) Then
-                                        Dim RunAB As New DelegateHandleRFIDReceive(AddressOf HandleRFIDReceive)
-                                        Me.Invoke(RunAB)
+                                        
+                                        Me.Invoke(New DelegateHandleRFIDReceive(AddressOf HandleRFIDReceive))
                                     End If
                                 End If
                             End If

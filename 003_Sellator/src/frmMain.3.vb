@@ -447,11 +447,11 @@ Partial Public Class frmMain
 
         btnDiagStop.Enabled = True
         If enable Then
-            Label6.Text = "DIAG"
+            labDiagStop.Text = "DIAG"
             btnDiagStop.ClickDelay = 0
             btnDiagStop.Text = "Stop"
         Else
-            Label6.Text = Base.Language.GetText("labDevice", "Gerät")
+            labDiagStop.Text = Base.Language.GetText("labDevice", "Gerät")
             btnDiagStop.ClickDelay = 3
             btnDiagStop.Text = "OFF"
         End If

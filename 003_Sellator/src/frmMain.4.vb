@@ -455,8 +455,7 @@ Partial Public Class frmMain
                                        ByVal value As Object)
     ' Invoke runs HandleOPCUAAction on the UI thread and waits for it to finish, because it reads
     ' and changes form controls.
-    Dim d As New opcDelegate(AddressOf HandleOPCUAAction)
-    Invoke(d, New Object() {opcuaAction, value})
+    Invoke(New opcDelegate(AddressOf HandleOPCUAAction), New Object() {opcuaAction, value})
   End Sub
 
   Private Sub HandleOPCUAAction(ByVal opcuaAction As eOPCUAAction, _

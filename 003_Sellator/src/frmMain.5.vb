@@ -1,6 +1,4 @@
 Imports Sellator.SellatorBase
-Imports Sellator.Kernel
-Imports Sellator.SellatorBase.clsLog
 
 ''' <summary>
 ''' Hauptform der Anwendung Sellator.
@@ -182,12 +180,12 @@ Partial Public Class frmMain
                 Else
                     ' This is read before the dialog, because a successful logon changes
                     ' UserLevel.
-                    Dim Advanced As Boolean = clsMain.Base.UserLevel = eUserLevel.ulLevelZero
+                    Dim WasLevelZero As Boolean = clsMain.Base.UserLevel = eUserLevel.ulLevelZero
                     If clsMain.frmLogin.ShowLogonDialog = frmLogin.eLoginResults.lrLoggedOn Then
                         ' The question about the previous user's temporary changes is asked only
                         ' after a logon from Standard level, and only if there are changes. The
                         ' answer is passed to ResetTemporaryChangesMadeFlag.
-                        If Advanced And clsMain.Base.Tools.ActiveTool.TemporaryChangesMade Then
+                        If WasLevelZero And clsMain.Base.Tools.ActiveTool.TemporaryChangesMade Then
                             Dim Answer As New frmMessageBox
                             If Answer.ShowMessageBox(clsMain.Base.Language.GetText("msgUserLevelChangeCaption", "Benutzer Änderungen übernehmen?"), clsMain.Base.Language.GetText("msgUserLevelChangeQuestion", "Änderungen des vorherigen Benutzers speichern?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                                 clsMain.Base.Tools.ActiveTool.ResetTemporaryChangesMadeFlag(True)

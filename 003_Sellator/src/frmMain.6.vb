@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports SellatorBase
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
@@ -169,9 +168,7 @@ Partial Public Class frmMain
 
       If clsMain.Base.isBZTInstallation Then
         'Temp Innenraum 
-        Dim myIndex As Integer = clsMain.Base.SystemSettings.DeviceZoneCount - 1
-
-        Dim myIndoorTemp As Double = m_Hardware.Zones.Item(myIndex).TempActual
+        Dim myIndoorTemp As Double = m_Hardware.Zones.Item(clsMain.Base.SystemSettings.DeviceZoneCount - 1).TempActual
         ' A reading outside 0 to 100 counts as a failed sensor. The label shows dashes and the
         ' output is forced on.
         If myIndoorTemp > 0 And myIndoorTemp <= 100 Then
@@ -627,8 +624,7 @@ Partial Public Class frmMain
       If clsMain.Hardware.SupportsHardwareDiagnostic = Device.eHardwareDiagnosticAvailible.Available And Not m_StartUpTimer.Enabled Then
         ' All returns True for an empty zone list too, so a tool without zones also counts as
         ' untyped.
-        Dim myBreak As Boolean = m_Tools.ActiveTool.Zones.All(Function(x) x.ZoneTyp = eZoneTyp.none)
-        If myBreak Then
+        If m_Tools.ActiveTool.Zones.All(Function(x) x.ZoneTyp = eZoneTyp.none) Then
           If clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOff Then
             ' A tool whose zones all have no type switches an inactive device into hardware
             ' diagnostic once. Any typed zone clears the ignore flag again.

@@ -5,9 +5,7 @@ Imports System.Windows.forms
 Imports System.Threading
 Imports System.IO
 
-Imports Protocols
 Imports System.Runtime.InteropServices
-Imports SellatorBase
 
 
 Imports System.Drawing.Imaging
@@ -213,7 +211,7 @@ Partial Public Class frmMain
         clsMain.ShowHelpBox(m_DisplayMode)
     End Sub
 
-    Private Sub m_ClientProtocolEthernet_DebugInfo(ByVal Status As String) Handles m_ClientProtocolSerial.DebugInfo, m_ClientProtocolEthernet.DebugInfo
+    Private Sub m_ClientProtocol_DebugInfo(ByVal Status As String) Handles m_ClientProtocolSerial.DebugInfo, m_ClientProtocolEthernet.DebugInfo
         ' DebugInfo events also go to the log handlers below, so an OPCUA status is both logged
         ' and timestamped.
         If Status = "OPCUA" Then
@@ -433,7 +431,7 @@ Partial Public Class frmMain
         End If
 
     End Sub
-    Private Sub btnDMSSetRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDMSback.Click
+    Private Sub btnDMSback_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDMSback.Click
         m_SellatorDMS.ResetZoom()
     End Sub
 

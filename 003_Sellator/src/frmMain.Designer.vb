@@ -52,7 +52,7 @@ Partial Class frmMain
         Me.Label3SecOffDiag = New Sellator.SellatorLabel()
         Me.btnDiagStop = New Sellator.SellatorButton()
         Me.Label4 = New Sellator.SellatorLabel()
-        Me.Label6 = New Sellator.SellatorLabel()
+        Me.labDiagStop = New Sellator.SellatorLabel()
         Me.btnDiagStart = New Sellator.SellatorButton()
         Me.panBoostReduction = New System.Windows.Forms.Panel()
         Me.btnBoost = New Sellator.SellatorButton()
@@ -650,7 +650,7 @@ Partial Class frmMain
         Me.panRightDiag.Controls.Add(Me.Label3SecOffDiag)
         Me.panRightDiag.Controls.Add(Me.btnDiagStop)
         Me.panRightDiag.Controls.Add(Me.Label4)
-        Me.panRightDiag.Controls.Add(Me.Label6)
+        Me.panRightDiag.Controls.Add(Me.labDiagStop)
         Me.panRightDiag.Controls.Add(Me.btnDiagStart)
         Me.panRightDiag.Location = New System.Drawing.Point(939, 344)
         Me.panRightDiag.Name = "panRightDiag"
@@ -697,16 +697,16 @@ Partial Class frmMain
         Me.Label4.Text = "DIAG"
         Me.Label4.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
-        'Label6
+        'labDiagStop
         '
-        Me.Label6.BackColor = System.Drawing.Color.FromArgb(CType(CType(31, Byte), Integer), CType(CType(70, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.Label6.ForeColor = System.Drawing.Color.White
-        Me.Label6.Location = New System.Drawing.Point(3, 102)
-        Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(60, 16)
-        Me.Label6.Tag = ""
-        Me.Label6.Text = "DIAG"
-        Me.Label6.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.labDiagStop.BackColor = System.Drawing.Color.FromArgb(CType(CType(31, Byte), Integer), CType(CType(70, Byte), Integer), CType(CType(125, Byte), Integer))
+        Me.labDiagStop.ForeColor = System.Drawing.Color.White
+        Me.labDiagStop.Location = New System.Drawing.Point(3, 102)
+        Me.labDiagStop.Name = "labDiagStop"
+        Me.labDiagStop.Size = New System.Drawing.Size(60, 16)
+        Me.labDiagStop.Tag = ""
+        Me.labDiagStop.Text = "DIAG"
+        Me.labDiagStop.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
         'btnDiagStart
         '

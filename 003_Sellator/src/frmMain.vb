@@ -1,11 +1,9 @@
 Option Strict On
 Option Explicit On
 
-Imports Protocols
 Imports System.Runtime.InteropServices
 Imports System.Threading
 Imports Microsoft.VisualBasic.DateAndTime
-Imports Inventor.SellatorInventor1
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frmMain
@@ -63,7 +61,7 @@ Partial Public Class frmMain
     Friend WithEvents panRightDiag As System.Windows.Forms.Panel
     Friend WithEvents btnDiagStop As SellatorButton
     Friend WithEvents Label4 As SellatorLabel
-    Friend WithEvents Label6 As SellatorLabel
+    Friend WithEvents labDiagStop As SellatorLabel
     Friend WithEvents btnDiagStart As SellatorButton
     Friend WithEvents panRightDefault As System.Windows.Forms.Panel
     Friend WithEvents panLeftTempWriter As System.Windows.Forms.Panel
