@@ -10,8 +10,8 @@ Public Class Engel
     Private m_FrmMain As frmMain
     Private m_FirstInterfaceStartDone As Boolean = False
 
-    Public Sub New(ByVal frmMain1 As frmMain)
-        m_FrmMain = frmMain1
+    Public Sub New(ByVal MainForm As frmMain)
+        m_FrmMain = MainForm
     End Sub
 
     Friend Sub HandleEngelProtocol(ByVal Req As DevReq.DeviceRequest)

@@ -9,8 +9,8 @@ Public Class FANUC
     Private m_FrmMain As frmMain
     Private m_FirstInterfaceStartDone As Boolean = False
 
-    Public Sub New(ByVal frmMain1 As frmMain)
-        m_FrmMain = frmMain1
+    Public Sub New(ByVal MainForm As frmMain)
+        m_FrmMain = MainForm
     End Sub
 
     ''' <summary>

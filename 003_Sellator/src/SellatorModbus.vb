@@ -1,4 +1,3 @@
-Imports SellatorBase
 
 Public Class SellatorModbus
 
@@ -15,8 +14,8 @@ Public Class SellatorModbus
 
 
     '****CONSTRUCTOR OF CLASS****
-    Public Sub New(ByVal frmMain1 As frmMain)
-        m_FrmMain = frmMain1
+    Public Sub New(ByVal MainForm As frmMain)
+        m_FrmMain = MainForm
     End Sub
 
 
@@ -53,7 +52,7 @@ Public Class SellatorModbus
                     'Tool Settings
                     If ZoneRequest.ZoneNo <> 0 Then isCommandValid = False
 
-                Case 10134, 10135
+                Case ZoneRequest.eParameterTyp.ptModbusEvenHeatUp, ZoneRequest.eParameterTyp.ptModbusHeatUpGroup
                     'OPCUA Heatup
 
                     If ZoneRequest.ZoneNo < 1 Or ZoneRequest.ZoneNo > clsMain.Base.Tools.ActiveTool.Zones.Count Then isCommandValid = False
@@ -117,32 +116,32 @@ Public Class SellatorModbus
                             Case ZoneRequest.eParameterTyp.ptModbusTCPZoneBoost
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempBoost
 
-                            Case 10105
+                            Case ZoneRequest.eParameterTyp.ptModbusReferenceZone
                                 'Zone Parallel Zone Number
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer
-                            Case 10106
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckTriac
                                 'Triac Error
-                                ZoneRequest.Value = CDbl(IIf(Convert.ToBoolean(clsMain.Base.SystemState.isTRIACError), 1, 0))
-                            Case 10107
+                                ZoneRequest.Value = CDbl(IIf(clsMain.Base.SystemState.isTRIACError, 1, 0))
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckSensorBreak
                                 'SensorState
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasSensorError, 1, 0))
-                            Case 10108
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckOverTemp
                                 'Over Temperature
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isOverTemperature, 1, 0))
-                            Case 10109
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckUnderTemp
                                 'Under Temperature
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isUnderTemperature, 1, 0))
 
 
-                            Case 10124
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckDiagMode
                                 'Diagnosemode
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.SystemState.isDiagnosticMode, 1, 0))
 
-                            Case 10110
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckOverCurrent
                                 'Bei Warnung Strom über SP Warnung (0/1)
                                 ZoneRequest.Value = 0
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isCurrentWarning Then
@@ -150,7 +149,7 @@ Public Class SellatorModbus
                                         ZoneRequest.Value = 1
                                     End If
                                 End If
-                            Case 10111
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckUnderCurrent
                                 'Bei Warnung Strom unter SP Warnung (0/1)
                                 ZoneRequest.Value = 0
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isCurrentWarning Then
@@ -158,69 +157,69 @@ Public Class SellatorModbus
                                         ZoneRequest.Value = 1
                                     End If
                                 End If
-                            Case 10112
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckLeakage
                                 'Leakdetection
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isLeakDetected, 1, 0))
-                            Case 10113
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckForErrorsCombined
                                 'Temperaturbrings oberer und unterer Wert und Sollwert
-                            Case 10104
+                            Case ZoneRequest.eParameterTyp.ptModbusLowerTolerance
                                 'Lower Leval
 
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel
-                            Case 10103
+                            Case ZoneRequest.eParameterTyp.ptModbusUpperTolerance
                                 'Upper Leval
 
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel
 
-                            Case 10131
+                            Case ZoneRequest.eParameterTyp.ptModbusMinValue
                                 'Lower Leval from SP
                                 ZoneRequest.Value = (clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) - clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel)
-                            Case 10132
+                            Case ZoneRequest.eParameterTyp.ptModbusMaxValue
                                 'Uppper Leval from SP
                                 ZoneRequest.Value = (clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) + clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel)
 
-                            Case 10119
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckPolError
                                 'Sensor Error
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).SensorState = eSensorState.seReverseConnect, 1, 0))
-                            Case 10121
+                            Case ZoneRequest.eParameterTyp.ptModbusReferenceZoneActivate
                                 'Has Parallel Zone
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasParallelZone, 1, 0))
-                            Case 10122
+                            Case ZoneRequest.eParameterTyp.ptModbusUpperOutput
                                 'RateLevelBorder
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelBorder
-                            Case 10123
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaptionFlag
                                 'has adaptionRequestFlag
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasAdaptionRequestFlag(False) Then
                                     ZoneRequest.Value = 1
                                 Else
                                     ZoneRequest.Value = 0
                                 End If
-                            Case 10125
+                            Case ZoneRequest.eParameterTyp.ptModbusZoneManual
                                 '10125 = manual = true; auto = false(OPC-UA)
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual, 1, 0))
-                            Case 10126
+                            Case ZoneRequest.eParameterTyp.ptModbusZoneOn
                                 '10126 = on =true; off =false(OPC-UA)
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv, 1, 0))
-                            Case 10127
+                            Case ZoneRequest.eParameterTyp.ptModbusSetClosedLoopMode
                                 '10127 = closed loop(OPC-UA)
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ClosedLoopMode, 1, 0))
-                            Case 10129
+                            Case ZoneRequest.eParameterTyp.ptModbusGetCurrentTime
                                 'Versiontimestring
                                 ZoneRequest.StringValue = DateTime.Now.ToString(System.Globalization.CultureInfo.InvariantCulture)
-                            Case 10130
+                            Case ZoneRequest.eParameterTyp.ptModbusOPCUA_Variant
                                 'Stings für Protokoll und IP
 
 
                                 ZoneRequest.StringValue = clsMain.Base.SystemSettings.ProtocolSettingsEthernet
-                            Case 10134
+                            Case ZoneRequest.eParameterTyp.ptModbusEvenHeatUp
                                 'Zonen-Heatup Modus
 
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OPCUAEvenHeatUp, 1, 0))
-                            Case 10135
+                            Case ZoneRequest.eParameterTyp.ptModbusHeatUpGroup
                                 'Zonen-Heatup OPC-UA Gruppe
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OpcuaEvenHeatUpGroup
                         End Select
@@ -273,10 +272,10 @@ Public Class SellatorModbus
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.ReductionTime
                             Case ZoneRequest.eParameterTyp.ptModbusTCPToolStartupType
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.HeatupType
-                            Case 10009
+                            Case ZoneRequest.eParameterTyp.ptModbusSoakingTime
                                 'HeatThroughingTimeSeconds
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.HeatThroughingTimeSeconds
-                            Case 10010
+                            Case ZoneRequest.eParameterTyp.ptModbusBakingTime
                                 'StartupimeSeconds
                                 ZoneRequest.Value = clsMain.Base.Tools.ActiveTool.StartupTimeSeconds
                         End Select
@@ -371,34 +370,34 @@ Public Class SellatorModbus
 
                             Case ZoneRequest.eParameterTyp.ptModbusTCPDeviceCreateTool
                                 ZoneRequest.Value = 0
-                            Case 10101
+                            Case ZoneRequest.eParameterTyp.ptModbusName
                                 'Zone Name
                                 ZoneRequest.StringValue = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Name
-                            Case 10133
+                            Case ZoneRequest.eParameterTyp.ptModbusVersionString
                                 'Version of start
                                 ZoneRequest.StringValue = clsMain.Base.VersionString
-                            Case 10007
+                            Case ZoneRequest.eParameterTyp.ptModbusDeviceMappingNumber
                                 'Device Number
                                 ZoneRequest.UInt32Value = clsMain.Base.SystemSettings.DeviceMappingNumber
-                            Case 10001
+                            Case ZoneRequest.eParameterTyp.ptModbusSerialNumber
                                 'Serial Number
                                 ZoneRequest.StringValue = clsMain.Base.SystemSettings.SerialNumber
-                            Case 10003
+                            Case ZoneRequest.eParameterTyp.ptModbusUserMachineName
                                 'Device Number 2
                                 ZoneRequest.StringValue = clsMain.Base.SystemSettings.UserMachineName
-                            Case 10004
+                            Case ZoneRequest.eParameterTyp.ptModbusLocationName
                                 'Location
                                 ZoneRequest.StringValue = clsMain.Base.SystemSettings.LocationName
-                            Case 10114
+                            Case ZoneRequest.eParameterTyp.ptModbusSerialIP
                                 'IP und Subnet
                                 ZoneRequest.StringValue = clsMain.Base.SystemSettings.SerialOPCUA_IP & ";" & clsMain.Base.SystemSettings.SerialOPCUA_Subnet
-                            Case 10117
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckDMSError
                                 'DMS Alarm
                                 ZoneRequest.Value = CDbl(IIf(clsMain.isDMSAlarmCondition(), 1, 0))
-                            Case 10118
+                            Case ZoneRequest.eParameterTyp.ptModbusCheckNVSError
                                 'NVS
                                 ZoneRequest.Value = CDbl(IIf(clsMain.isNVSAlarmCondition(), 1, 0))
-                            Case 10120
+                            Case ZoneRequest.eParameterTyp.ptModbusZonesOn
                                 'Workingmode
                                 ZoneRequest.Value = CDbl(IIf(clsMain.Base.SystemState.OperationMode = eOperationMode.RegulationZonesOn, 1, 0))
                         End Select
@@ -467,7 +466,7 @@ Public Class SellatorModbus
                                 Else
                                     ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaption, 10123
+                            Case ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaption, ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaptionFlag
                                 'Zone Auto Tune
                                 If ZoneRequest.Value = 0 Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasAdaptionRequestFlag(Req.IsOpcua) = False
@@ -518,48 +517,48 @@ Public Class SellatorModbus
                                 Else
                                     ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End If
-                            Case 10101
+                            Case ZoneRequest.eParameterTyp.ptModbusName
                                 'Zone Name
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).Name = ZoneRequest.StringValue
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10105
+                            Case ZoneRequest.eParameterTyp.ptModbusReferenceZone
                                 'Zone Parallel Zone Number
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer = ZoneRequest.Value
                                 If clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).hasParallelZone Then
                                     clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNo = Convert.ToInt32(ZoneRequest.Value)
                                 End If
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10007
+                            Case ZoneRequest.eParameterTyp.ptModbusDeviceMappingNumber
                                 'Identification
                                 clsMain.Base.SystemSettings.DeviceMappingNumber = ZoneRequest.UInt32Value
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10010
+                            Case ZoneRequest.eParameterTyp.ptModbusBakingTime
                                 'Setup Startup time
                                 clsMain.Base.Tools.ActiveTool.StartupTimeSeconds = ZoneRequest.Value
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10009
+                            Case ZoneRequest.eParameterTyp.ptModbusSoakingTime
                                 'Setup Heat troughing time
                                 clsMain.Base.Tools.ActiveTool.HeatThroughingTimeSeconds = ZoneRequest.Value
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10003
+                            Case ZoneRequest.eParameterTyp.ptModbusUserMachineName
                                 'User Machine Name
                                 clsMain.Base.SystemSettings.UserMachineName = ZoneRequest.StringValue
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10004
+                            Case ZoneRequest.eParameterTyp.ptModbusLocationName
                                 'Location Name
                                 clsMain.Base.SystemSettings.LocationName = ZoneRequest.StringValue
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
 
-                            Case 10114
+                            Case ZoneRequest.eParameterTyp.ptModbusSerialIP
                                 'IP
                                 clsMain.Base.SystemSettings.SerialOPCUA_IP = ZoneRequest.StringValue
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10115
+                            Case ZoneRequest.eParameterTyp.ptModbusSerialSubnet
                                 'Subnet
 
                                 clsMain.Base.SystemSettings.SerialOPCUA_Subnet = ZoneRequest.StringValue
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10006
+                            Case ZoneRequest.eParameterTyp.ptModbusSetMachineTime
                                 'Set Time and Date
                                 Try
                                     Dim dt As DateTime = DateTime.Parse(ZoneRequest.StringValue, System.Globalization.CultureInfo.InvariantCulture)
@@ -570,18 +569,18 @@ Public Class SellatorModbus
                                     ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                 End Try
 
-                            Case 10005
+                            Case ZoneRequest.eParameterTyp.ptModbusTimeZoneOffset
                                 'Set Timeserver
                                 'IPAdress für zeitsynchronisierung
 
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10008
+                            Case ZoneRequest.eParameterTyp.ptModbusIdentifyDevice
                                 'Flash-Button
                                 m_FrmMain.StartIdentify()
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
 
 
-                            Case 10121
+                            Case ZoneRequest.eParameterTyp.ptModbusReferenceZoneActivate
                                 'Has Parallel Zone
                                 If ZoneRequest.Value = 1 Then
                                     Dim tmpPrtNo As Integer = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ParallelZoneNoOPCUABuffer
@@ -593,48 +592,48 @@ Public Class SellatorModbus
                                 End If
 
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10122
+                            Case ZoneRequest.eParameterTyp.ptModbusUpperOutput
                                 'RateLevelBorder
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).RateLevelBorder = ZoneRequest.Value
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10103
+                            Case ZoneRequest.eParameterTyp.ptModbusUpperTolerance
                                 'Setup Upper Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel = ZoneRequest.Value
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10104
+                            Case ZoneRequest.eParameterTyp.ptModbusLowerTolerance
                                 'Setup Lower Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel = ZoneRequest.Value
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10131
+                            Case ZoneRequest.eParameterTyp.ptModbusMinValue
                                 'Setup Lower Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempLowerLevel = clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False) - ZoneRequest.Value
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10132
+                            Case ZoneRequest.eParameterTyp.ptModbusMaxValue
                                 'Setup Upper Leval
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempUpperLevel = (ZoneRequest.Value - clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).TempSetPoint(False))
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10125
+                            Case ZoneRequest.eParameterTyp.ptModbusZoneManual
                                 'Manutell oder Automatik (wichtig für zoneanstellen
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isAdjusterModeManual = (ZoneRequest.Value <> 0)
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10126
+                            Case ZoneRequest.eParameterTyp.ptModbusZoneOn
                                 'on =true; off =false
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).isActiv = (ZoneRequest.Value <> 0)
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10127
+                            Case ZoneRequest.eParameterTyp.ptModbusSetClosedLoopMode
                                 'closed loop=true
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).ClosedLoopMode = (ZoneRequest.Value <> 0)
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10128
+                            Case ZoneRequest.eParameterTyp.ptModbusSetConnectedClientCount
                                 'OPCUA Client swich (-1(emergency mode) to 100
                                 clsMain.Base.SystemState.OPCUAClientCount = Convert.ToInt32(ZoneRequest.Value)
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10134
+                            Case ZoneRequest.eParameterTyp.ptModbusEvenHeatUp
                                 'Zonen-Heatup Modus
 
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OPCUAEvenHeatUp = (ZoneRequest.Value <> 0)
                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
-                            Case 10135
+                            Case ZoneRequest.eParameterTyp.ptModbusHeatUpGroup
                                 'Zonen-Heatup OPC-UA Gruppe
 
                                 clsMain.Base.Tools.ActiveTool.Zones(ZoneRequest.ZoneNo - 1).OpcuaEvenHeatUpGroup = Convert.ToInt32(ZoneRequest.Value)
