@@ -288,13 +288,12 @@ Public Class SellatorButton
             ' Lines are split on CR only. The block starts at the offset measured for the whole
             ' text, and each line is centred horizontally.
             If Me.Text.Contains(Chr(13)) Then
-                Dim tText As String = Me.Text
-                Dim lines As String() = tText.Split(Chr(13))
-                Dim x As Int32 = (Me.ClientSize.Height - tSize.Height) / 2
+                Dim lines As String() = Me.Text.Split(Chr(13))
+                Dim y As Int32 = (Me.ClientSize.Height - tSize.Height) / 2
                 For i = LBound(lines) To UBound(lines)
                     Dim tt As String = lines(i)
                     tSize = e.Graphics.MeasureString(tt, Me.Font)
-                    e.Graphics.DrawString(tt, Me.Font, Brushes.Black, (Me.ClientSize.Width - tSize.Width) / 2, x + tSize.Height * i)
+                    e.Graphics.DrawString(tt, Me.Font, Brushes.Black, (Me.ClientSize.Width - tSize.Width) / 2, y + tSize.Height * i)
                 Next
             Else
                 e.Graphics.DrawString(Me.Text, Me.Font, Brushes.Black, (Me.ClientSize.Width - tSize.Width) / 2, (Me.ClientSize.Height - tSize.Height) / 2)
@@ -538,14 +537,13 @@ Public Class SellatorButton
     ''' sets the base property instead.
     ''' </summary>
     Public Property Enabled() As Boolean
-        Set(ByVal m_IsEnabled As Boolean)
-            m_Enabled = m_IsEnabled
+        Set(ByVal Value As Boolean)
+            m_Enabled = Value
             ' Setting this from another thread marshals the repaint with BeginInvoke. Any
             ' exception, for example when no handle exists yet, is ignored.
             Try
                 If Me.InvokeRequired Then
-                    Dim t As New DelDoInvalidate(AddressOf doInvalidate)
-                    Me.BeginInvoke(t)
+                    Me.BeginInvoke(New DelDoInvalidate(AddressOf doInvalidate))
                     Return
                 End If
                 Invalidate()

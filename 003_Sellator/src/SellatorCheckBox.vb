@@ -55,8 +55,6 @@ Public Class SellatorCheckBox
     End Sub
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim l_Bitmap As Bitmap = Nothing
-        Dim Gr As Graphics
-        Gr = e.Graphics
 
         If Me.Enabled Then
             If m_Checked Then
@@ -76,8 +74,6 @@ Public Class SellatorCheckBox
         ' on every paint.
         e.Graphics.DrawImage(l_Bitmap, 0, 0)
         Me.Size = l_Bitmap.Size()
-
-        Gr = Nothing
 
     End Sub
 

@@ -225,7 +225,7 @@ Public Class SellatorComboBox
 
         ' This is the width of the middle touch area, between two arrows of 35 scaled units
         ' each. Width 240 at scale 1 gives 170, with the right arrow drawn at x = 205.
-        Dim ArrowButtonL As Integer = Me.ClientSize.Width - (70 * clsMain.GlobalScale.Width)
+        Dim TouchAreaWidth As Integer = Me.ClientSize.Width - (70 * clsMain.GlobalScale.Width)
 
         Dim TouchArea As Image = My.Resources.Resources.ComboBox
         Dim btnHeight As Integer = 35 * clsMain.GlobalScale.Height
@@ -233,8 +233,8 @@ Public Class SellatorComboBox
 
         With e.Graphics
             e.Graphics.DrawImage(ArrowLeft, 0, 0)
-            e.Graphics.DrawImage(TouchArea, New Rectangle(btnWidth, 0, ArrowButtonL, btnHeight), New Rectangle(0, 0, TouchArea.Width, TouchArea.Height), GraphicsUnit.Pixel)
-            e.Graphics.DrawImage(ArrowRight, btnWidth + ArrowButtonL, 0)
+            e.Graphics.DrawImage(TouchArea, New Rectangle(btnWidth, 0, TouchAreaWidth, btnHeight), New Rectangle(0, 0, TouchArea.Width, TouchArea.Height), GraphicsUnit.Pixel)
+            e.Graphics.DrawImage(ArrowRight, btnWidth + TouchAreaWidth, 0)
 
             Dim Text As String = "No Values"
             If m_SelectedIndex <> -1 Then

@@ -195,19 +195,19 @@ Public Class SellatorNumericKeyboard
     ''' ExtendedKeyPressed.
     ''' </summary>
     Private Sub HandleSpezialButtons(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGroup.Click, btnAll.Click, btnOnOff.Click, btnEnter.Click, btnAdaption.Click, btnExit.Click
-        Dim ASB As eExtendedKey
+        Dim PressedKey As eExtendedKey
         Select Case CType(sender, Control).Name.ToUpperInvariant
-            Case "BTNALL" : ASB = eExtendedKey.skAll
-            Case "BTNGROUP" : ASB = eExtendedKey.skGroup
-            Case "BTNONOFF" : ASB = eExtendedKey.skOnOff
-            Case "BTNEXIT" : ASB = eExtendedKey.skExit
-            Case "BTNENTER" : ASB = eExtendedKey.skEnter
-            Case "BTNADAPTION" : ASB = eExtendedKey.skAdaption
+            Case "BTNALL" : PressedKey = eExtendedKey.skAll
+            Case "BTNGROUP" : PressedKey = eExtendedKey.skGroup
+            Case "BTNONOFF" : PressedKey = eExtendedKey.skOnOff
+            Case "BTNEXIT" : PressedKey = eExtendedKey.skExit
+            Case "BTNENTER" : PressedKey = eExtendedKey.skEnter
+            Case "BTNADAPTION" : PressedKey = eExtendedKey.skAdaption
         End Select
 
-        If ASB <> eExtendedKey.skAdaption Or (ASB = eExtendedKey.skAdaption And Not m_ShowDecimalDelimiter) Then
-            RaiseEvent ExtendedKeyPressed(ASB)
-        ElseIf m_ShowDecimalDelimiter And ASB = eExtendedKey.skAdaption Then
+        If PressedKey <> eExtendedKey.skAdaption Or (PressedKey = eExtendedKey.skAdaption And Not m_ShowDecimalDelimiter) Then
+            RaiseEvent ExtendedKeyPressed(PressedKey)
+        ElseIf m_ShowDecimalDelimiter And PressedKey = eExtendedKey.skAdaption Then
             HandleNumberButtons(sender, e)
         End If
     End Sub

@@ -85,7 +85,7 @@ Public Class SellatorTextKeyboard
             Dim RowIDX As Integer = 0
             Dim ColOffset As Integer = 0
             Dim ColIDX As Integer = 0
-            Dim Number() As String
+            Dim Keys() As String
 
             RowIDX = GetKeyIndex(e.Y, Me.m_YPosOffset)
             ColOffset = e.X - Me.m_XPosOffset(RowIDX)
@@ -102,18 +102,18 @@ Public Class SellatorTextKeyboard
                 End If
             Else
                 If Me.m_IsShiftActiv = True Then
-                    Number = Me.m_KeysShift(RowIDX).Split(","c)
+                    Keys = Me.m_KeysShift(RowIDX).Split(","c)
                 Else
-                    Number = Me.m_KeysNoShift(RowIDX).Split(","c)
+                    Keys = Me.m_KeysNoShift(RowIDX).Split(","c)
                 End If
-                Dim Max As Integer = Number.Length - 1
+                Dim Max As Integer = Keys.Length - 1
                 If ColIDX <= Max Then
                     Dim SingleChar As String
-                    SingleChar = Number(ColIDX)
+                    SingleChar = Keys(ColIDX)
                     If Me.m_IsShiftActiv = True Then
-                        SingleChar = Number(ColIDX)
+                        SingleChar = Keys(ColIDX)
                     Else
-                        SingleChar = Number(ColIDX)
+                        SingleChar = Keys(ColIDX)
                     End If
 
                     Select Case SingleChar
@@ -156,11 +156,9 @@ Public Class SellatorTextKeyboard
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-        Dim si As Size = Me.Size
-
-        ' The control sizes itself to the image, because the tap geometry assumes the image's
+                ' The control sizes itself to the image, because the tap geometry assumes the image's
         ' pixel layout.
-        If si.Height <> Me.m_PicPart1.Height Or Me.Size.Width <> Me.m_PicPart1.Width Then Me.Size = Me.m_PicPart1.Size
+        If Me.Size.Height <> Me.m_PicPart1.Height Or Me.Size.Width <> Me.m_PicPart1.Width Then Me.Size = Me.m_PicPart1.Size
 
         ' The first image is the shifted layout and the second is unshifted.
         ' DefinePossibleCharacters replaces both together.
@@ -179,8 +177,6 @@ Public Class SellatorTextKeyboard
     Private Sub DefinePossibleCharacters()
         ReDim Me.m_KeysShift(4)
         ReDim Me.m_KeysNoShift(4)
-
-        Dim langShortCut As String = clsMain.Base.Language.ShortCut
         If Me.m_IsOnlyFileSystemCharacters = True Then
             If clsMain.Base.Language.ShortCut = "FR" Then
                 Me.m_PicPart1 = My.Resources.KeyBoard_Part3_FR
@@ -305,7 +301,7 @@ Public Class SellatorTextKeyboardSmall
             Dim RowIDX As Integer = 0
             Dim ColOffset As Integer = 0
             Dim ColIDX As Integer = 0
-            Dim Number() As String
+            Dim Keys() As String
 
             RowIDX = GetKeyIndex(e.Y, Me.m_YPosOffset)
             ColOffset = e.X - Me.m_XPosOffset(RowIDX)
@@ -317,12 +313,12 @@ Public Class SellatorTextKeyboardSmall
                     tmpValue = tmpValue.Substring(0, tmpValue.Length - 1)
                 End If
             Else
-                Number = Me.m_Keys(RowIDX).Split(","c)
-                Dim Max As Integer = Number.Length - 1
+                Keys = Me.m_Keys(RowIDX).Split(","c)
+                Dim Max As Integer = Keys.Length - 1
                 If ColIDX <= Max Then
                     Dim SingleChar As String
-                    SingleChar = Number(ColIDX)
-                    SingleChar = Number(ColIDX)
+                    SingleChar = Keys(ColIDX)
+                    SingleChar = Keys(ColIDX)
 
                     Select Case SingleChar
                         ' BLANK stands for a space, since a bare space entry would be hard to see
@@ -349,9 +345,7 @@ Public Class SellatorTextKeyboardSmall
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-        Dim si As Size = Me.Size
-
-        If si.Height <> Me.m_PicPart1.Height Or Me.Size.Width <> Me.m_PicPart1.Width Then Me.Size = Me.m_PicPart1.Size
+                If Me.Size.Height <> Me.m_PicPart1.Height Or Me.Size.Width <> Me.m_PicPart1.Width Then Me.Size = Me.m_PicPart1.Size
 
         e.Graphics.DrawImage(Me.m_PicPart1, 0, 0)
 
