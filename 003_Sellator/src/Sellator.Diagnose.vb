@@ -94,7 +94,7 @@ Public Class SellatorDiagnose
             Me.m_ZoneScrollBar = New HScrollBar
             With Me.m_ZoneScrollBar
                 .Height = 25
-                .Width = CInt(Me.m_CtrlSize.Width)
+                .Width = Me.m_CtrlSize.Width
                 .Location = New Point(0, Me.m_CtrlSize.Height - .Height)
                 .SmallChange = 1
                 .LargeChange = 1
@@ -156,11 +156,11 @@ Public Class SellatorDiagnose
 
         Dim pZone As Zone
         'TempGrid
-        If e.Y >= (CInt(Me.m_Start_Y1 - Me.m_Grid_Height_1)) And e.Y <= Me.m_Start_Y1 Or _
-           e.Y >= (CInt(Me.m_Start_Y3 - Me.m_Grid_Height_3)) And e.Y <= Me.m_Start_Y3 Then
+        If e.Y >= (Me.m_Start_Y1 - Me.m_Grid_Height_1) And e.Y <= Me.m_Start_Y1 Or _
+           e.Y >= (Me.m_Start_Y3 - Me.m_Grid_Height_3) And e.Y <= Me.m_Start_Y3 Then
             RaiseEvent ZoneClick(Me.m_Tool.GetZoneByNo(ZoneI))
             'LeckageGrid
-        ElseIf e.Y >= (CInt(Me.m_Start_Y2 - Me.m_Grid_Height_2)) And e.Y <= Me.m_Start_Y2 Then
+        ElseIf e.Y >= (Me.m_Start_Y2 - Me.m_Grid_Height_2) And e.Y <= Me.m_Start_Y2 Then
             pZone = Nothing
             ' Searches outward from the clicked zone. Distance 0 is the zone itself. At each
             ' further distance the left neighbour is checked before the right one, so on a tie
@@ -249,7 +249,7 @@ Public Class SellatorDiagnose
         Dim drawRect As Rectangle
         Dim Offset_Y As Integer
         Dim Zone10 As Integer
-        Dim Zone10i As String
+        Dim GroupKey As String
 
 
         With g
@@ -317,12 +317,12 @@ Public Class SellatorDiagnose
                 Else
                     Offset_Y = 15
                 End If
-                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), CInt(Me.m_Start_Y1 + Offset_Y), ZoneNoFormat)
-                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), CInt(Me.m_Start_Y3 + Offset_Y), ZoneNoFormat)
+                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), Me.m_Start_Y1 + Offset_Y, ZoneNoFormat)
+                .DrawString(Zone10.ToString, Me.m_FontGridZoneNoLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth)) + Me.m_FontGridZoneNoLables.Size / 2), Me.m_Start_Y3 + Offset_Y, ZoneNoFormat)
 
                 If i <= Me.m_Tool.Zones.Count Then
-                    Zone10i = Me.m_Tool.GetZoneByNo(i).GroupKey
-                    .DrawString(Zone10i.ToString, Me.m_FontGridLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + 5 + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth))), Me.m_Start_Y2 + 5, Me.m_StdStringFormat)
+                    GroupKey = Me.m_Tool.GetZoneByNo(i).GroupKey
+                    .DrawString(GroupKey.ToString, Me.m_FontGridLables, Me.m_BrushBlack, CInt(Me.m_GridsBorderLeft + Me.m_ZoneDelimiterWidth + 5 + (ZonePosIdx * (Me.m_ZoneWidth + Me.m_ZoneDelimiterWidth))), Me.m_Start_Y2 + 5, Me.m_StdStringFormat)
                 End If
 
             Next

@@ -1,5 +1,4 @@
 Imports System.Drawing.Drawing2D
-Imports SellatorBase
 Public Class SellatorBox
     Inherits System.Windows.Forms.Control
 
@@ -229,7 +228,7 @@ Public Class SellatorBox
     Private Sub PaintZoneDynamic(ByVal CurrentZone As Zone, ByVal Graphics As Graphics)
         Dim PixelposX As Integer = 0
         Dim PixelposY As Integer = 0
-        Dim SBG As SolidBrush
+        Dim BorderBrush As SolidBrush
         Dim SBT As SolidBrush
         Dim SBA As SolidBrush
         Dim SBE As SolidBrush
@@ -261,7 +260,7 @@ Public Class SellatorBox
         Dim sf As StringFormat = New StringFormat
         sf.Alignment = StringAlignment.Center
 
-        SBG = New SolidBrush(Color.DarkGray)
+        BorderBrush = New SolidBrush(Color.DarkGray)
         SBT = New SolidBrush(Color.FromArgb(31, 70, 125))
         SBA = New SolidBrush(Color.Yellow)
         SBE = New SolidBrush(Color.Red)
@@ -295,7 +294,7 @@ Public Class SellatorBox
 
             'OuterBorder zeichnen
             r = New Rectangle((Spalte * m_ColWidth), (Zeile * m_RowHeight), (m_ColWidth), (m_RowHeight))
-            .FillRectangle(SBG, r)
+            .FillRectangle(BorderBrush, r)
 
             'Top Border malen
             r = New Rectangle((Spalte * m_ColWidth) + 4, (Zeile * m_RowHeight) + 4, (m_ColWidth) - 8, m_TopPartHeight - 4)
@@ -477,7 +476,7 @@ Public Class SellatorBox
         If Myfont IsNot m_FontTemplate Then Myfont.Dispose()
         Pen.Dispose()
         sf.Dispose()
-        SBG.Dispose()
+        BorderBrush.Dispose()
         SBT.Dispose()
         SBA.Dispose()
         SBE.Dispose()
@@ -499,7 +498,7 @@ Public Class SellatorBox
         ' the text by a few pixels.
         Dim PixelposX As Integer = 0
         Dim PixelposY As Integer = 0
-        Dim SBG As SolidBrush
+        Dim BorderBrush As SolidBrush
         Dim SBT As SolidBrush
         Dim SBA As SolidBrush
         Dim SBE As SolidBrush
@@ -527,7 +526,7 @@ Public Class SellatorBox
         Dim sf As StringFormat = New StringFormat
         sf.Alignment = StringAlignment.Center
 
-        SBG = New SolidBrush(Color.DarkGray)
+        BorderBrush = New SolidBrush(Color.DarkGray)
         SBT = New SolidBrush(Color.FromArgb(31, 70, 125))
         SBA = New SolidBrush(Color.Yellow)
         SBE = New SolidBrush(Color.Red)
@@ -558,7 +557,7 @@ Public Class SellatorBox
 
             'OuterBorder zeichnen
             r = New Rectangle((Spalte * m_ColWidth), (Zeile * m_RowHeight), (m_ColWidth), (m_RowHeight))
-            .FillRectangle(SBG, r)
+            .FillRectangle(BorderBrush, r)
 
             'Top Border malen
             r = New Rectangle((Spalte * m_ColWidth) + 4, (Zeile * m_RowHeight) + 4, (m_ColWidth) - 8, m_TopPartHeight - 4)

@@ -442,17 +442,17 @@ Partial Public Class SellatorDMS
 
         If DisplayMode = eDisplayMode.Details AndAlso m_DMSData.ShowCrosshair Then
 
-            graphics.DrawEllipse(m_PenRed, CInt(m_CrossHairLocation.X - 10), CInt(m_CrossHairLocation.Y - 10), 20, 20)
-            graphics.DrawEllipse(m_PenRed, CInt(m_CrossHairLocation.X - 20), CInt(m_CrossHairLocation.Y - 20), 40, 40)
+            graphics.DrawEllipse(m_PenRed, m_CrossHairLocation.X - 10, m_CrossHairLocation.Y - 10, 20, 20)
+            graphics.DrawEllipse(m_PenRed, m_CrossHairLocation.X - 20, m_CrossHairLocation.Y - 20, 40, 40)
 
-            graphics.DrawEllipse(m_PenBlack, CInt(m_CrossHairLocation.X - 30), CInt(m_CrossHairLocation.Y - 30), 60, 60)
-            graphics.DrawLine(m_PenBlack, CInt(m_CrossHairLocation.X - 30), CInt(m_CrossHairLocation.Y), CInt(m_CrossHairLocation.X + 30), CInt(m_CrossHairLocation.Y))
-            graphics.DrawLine(m_PenBlack, CInt(m_CrossHairLocation.X), CInt(m_CrossHairLocation.Y - 30), CInt(m_CrossHairLocation.X), CInt(m_CrossHairLocation.Y + 30))
-            graphics.DrawLine(m_PenBlack, CInt(m_CrossHairLocation.X), CInt(m_GraphArea.Bottom), CInt(m_CrossHairLocation.X), CInt(m_GraphArea.Top))
+            graphics.DrawEllipse(m_PenBlack, m_CrossHairLocation.X - 30, m_CrossHairLocation.Y - 30, 60, 60)
+            graphics.DrawLine(m_PenBlack, m_CrossHairLocation.X - 30, m_CrossHairLocation.Y, m_CrossHairLocation.X + 30, m_CrossHairLocation.Y)
+            graphics.DrawLine(m_PenBlack, m_CrossHairLocation.X, m_CrossHairLocation.Y - 30, m_CrossHairLocation.X, m_CrossHairLocation.Y + 30)
+            graphics.DrawLine(m_PenBlack, m_CrossHairLocation.X, m_GraphArea.Bottom, m_CrossHairLocation.X, m_GraphArea.Top)
 
             ' Samples are treated as 50 per second here, as in NameAxis, LimitOffset and the
             ' export's 20 ms steps. Sample 250 reads as 5 sec.
-            graphics.DrawString(String.Format("{0:0.# sec}", (m_CrosshairValues.X / 50)), m_12BFont, m_BrushBlack, m_BtnRight.Left - 12, 40)
+            graphics.DrawString(String.Format("{0:0.# sec}", (m_CrosshairValues.X / DMSData.ValuesPerSecond)), m_12BFont, m_BrushBlack, m_BtnRight.Left - 12, 40)
             Dim SensorMulti As Decimal = m_SelectedChannel.Settings.Sensitivity / 10
             graphics.DrawString(String.Format("{0:0.# bar}", If(SensorMulti = Decimal.Zero, 0D, m_CrosshairValues.Y / SensorMulti)), m_12BFont, m_BrushBlack, m_BtnRight.Left - 12, 65)
 
@@ -846,9 +846,9 @@ Partial Public Class SellatorDMS
     End Sub
 
     Private Sub NameAxis()
-        m_AxisX = m_ZoomOffsetX / 50
+        m_AxisX = m_ZoomOffsetX / DMSData.ValuesPerSecond
         m_AxisY = m_ZoomOffsetY
-        m_AxisXRange = CDbl(m_GraphArea.Width * m_ZoomCombine) / CDbl(m_ZoomStretch * 50)
+        m_AxisXRange = CDbl(m_GraphArea.Width * m_ZoomCombine) / CDbl(m_ZoomStretch * DMSData.ValuesPerSecond)
         m_AxisYRange = m_ZoomFactorY * m_DMSData.MaxPressure
     End Sub
 
@@ -861,7 +861,7 @@ Partial Public Class SellatorDMS
     Private Sub LimitOffset()
         ' Keeps the window inside the cycle. Example: CycleTime 30 s with 10 s shown gives a
         ' maximum offset of (30 - 10) * 50 = 1000 samples.
-        m_ZoomOffsetX = Math.Min(m_ZoomOffsetX, (m_DMSData.CycleTime - m_AxisXRange) * 50)
+        m_ZoomOffsetX = Math.Min(m_ZoomOffsetX, (m_DMSData.CycleTime - m_AxisXRange) * DMSData.ValuesPerSecond)
         m_ZoomOffsetX = Math.Max(m_ZoomOffsetX, 0)
         m_ZoomOffsetY = Math.Min(m_ZoomOffsetY, m_DMSData.MaxPressure - m_AxisYRange)
         m_ZoomOffsetY = Math.Max(m_ZoomOffsetY, 0)
@@ -1013,7 +1013,7 @@ Partial Public Class SellatorDMS
 
         For i As Integer = 0 To m_DMSData.ChannelCount - 1
             ' RefZoneNo is 1-based, and 0 means no zone. Only numbers within Zones get a caption.
-            If m_DMSData.Channels(i).Settings.RefZoneNo > 0 AndAlso CInt(m_Tool.Zones.Count) > m_DMSData.Channels(i).Settings.RefZoneNo - 1 Then
+            If m_DMSData.Channels(i).Settings.RefZoneNo > 0 AndAlso m_Tool.Zones.Count > m_DMSData.Channels(i).Settings.RefZoneNo - 1 Then
                 z.Append(m_Tool.Zones(m_DMSData.Channels(i).Settings.RefZoneNo - 1).Caption & ";")
             Else
                 z.Append(";")
@@ -1045,7 +1045,7 @@ Partial Public Class SellatorDMS
         Do Until allempty
             allempty = True
             ' The first column is time in ms. Row 3 gives 3 * 1000 \ 50 = 60.
-            z.Append(counter * 1000 \ 50 & ";")
+            z.Append(counter * 1000 \ DMSData.ValuesPerSecond & ";")
             For Each vss As List(Of Decimal) In VSections
                 If vss.Count > counter Then
                     z.Append(Convert.ToInt32(vss(counter)))

@@ -1,6 +1,3 @@
-Imports SellatorBase
-Imports clsMain.GlobalScale
-Imports Device.ClassZone
 
 ''' <summary>
 ''' Owner-drawn zone table. Six fixed columns sit on the left, and up to four scrollable right
@@ -90,12 +87,12 @@ Public Class SellatorGrid
     ''' Right columns visible at once. The column scrollbar range and the hit test both depend
     ''' on this value.
     ''' </summary>
-    Private m_CONSTMaxVisibleRightColumns As Integer = 4
+    Private m_MaxVisibleRightColumns As Integer = 4
 
     ''' <summary>
     ''' Recomputed from the user level on every Refresh.
     ''' </summary>
-    Private m_CONSTRightColumnCount As Integer = 7
+    Private m_RightColumnCount As Integer = 7
     Private Const CONSTRightColumnCount_Level1 As Integer = 7
     Private Const CONSTRightColumnCount_Level2 As Integer = 11
     Private Const CONSTRightColumnCount_Level3 As Integer = 12
@@ -128,7 +125,7 @@ Public Class SellatorGrid
     ''' Set again on every paint, and doubled in double-line mode. The mouse hit test uses
     ''' whatever the last paint left here.
     ''' </summary>
-    Private CONSTRowHeight As Double = 21 * clsMain.GlobalScale.Height
+    Private m_RowHeight As Double = 21 * clsMain.GlobalScale.Height
 
     Private ReadOnly CONSTFirstZoneStartY As Double = 55 * clsMain.GlobalScale.Height
     Private ReadOnly CONSTZoneAreaStartY As Single = 50 * clsMain.GlobalScale.Height
@@ -241,7 +238,7 @@ Public Class SellatorGrid
 
             ' For 12 columns and 4 visible slots the maximum is 9, so the last view shows
             ' columns 9 to 12.
-            Dim NewMax As Integer = m_CONSTRightColumnCount - m_CONSTMaxVisibleRightColumns + 1
+            Dim NewMax As Integer = m_RightColumnCount - m_MaxVisibleRightColumns + 1
 
             With m_ColumnScrollBar
 
@@ -285,7 +282,7 @@ Public Class SellatorGrid
 
             With m_ColumnScrollBar
                 .Minimum = 1
-                .Maximum = m_CONSTRightColumnCount - m_CONSTMaxVisibleRightColumns + 1
+                .Maximum = m_RightColumnCount - m_MaxVisibleRightColumns + 1
                 .Value = 1
                 .Enabled = True
             End With
@@ -313,7 +310,7 @@ Public Class SellatorGrid
     ''' </summary>
     Private Sub RefreshGridEx(ByVal Init As Boolean)
 
-        m_CONSTRightColumnCount = CalculateRightColumnCount()
+        m_RightColumnCount = CalculateRightColumnCount()
 
         If Init Then
             DefineScrollbars()
@@ -334,7 +331,7 @@ Public Class SellatorGrid
         ' The lower bound uses the total zone count, not the visible rows. A click below the
         ' last visible row is therefore clamped to that row instead of becoming a header
         ' click.
-        If (e.Y >= CONSTZoneAreaStartY) And (e.Y <= m_Zones.Count * CONSTRowHeight + CONSTZoneAreaStartY + 20) Then
+        If (e.Y >= CONSTZoneAreaStartY) And (e.Y <= m_Zones.Count * m_RowHeight + CONSTZoneAreaStartY + 20) Then
 
             Dim Anzahl As Integer = m_MaxVisibleZones
 
@@ -345,7 +342,7 @@ Public Class SellatorGrid
             ' Assigning a Double to an Integer rounds rather than truncates. At scale 1 in
             ' single-line mode, Y = 60 gives (60 - 43) / 21 = 0.81. That rounds to 1, and
             ' after the -1 it selects visible row 0.
-            Dim Rownumber As Integer = (e.Y - (CONSTZoneAreaStartY - 7)) / CONSTRowHeight
+            Dim Rownumber As Integer = (e.Y - (CONSTZoneAreaStartY - 7)) / m_RowHeight
             Rownumber -= 1
 
             If Rownumber < 0 Then Rownumber = 0
@@ -376,7 +373,7 @@ Public Class SellatorGrid
 
         If ColumnType = -1 Then
             ' The right columns are only tested when no fixed column matched.
-            For i As Integer = 0 To m_CONSTMaxVisibleRightColumns - 1
+            For i As Integer = 0 To m_MaxVisibleRightColumns - 1
 
 
                 Dim x As Integer = m_FirstRightColumnStartX + i * m_RightColumnWidth
@@ -415,7 +412,7 @@ Public Class SellatorGrid
 
         m_Tool = Nothing
         m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere
-        m_CONSTMaxVisibleRightColumns = 4
+        m_MaxVisibleRightColumns = 4
         m_RightColumnWidth = 55
         m_MaxVisibleZonesBase = 16
         m_FirstRightColumnStartX = 340
@@ -524,11 +521,11 @@ Public Class SellatorGrid
         ' Row metrics are reset before the line mode is applied, so switching double lines off
         ' restores the base values.
         m_MaxVisibleZones = m_MaxVisibleZonesBase
-        CONSTRowHeight = CONSTRowHeightBase
+        m_RowHeight = CONSTRowHeightBase
 
         If m_isDoubleLines Then
 
-            CONSTRowHeight *= 2
+            m_RowHeight *= 2
             ' The text offset is half a base row. At scale 1 that is 10.5, which rounds to 10.
             RowHeaderOffset = CONSTRowHeightBase / 2
             m_MaxVisibleZones = m_MaxVisibleZonesBase / 2
@@ -606,10 +603,10 @@ Public Class SellatorGrid
 
             ' Only columns from the first visible one to three past it are drawn. xCounter
             ' gives their slot, 0 to 3, left to right.
-            For i As Integer = 1 To m_CONSTRightColumnCount
+            For i As Integer = 1 To m_RightColumnCount
 
 
-                If (i >= GridActualColumn) And (i <= GridActualColumn + m_CONSTMaxVisibleRightColumns - 1) Then
+                If (i >= GridActualColumn) And (i <= GridActualColumn + m_MaxVisibleRightColumns - 1) Then
 
                     xCounter += 1
 
@@ -714,7 +711,7 @@ Public Class SellatorGrid
 
                     ' At scale 1 in double-line mode, visible row 1 starts at 55 + 42 + 10.5 =
                     ' 107.5. Assigning that to the Integer rounds it to 108.
-                    locY = CONSTFirstZoneStartY + (yCounter) * CONSTRowHeight
+                    locY = CONSTFirstZoneStartY + (yCounter) * m_RowHeight
 
 
                     If m_isDoubleLines Then
@@ -738,17 +735,17 @@ Public Class SellatorGrid
                     If CurrentZone.ZoneTyp = eZoneTyp.ztMonitoring AndAlso CurrentZone.MonitoringZoneAlarmAction = eMonitoringZoneAlarmAction.Alarm1 Then
                         If CurrentZone.isTempWarning = True And m_SystemBeatToggle = True And clsMain.Base.Tools.ActiveTool.hasReachedAlarmBandOneTime() = True Then
                             If IsColumnEditable(eColumnType.cdGroup, CurrentZone) Then
-                                .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), CONSTRowHeight - 2))
+                                .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), m_RowHeight - 2))
                             End If
 
                         Else
                             If IsColumnEditable(eColumnType.cdGroup, CurrentZone) Then
-                                .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), CONSTRowHeight - 2))
+                                .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), m_RowHeight - 2))
                             End If
                         End If
                     Else
                         If IsColumnEditable(eColumnType.cdGroup, CurrentZone) Then
-                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), CONSTRowHeight - 2))
+                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(1) - (m_ColumnWidth(1) / 2), locY, m_ColumnWidth(1), m_RowHeight - 2))
                         End If
                     End If
 
@@ -757,10 +754,10 @@ Public Class SellatorGrid
                     ' A TRIAC error blinks red over the name cell and replaces the editable
                     ' highlight during the on phase.
                     If CurrentZone.isTRIACError And m_SystemBeatToggle = True Then
-                        .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(2) - (m_ColumnWidth(2) / 2), locY, m_ColumnWidth(2), CONSTRowHeight - 2))
+                        .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(2) - (m_ColumnWidth(2) / 2), locY, m_ColumnWidth(2), m_RowHeight - 2))
                     Else
                         If IsColumnEditable(eColumnType.ctDescription, CurrentZone) Then
-                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(2) - (m_ColumnWidth(2) / 2), locY, m_ColumnWidth(2), CONSTRowHeight - 2))
+                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(2) - (m_ColumnWidth(2) / 2), locY, m_ColumnWidth(2), m_RowHeight - 2))
 
                         End If
                     End If
@@ -777,7 +774,7 @@ Public Class SellatorGrid
                     ' here is steady, not blinking.
                     If CurrentZone.isActiv Then
                         If (CurrentZone.isTempWarning) Or (CurrentZone.isAdaptionInProcess(False)) Then
-                            .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(3) - (m_ColumnWidth(3) / 2), locY, m_ColumnWidth(3), CONSTRowHeight - 2))
+                            .FillRectangle(m_BrushColorRed, New Rectangle(m_ColumnX(3) - (m_ColumnWidth(3) / 2), locY, m_ColumnWidth(3), m_RowHeight - 2))
 
                         End If
 
@@ -823,7 +820,7 @@ Public Class SellatorGrid
 
                     If CurrentZone.isActiv Then
                         If IsColumnEditable(eColumnType.ctTempSetPoint, CurrentZone) Then
-                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(4) - (m_ColumnWidth(4) / 2), locY, m_ColumnWidth(4), CONSTRowHeight - 2))
+                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(4) - (m_ColumnWidth(4) / 2), locY, m_ColumnWidth(4), m_RowHeight - 2))
                         End If
 
                         ' A parallel zone shows its partner number instead of a set point.
@@ -838,7 +835,7 @@ Public Class SellatorGrid
                         End If
                     Else
                         If IsColumnEditable(eColumnType.ctTempSetPoint, CurrentZone) Then
-                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(4) - (m_ColumnWidth(4) / 2), locY, m_ColumnWidth(4), CONSTRowHeight - 2))
+                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(4) - (m_ColumnWidth(4) / 2), locY, m_ColumnWidth(4), m_RowHeight - 2))
                         End If
                         .DrawString("Off", m_FontGridBold, m_BrushBlack, m_ColumnX(4), locY + RowHeaderOffset, m_StdStringFormat)
                     End If
@@ -852,11 +849,11 @@ Public Class SellatorGrid
                         ' sensor error and no parallel zone, at any level above SuperUser.
                         ' That comparison relies on the order of the eUserLevel values.
                         If ((IsColumnEditable(eColumnType.ctAdjusterOnOff, CurrentZone)) And (CurrentZone.isAdjusterModeManual)) Or (CurrentZone.hasSensorError And (Not CurrentZone.hasParallelZone) And (clsMain.Base.UserLevel > eUserLevel.ulLevelZero)) Then
-                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(5) - (m_ColumnWidth(5) / 2), locY, m_ColumnWidth(5), CONSTRowHeight - 2))
+                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(5) - (m_ColumnWidth(5) / 2), locY, m_ColumnWidth(5), m_RowHeight - 2))
                         End If
 
                         If (CurrentZone.hasParallelZone) And (IsColumnEditable(eColumnType.ctParallelZone, CurrentZone)) Then
-                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(5) - (m_ColumnWidth(5) / 2), locY, m_ColumnWidth(5), CONSTRowHeight - 2))
+                            .FillRectangle(m_BrushColorYellow, New Rectangle(m_ColumnX(5) - (m_ColumnWidth(5) / 2), locY, m_ColumnWidth(5), m_RowHeight - 2))
                         End If
 
                         ' Operation modes other than these two leave the output cell empty.
@@ -909,9 +906,9 @@ Public Class SellatorGrid
                         ' drawn above.
                         xCounter = -1
 
-                        For ii As Integer = 1 To m_CONSTRightColumnCount
+                        For ii As Integer = 1 To m_RightColumnCount
 
-                            If (ii >= GridActualColumn) And (ii <= GridActualColumn + m_CONSTMaxVisibleRightColumns - 1) Then
+                            If (ii >= GridActualColumn) And (ii <= GridActualColumn + m_MaxVisibleRightColumns - 1) Then
 
                                 xCounter += 1
 
@@ -932,7 +929,7 @@ Public Class SellatorGrid
                                         Else
 
                                             If CurrentZone.isCurrentWarning Then
-                                                .FillRectangle(m_BrushColorRed, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                                .FillRectangle(m_BrushColorRed, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                             End If
 
                                             Select Case clsMain.Base.SystemState.OperationMode
@@ -969,7 +966,7 @@ Public Class SellatorGrid
                                         'current set point
                                         If IsColumnEditable(eColumnType.ctWorkAmpereSetPoint, CurrentZone) And m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
 
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         If m_PowerDisplay = clsMain.ePowerDisplay.pdAmpere Then
@@ -983,7 +980,7 @@ Public Class SellatorGrid
                                     Case 3
 
                                         If IsColumnEditable(eColumnType.ctReduction, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.TempReductionDisplay.ToString("##0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -991,7 +988,7 @@ Public Class SellatorGrid
                                     Case 4
 
                                         If IsColumnEditable(eColumnType.ctBoost, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.TempBoostDisplay.ToString("##0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -999,7 +996,7 @@ Public Class SellatorGrid
                                     Case 5
 
                                         If IsColumnEditable(eColumnType.ctP, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2 - 3), locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2 - 3), locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.Parameter_P.ToString("#0.0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -1007,7 +1004,7 @@ Public Class SellatorGrid
                                     Case 6
 
                                         If IsColumnEditable(eColumnType.ctI, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.Parameter_I.ToString("##0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -1016,7 +1013,7 @@ Public Class SellatorGrid
 
                                         'param d
                                         If IsColumnEditable(eColumnType.ctD, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.Parameter_D.ToString("##0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -1024,7 +1021,7 @@ Public Class SellatorGrid
                                     Case 8
 
                                         If IsColumnEditable(eColumnType.ctParallelZone, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         ' The stored parallel zone number is converted to its
@@ -1034,7 +1031,7 @@ Public Class SellatorGrid
                                     Case 9
 
                                         If IsColumnEditable(eColumnType.ctAdjusterOnOff, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(IIf(CurrentZone.isAdjusterModeManual, "on", "off"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -1042,7 +1039,7 @@ Public Class SellatorGrid
                                     Case 10
 
                                         If IsColumnEditable(eColumnType.ctTempLowerLevel, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.TempLowerLevelDisplay.ToString("##0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -1050,7 +1047,7 @@ Public Class SellatorGrid
                                     Case 11
 
                                         If IsColumnEditable(eColumnType.ctTempUpperLevel, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.TempUpperLevelDisplay.ToString("##0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)
@@ -1058,7 +1055,7 @@ Public Class SellatorGrid
                                     Case 12
 
                                         If IsColumnEditable(eColumnType.ctTempOffset, CurrentZone) Then
-                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, CONSTRowHeight - 2))
+                                            .FillRectangle(m_BrushColorYellow, New Rectangle(locX - (m_RightColumnWidth / 2) - 3, locY, m_RightColumnWidth - 3, m_RowHeight - 2))
                                         End If
 
                                         .DrawString(CurrentZone.TempOffsetDisplay.ToString("##0"), m_FontGridBold, m_BrushBlack, locX, locY + RowHeaderOffset, m_StdStringFormat)

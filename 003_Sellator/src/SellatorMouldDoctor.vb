@@ -187,11 +187,11 @@ Public Class SellatorMouldDoctor
 
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
 
-        Dim tmpType As eColumnType = eColumnType.ctUndefined
-        Dim tmpZone As Zone = Nothing
+        Dim ColumnType As eColumnType = eColumnType.ctUndefined
+        Dim SelectedZone As Zone = Nothing
 
         ' The band runs to the bottom of all zones, not just the visible ones. Any click outside
-        ' it leaves tmpZone Nothing and is reported as a header click.
+        ' it leaves SelectedZone Nothing and is reported as a header click.
         If e.Y >= Me.CONSTZoneAreaStartY And e.Y <= (Me.m_Zones.Count * Me.CONSTRowHeight + Me.CONSTZoneAreaStartY + 10) Then
             Dim MaxZones As Integer = Me.m_MaxVisibleZones
             If Me.m_Zones.Count < MaxZones Then
@@ -209,7 +209,7 @@ Public Class SellatorMouldDoctor
             'RowClick muss inkl. Index der Grid Vertical Scrolling abgeglichen werden
             RowClick = RowClick + Me.m_ZoneScrollBar.Value - 1
 
-            If MaxZones > 0 Then tmpZone = Me.m_Tool.Zones.Item(RowClick)
+            If MaxZones > 0 Then SelectedZone = Me.m_Tool.Zones.Item(RowClick)
 
         End If
 
@@ -222,14 +222,14 @@ Public Class SellatorMouldDoctor
             If e.X > Me.m_ColumnX(Idx) - 30 And e.X < Me.m_ColumnX(Idx) + 30 Then
                 ' This only works because ctNo is 0 and the enum order matches the order of
                 ' m_ColumnX.
-                tmpType = CType(Idx, eColumnType)
+                ColumnType = CType(Idx, eColumnType)
             End If
         Next
-        If tmpZone Is Nothing Then
-            RaiseEvent HeaderClick(tmpType)
+        If SelectedZone Is Nothing Then
+            RaiseEvent HeaderClick(ColumnType)
 
         Else
-            RaiseEvent ZoneClick(tmpZone, tmpType)
+            RaiseEvent ZoneClick(SelectedZone, ColumnType)
 
         End If
 
@@ -311,7 +311,7 @@ Public Class SellatorMouldDoctor
 
         ' Header aktuelles Tool zeichnen
         Dim FromZone As Integer
-        Dim ZoneWork As Integer
+        Dim VisibleRow As Integer
         Dim idxZone As Integer
         Dim CurrentZone As Zone
 
@@ -377,15 +377,15 @@ Public Class SellatorMouldDoctor
             FromZone = Me.m_ZoneScrollBar.Value
 
             ' Werte prüfen
-            ZoneWork = -1
+            VisibleRow = -1
             For idxZone = 1 To Me.m_Zones.Count
-                ' Only the 1-based zones FromZone to FromZone + 15 are drawn. ZoneWork counts the
+                ' Only the 1-based zones FromZone to FromZone + 15 are drawn. VisibleRow counts the
                 ' drawn rows from 0.
                 If idxZone >= FromZone And idxZone <= FromZone + Me.m_MaxVisibleZones - 1 Then
                     CurrentZone = Me.m_Zones.Item(idxZone - 1)
-                    ZoneWork = ZoneWork + 1
+                    VisibleRow = VisibleRow + 1
                     ' At scale 1, row n starts at 55 + n * 21.
-                    y0 = Me.CONSTFirstZoneStartY + ZoneWork * Me.CONSTRowHeight
+                    y0 = Me.CONSTFirstZoneStartY + VisibleRow * Me.CONSTRowHeight
                     'No
                     .DrawString(CurrentZone.DisplayNo.ToString, m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(0), y0, Me.m_StringFormatCenter)
 
@@ -462,15 +462,15 @@ Public Class SellatorMouldDoctor
 
 
                     'Ohm
-                    Dim x As Double
+                    Dim Resistance As Double
                     If clsMain.Base.SystemState.SystemDiagMode = Sellator.SellatorBase.eSystemDiagMode.DiagnoseInProccess Then
-                        x = CurrentZone.OhmicResistor
+                        Resistance = CurrentZone.OhmicResistor
                     Else
-                        x = CurrentZone.DiagnosticOhmicResistor
+                        Resistance = CurrentZone.DiagnosticOhmicResistor
                     End If
 
                     ' A resistance of exactly 0 never gets a status colour.
-                    If x = 0 Then
+                    If Resistance = 0 Then
                     Else
                         Select Case CurrentZone.Diagnostic.Status
                             Case Sellator.SellatorBase.eZoneDiagStatus.zde11
@@ -482,10 +482,10 @@ Public Class SellatorMouldDoctor
                     ' "####" has no mandatory digit, so an exact 0 prints an empty cell. Every
                     ' other value below 1, negatives included, prints "0". Example: 1234.6 prints
                     ' "1235".
-                    If x < 1 And Not x = 0 Then
+                    If Resistance < 1 And Not Resistance = 0 Then
                         .DrawString("0", m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(6), y0, Me.m_StringFormatCenter)
                     Else
-                        .DrawString(x.ToString("####"), m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(6), y0, Me.m_StringFormatCenter)
+                        .DrawString(Resistance.ToString("####"), m_FONTgridbold, Me.m_BrushBlack, Me.m_ColumnX(6), y0, Me.m_StringFormatCenter)
                     End If
 
                     'Status

@@ -1,4 +1,3 @@
-Imports Protocols
 Imports Sellator.NVSController
 ''' <summary>
 ''' Draws each channel's open and close steps on one row, with the live position and controller
@@ -49,7 +48,7 @@ Public Class SellatorNVCCtrl
         ' Rounds the row count up to a multiple of four and caps it at 64, e.g. 5 channels paint 8
         ' rows. SetTool must have run first, since m_Tool starts as Nothing.
         m_ToPaintChannelCount = (Math.Ceiling(m_Tool.NVSChannels.Count / 4) * 4)
-        m_ToPaintChannelCount = Math.Min(64, m_ToPaintChannelCount)
+        m_ToPaintChannelCount = Math.Min(clsMain.CONSTMaxNVSChannels, m_ToPaintChannelCount)
         ' One row more than channels leaves room at the bottom for the position text and axis
         ' labels, e.g. height 450 with 8 rows gives 50 px per row.
         m_MainChannelSeperatorHeight = CInt(Me.Size.Height / (m_ToPaintChannelCount + 1))
@@ -58,7 +57,7 @@ Public Class SellatorNVCCtrl
     Public Sub SetTool(ByVal T As Tool)
         m_Tool = T
         ' Unlike SystemBeat this count is not rounded up to four; the next SystemBeat replaces it.
-        m_ToPaintChannelCount = Math.Min(64, T.NVSChannels.Count)
+        m_ToPaintChannelCount = Math.Min(clsMain.CONSTMaxNVSChannels, T.NVSChannels.Count)
         m_MainChannelSeperatorHeight = CInt(Me.Size.Height / (m_ToPaintChannelCount + 1))
         ' The link is always stopped first and started again only when the active tool has
         ' channels.
@@ -72,7 +71,7 @@ Public Class SellatorNVCCtrl
 
     Public Sub SetHardwareReference(ByVal HW As Device)
         ' 64 is the same limit used for the painted row count.
-        HW.InitNVSController(Base.SystemSettings.NVSAddress, Base.SystemSettings.NVSPort, 64, Base.ApplicationPath, m_isSimulation)
+        HW.InitNVSController(Base.SystemSettings.NVSAddress, Base.SystemSettings.NVSPort, clsMain.CONSTMaxNVSChannels, Base.ApplicationPath, m_isSimulation)
         m_NVSCtrl = HW.NVSController
         If Base.Tools.ActiveTool.NVSChannels.Count > 0 Then
             HW.NVSController.StartServer()
@@ -120,8 +119,7 @@ Public Class SellatorNVCCtrl
             Else
                 TextToDisp = "(" & m_Tool.NVSUnitText & ")"
             End If
-            Dim strTemp As String = String.Format("    ({0:0.0}V)", Base.Hardware.NVSController.NVSCurrentStatus.WayVoltage)
-            TextToDisp &= strTemp
+            TextToDisp &= String.Format("    ({0:0.0}V)", Base.Hardware.NVSController.NVSCurrentStatus.WayVoltage)
         End If
         Gx.DrawString(TextToDisp, m_FontHeaderBold, m_BrushBlack, CSng((Me.Width / 3) - (Gx.MeasureString(TextToDisp, m_FontHeaderBold).Width / 2)), Me.Height - FtSize)
 
@@ -142,13 +140,13 @@ Public Class SellatorNVCCtrl
 
     Private Sub PaintAxis(ByVal Gx As Graphics, ByVal Ft_Height As Single)
         'Nullpunkt
-        Gx.DrawString("0", m_FontHeaderBold, m_BrushBlack, 30 - Gx.MeasureString("0", m_FontHeaderBold).Width, Me.Height - Ft_Height)
+        Gx.DrawString("0", m_FontHeaderBold, m_BrushBlack, m_AxisStartLeft - Gx.MeasureString("0", m_FontHeaderBold).Width, Me.Height - Ft_Height)
         'Endpunkt
         If m_Tool.isNVSTypeTimeBased Then
             ' The end label is offset by the width of "0", not by its own width.
-            Gx.DrawString(m_Tool.NVSCycleTime, m_FontHeaderBold, m_BrushBlack, (Me.Width - 30) - Gx.MeasureString("0", m_FontHeaderBold).Width, Me.Height - Ft_Height)
+            Gx.DrawString(m_Tool.NVSCycleTime, m_FontHeaderBold, m_BrushBlack, (Me.Width - m_RightBorder) - Gx.MeasureString("0", m_FontHeaderBold).Width, Me.Height - Ft_Height)
         Else
-            Gx.DrawString(m_Tool.NVSMaximumWayTimeEntryToDisplay(), m_FontHeaderBold, m_BrushBlack, (Me.Width - 30) - Gx.MeasureString("0", m_FontHeaderBold).Width, Me.Height - Ft_Height)
+            Gx.DrawString(m_Tool.NVSMaximumWayTimeEntryToDisplay(), m_FontHeaderBold, m_BrushBlack, (Me.Width - m_RightBorder) - Gx.MeasureString("0", m_FontHeaderBold).Width, Me.Height - Ft_Height)
         End If
     End Sub
 
@@ -165,13 +163,13 @@ Public Class SellatorNVCCtrl
                 PixelZumMittelstrahl = (MaxSize / (m_Tool.NVSMaximumWayTimeEntryToDisplay * 10)) * (m_Way * 10)
             End If
             ' Runs from the middle of the first row down to the top of the bottom text row.
-            Gx.DrawLine(m_PenWay, PixelZumMittelstrahl + m_AxisStartLeft, CInt(m_MainChannelSeperatorHeight / 2), PixelZumMittelstrahl + m_AxisStartLeft, CInt(Me.Height - m_MainChannelSeperatorHeight))
+            Gx.DrawLine(m_PenWay, PixelZumMittelstrahl + m_AxisStartLeft, CInt(m_MainChannelSeperatorHeight / 2), PixelZumMittelstrahl + m_AxisStartLeft, Me.Height - m_MainChannelSeperatorHeight)
         End If
     End Sub
 
     Private Sub PaintNVSChannel(ByVal Gx As Graphics, ByVal ChNo As Integer)
         Dim FtSize As Single = Gx.MeasureString("1", m_FontHeaderBold).Height
-        Dim sT As Integer
+        Dim WayPixel As Integer
         Dim MaxSize As Integer = Me.Size.Width - m_AxisStartLeft - m_RightBorder
         ' Row ChNo spans from (ChNo-1) to ChNo times the row height; this separator is its lower
         ' edge and the steps lie at mid-row.
@@ -198,16 +196,16 @@ Public Class SellatorNVCCtrl
                     If StartValue < 0 Then StartValue = 0
                     ' Current position in pixels; while m_LastWayThisCycle is -1 it is negative,
                     ' so every step is drawn as pending.
-                    sT = m_LastWayThisCycle * PixelPerWayOrTimeUnit
+                    WayPixel = m_LastWayThisCycle * PixelPerWayOrTimeUnit
                     ' A close value of 0 means the step stays open to the end of the axis, and
                     ' such a step gets no close tick below.
                     If EndValue = 0 Then EndValue = MaxSize
                     If Not m_Tool.NVSChannels(ChNo - 1).IsActive Then
                         Gx.DrawLine(m_PenDeactivated, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2))
-                    ElseIf (sT < EndValue) And (sT > StartValue) Then
-                        Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + sT, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2))
-                        Gx.DrawLine(m_PenValveOpenCloseSET, m_AxisStartLeft + sT, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2))
-                    ElseIf (sT >= EndValue) Then
+                    ElseIf (WayPixel < EndValue) And (WayPixel > StartValue) Then
+                        Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + WayPixel, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2))
+                        Gx.DrawLine(m_PenValveOpenCloseSET, m_AxisStartLeft + WayPixel, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2))
+                    ElseIf (WayPixel >= EndValue) Then
                         Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2))
                     Else
                         Gx.DrawLine(m_PenValveOpenCloseSET, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2))
@@ -216,7 +214,7 @@ Public Class SellatorNVCCtrl
                         Gx.DrawLine(m_PenDeactivated, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo))
                     ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingOpenValve) And (m_NVSCtrl.ErrorChannel = ChNo) And CInt(m_NVSCtrl.ErrorFlank / 2) = (FlankNo - 1) Then
                         Gx.DrawLine(m_PenValveOpenCloseError, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo))
-                    ElseIf sT > StartValue Then
+                    ElseIf WayPixel > StartValue Then
                         Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2) - 2, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo))
                     Else
                         Gx.DrawLine(m_PenValveOpenCloseSET, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2) - 1, m_AxisStartLeft + StartValue, (m_MainChannelSeperatorHeight * ChNo))
@@ -226,7 +224,7 @@ Public Class SellatorNVCCtrl
                             Gx.DrawLine(m_PenDeactivated, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
                         ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingCloseValve) And (m_NVSCtrl.ErrorChannel = ChNo) And CInt(m_NVSCtrl.ErrorFlank / 2) = (FlankNo - 1) Then
                             Gx.DrawLine(m_PenValveOpenCloseError, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
-                        ElseIf sT > EndValue Then
+                        ElseIf WayPixel > EndValue Then
                             Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2) - 2, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
                         Else
                             Gx.DrawLine(m_PenValveOpenCloseSET, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2) - 1, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))

@@ -119,7 +119,7 @@ Public Class SellatorPictureView
     Private m_StdStringFormat As StringFormat
 
     Private m_Font As Font
-    Private m_Font12 As Font
+    Private m_FontZoneNo As Font
     Private m_Font10 As Font
     Private m_Font8 As Font
 
@@ -287,8 +287,6 @@ Public Class SellatorPictureView
         Dim widthImg As Long
         Dim heightImg As Long
         Dim imgRatio As Double
-        Dim widthRect As Long
-        Dim heightRect As Long
         Dim xOffset As Long
         Dim yOffset As Long
         Dim targetRect As Rectangle
@@ -312,11 +310,8 @@ Public Class SellatorPictureView
             heightImg = m_PictureRect.Height
             widthImg = widthImg * imgRatio
         End If
-
-        widthRect = widthImg
-        heightRect = heightImg
-        xOffset = (m_PictureRect.Width - widthRect) / 2
-        yOffset = (m_PictureRect.Height - heightRect) / 2
+        xOffset = (m_PictureRect.Width - widthImg) / 2
+        yOffset = (m_PictureRect.Height - heightImg) / 2
 
         '*******************************************
         'Bild zeichnen
@@ -346,7 +341,7 @@ Public Class SellatorPictureView
                     End If
 
                     Dim ZoneR As Rectangle
-                    ZoneR = New Rectangle(CInt(m_PictureRect.Width / Double.Parse(100) * WidthPercent), CInt((m_PictureRect.Height / Double.Parse(100) * HeightPercent)) + 50, m_PictureViewZoneSize.Width, m_PictureViewZoneSize.Height)
+                    ZoneR = New Rectangle(CInt(m_PictureRect.Width / 100 * WidthPercent), CInt((m_PictureRect.Height / 100 * HeightPercent)) + 50, m_PictureViewZoneSize.Width, m_PictureViewZoneSize.Height)
 
                     'Hintergrund + Rand
                     If Zone.isTempWarning Or Zone.isCurrentWarning Then
@@ -360,18 +355,18 @@ Public Class SellatorPictureView
                     End If
 
                     'Header einfügen
-                    ZoneR = New Rectangle(CInt(m_PictureRect.Width / Double.Parse(100) * WidthPercent), CInt((m_PictureRect.Height / Double.Parse(100) * HeightPercent)) + 50, m_PictureViewZoneSize.Width, CInt(m_PictureViewZoneSize.Height / 3))
+                    ZoneR = New Rectangle(CInt(m_PictureRect.Width / 100 * WidthPercent), CInt((m_PictureRect.Height / 100 * HeightPercent)) + 50, m_PictureViewZoneSize.Width, CInt(m_PictureViewZoneSize.Height / 3))
                     g.FillRectangle(m_BackColorHeader, ZoneR)
 
                     'Zone-No + Größe im Header anzeigen
                     sizeText = New SizeF()
                     sizeText = g.MeasureString(Zone.No, m_Font)
                     ' m_StdStringFormat centres the text, so x is the middle of the box.
-                    g.DrawString(Zone.No, m_Font12, m_BrushTextZoneName, ZoneR.X + ZoneR.Width / Double.Parse(2), ZoneR.Y, m_StdStringFormat)
+                    g.DrawString(Zone.No, m_FontZoneNo, m_BrushTextZoneName, ZoneR.X + ZoneR.Width / 2, ZoneR.Y, m_StdStringFormat)
 
                     'Aktuellwert zeichnen
-                    xpos = ZoneR.X + ZoneR.Width / Double.Parse(2)
-                    ypos = ZoneR.Y + m_PictureViewZoneSize.Height / Double.Parse(3)
+                    xpos = ZoneR.X + ZoneR.Width / 2
+                    ypos = ZoneR.Y + m_PictureViewZoneSize.Height / 3
 
                     'Sensorcheck
                     If Not Zone.hasSensorError Then
@@ -397,10 +392,10 @@ Public Class SellatorPictureView
                     'Sollwert zeichnen
                     sizeText = New SizeF()
                     sizeText = g.MeasureString(Zone.TempSetPointDisplay.ToString("##0"), m_Font)
-                    xpos = ZoneR.X + ZoneR.Width / Double.Parse(2)
+                    xpos = ZoneR.X + ZoneR.Width / 2
                     ' The box has three rows: header at 0, actual value at 1/3, and setpoint
                     ' at 2/3 + 1 of the box height. For a 45 px box that is 0, 15 and 31.
-                    ypos = ZoneR.Y + m_PictureViewZoneSize.Height / Double.Parse(3) * 2 + 1
+                    ypos = ZoneR.Y + m_PictureViewZoneSize.Height / 3 * 2 + 1
 
                     ' A parallel zone shows "P" and its partner number instead of a setpoint,
                     ' and this wins over manual mode.
@@ -434,10 +429,10 @@ Public Class SellatorPictureView
                         Dim ZonePictureLocation As Zone.ZonePictureLocation = Zone.GetPictureLocation(m_ActualPictureNo)
 
                         If ZonePictureLocation.islocated Then
-                            If e.X >= m_PictureRect.Width / Double.Parse(100) * ZonePictureLocation.WidthPercent And _
-                                e.X <= m_PictureRect.Width / Double.Parse(100) * ZonePictureLocation.WidthPercent + m_PictureViewZoneSize.Width And _
-                                e.Y - 50 >= m_PictureRect.Height / Double.Parse(100) * ZonePictureLocation.HeightPercent And _
-                                e.Y - 50 <= m_PictureRect.Height / Double.Parse(100) * ZonePictureLocation.HeightPercent + m_PictureViewZoneSize.Height Then
+                            If e.X >= m_PictureRect.Width / 100 * ZonePictureLocation.WidthPercent And _
+                                e.X <= m_PictureRect.Width / 100 * ZonePictureLocation.WidthPercent + m_PictureViewZoneSize.Width And _
+                                e.Y - 50 >= m_PictureRect.Height / 100 * ZonePictureLocation.HeightPercent And _
+                                e.Y - 50 <= m_PictureRect.Height / 100 * ZonePictureLocation.HeightPercent + m_PictureViewZoneSize.Height Then
 
                                 'Zone ist im Bereich -> kann verschoben werden
                                 m_ActualMovedZoneNo = Zone.No
@@ -451,8 +446,8 @@ Public Class SellatorPictureView
                 ' The pointer becomes the box centre. With box width 60, rectangle width 240
                 ' and X 150, this gives (150 - 30) / 240 * 100 = 50 %. Values are clamped to
                 ' 0..98, so at 98 % the box can reach past the right edge.
-                m_TempWidthPercent = CInt(((e.X - m_PictureViewZoneSize.Width / Double.Parse(2)) / m_PictureRect.Width) * Double.Parse(100))
-                m_TempHeightPercent = CInt(((e.Y - 50 - m_PictureViewZoneSize.Height / Double.Parse(2)) / m_PictureRect.Height) * Double.Parse(100))
+                m_TempWidthPercent = CInt(((e.X - m_PictureViewZoneSize.Width / 2) / m_PictureRect.Width) * 100)
+                m_TempHeightPercent = CInt(((e.Y - 50 - m_PictureViewZoneSize.Height / 2) / m_PictureRect.Height) * 100)
 
                 'Grenzen einhalten
                 If m_TempWidthPercent < 0 Then m_TempWidthPercent = 0
@@ -501,10 +496,10 @@ Public Class SellatorPictureView
                         Dim ZonePictureLocation As Zone.ZonePictureLocation = Zone.GetPictureLocation(m_ActualPictureNo)
 
                         If ZonePictureLocation.islocated Then
-                            If e.X >= m_PictureRect.Width / Double.Parse(100) * ZonePictureLocation.WidthPercent And _
-                                e.X <= m_PictureRect.Width / Double.Parse(100) * ZonePictureLocation.WidthPercent + m_PictureViewZoneSize.Width And _
-                                e.Y - 50 >= m_PictureRect.Height / Double.Parse(100) * ZonePictureLocation.HeightPercent And _
-                                e.Y - 50 <= m_PictureRect.Height / Double.Parse(100) * ZonePictureLocation.HeightPercent + m_PictureViewZoneSize.Height Then
+                            If e.X >= m_PictureRect.Width / 100 * ZonePictureLocation.WidthPercent And _
+                                e.X <= m_PictureRect.Width / 100 * ZonePictureLocation.WidthPercent + m_PictureViewZoneSize.Width And _
+                                e.Y - 50 >= m_PictureRect.Height / 100 * ZonePictureLocation.HeightPercent And _
+                                e.Y - 50 <= m_PictureRect.Height / 100 * ZonePictureLocation.HeightPercent + m_PictureViewZoneSize.Height Then
 
                                 RaiseEvent ZoneClick(Zone)
                                 Exit For
@@ -533,7 +528,7 @@ Public Class SellatorPictureView
 
         'Fonts
         m_Font = New Font("Arial", 10, FontStyle.Bold)
-        m_Font12 = New Font("Arial", 10, FontStyle.Bold)
+        m_FontZoneNo = New Font("Arial", 10, FontStyle.Bold)
         m_Font10 = New Font("Arial", 10, FontStyle.Bold)
         m_Font8 = New Font("Arial", 8, FontStyle.Bold)
 

@@ -531,12 +531,10 @@ Public Class SellatorTempWriter
         Dim ValueTemp As Double
         Dim AuxTemp As Double
 
-        Dim gcr As Rectangle
-        gcr = cr
-
+        
         CalculateTempBounds(MinTemp, MaxTemp, GraphicStartSecond, GraphicEndSecond)
 
-        g.FillRectangle(m_BackBrush, gcr)
+        g.FillRectangle(m_BackBrush, cr)
 
         P = GetScreenPoint(m_AxisLeftStart.X, m_AxisLeftStart.Y)
         LastPC = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y)
@@ -586,9 +584,9 @@ Public Class SellatorTempWriter
 
                 For I As Integer = 0 To 9
                     AuxTemp = MinTemp - (MinTemp Mod CalculatedAxisDistance) + (I * CalculatedAxisDistance)
-                    Dim CurrentXPosInPixel As Integer = (YHeight / 10) * I
-                    P = GetScreenPoint(m_AxisLeftStart.X, m_AxisLeftStart.Y + CurrentXPosInPixel)
-                    LastPC = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentXPosInPixel)
+                    Dim CurrentYPosInPixel As Integer = (YHeight / 10) * I
+                    P = GetScreenPoint(m_AxisLeftStart.X, m_AxisLeftStart.Y + CurrentYPosInPixel)
+                    LastPC = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentYPosInPixel)
                     DrawDottedLine(P.X, P.Y, LastPC.X, LastPC.Y, m_PenHelpLine, g)
                     Dim FontSize As SizeF = g.MeasureString(AuxTemp.ToString, m_FontAxis)
                     g.DrawString(AuxTemp.ToString, m_FontAxis, m_BruchAxis, P.X - FontSize.Width - 1, P.Y - 4)
@@ -599,9 +597,9 @@ Public Class SellatorTempWriter
                 ' them.
                 If m_GraphicMode = eGraphicMode.gmDetails AndAlso m_Tool.GetZoneByNo(m_FocusZone).ZoneTyp <> SellatorBase.eZoneTyp.ztMonitoring Then
                     For I As Integer = 10 To 90 Step 10
-                        Dim CurrentXPosInPixel As Integer = (YHeight / 100) * I
-                        P = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentXPosInPixel)
-                        LastPC = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentXPosInPixel)
+                        Dim CurrentYPosInPixel As Integer = (YHeight / 100) * I
+                        P = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentYPosInPixel)
+                        LastPC = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentYPosInPixel)
                         Dim FontSize As SizeF = g.MeasureString(I.ToString, m_FontAxis)
                         g.DrawString(I.ToString, m_FontAxis, m_BrushY2Axis, P.X + FontSize.Width / 2, P.Y - 4)
                     Next
@@ -615,9 +613,9 @@ Public Class SellatorTempWriter
 
                 For I As Integer = 0 To 9
                     AuxTemp = MinTemp - (MinTemp Mod CalculatedAxisDistance) + (I * CalculatedAxisDistance)
-                    Dim CurrentXPosInPixel As Integer = (YHeight / 10) * I
-                    P = GetScreenPoint(m_AxisLeftStart.X, m_AxisLeftStart.Y + CurrentXPosInPixel)
-                    LastPC = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentXPosInPixel)
+                    Dim CurrentYPosInPixel As Integer = (YHeight / 10) * I
+                    P = GetScreenPoint(m_AxisLeftStart.X, m_AxisLeftStart.Y + CurrentYPosInPixel)
+                    LastPC = GetScreenPoint(ClientRectangleCopy.Width - m_BorderRight, m_AxisLeftStart.Y + CurrentYPosInPixel)
                     DrawDottedLine(P.X, P.Y, LastPC.X, LastPC.Y, m_PenHelpLine, g)
                     Dim FontSize As SizeF = g.MeasureString(AuxTemp.ToString, m_FontAxis)
                     g.DrawString(AuxTemp.ToString, m_FontAxis, m_BruchAxis, P.X - FontSize.Width - 1, P.Y - 4)
@@ -664,8 +662,8 @@ Public Class SellatorTempWriter
                         m_PenCurves(Curve).Width = 2
                     End If
 
-                    Dim NewXPos As Double = Double.NaN
-                    Dim NewYPos As Double = Double.NaN
+                    Dim LastXPos As Double = Double.NaN
+                    Dim LastYPos As Double = Double.NaN
                     Dim OldVisible As Boolean = False
 
                     ' Starting one second before the window gives XPos 0, so the curve reaches the
@@ -693,10 +691,10 @@ Public Class SellatorTempWriter
                                 ' A segment is kept when either end is inside the plot, and
                                 ' MoveToBounds moves the outside end along the segment onto the
                                 ' top or bottom edge. The first point after a gap only seeds
-                                ' NewXPos and NewYPos.
-                                If Not (Double.IsNaN(NewXPos) Or Double.IsNaN(NewYPos) Or Double.IsNaN(XPos) Or Double.IsNaN(YPos)) AndAlso (NewVisible Or OldVisible) Then
-                                    If Not NewVisible Then MoveToBounds(XPos, YPos, NewXPos, NewYPos, YHeight, True)
-                                    If Not OldVisible Then MoveToBounds(XPos, YPos, NewXPos, NewYPos, YHeight, False)
+                                ' LastXPos and LastYPos.
+                                If Not (Double.IsNaN(LastXPos) Or Double.IsNaN(LastYPos) Or Double.IsNaN(XPos) Or Double.IsNaN(YPos)) AndAlso (NewVisible Or OldVisible) Then
+                                    If Not NewVisible Then MoveToBounds(XPos, YPos, LastXPos, LastYPos, YHeight, True)
+                                    If Not OldVisible Then MoveToBounds(XPos, YPos, LastXPos, LastYPos, YHeight, False)
 
                                     P = GetScreenPoint(m_AxisLeftStart.X + XPos, m_AxisLeftStart.Y + YPos)
                                     TempPoints.Add(P)
@@ -704,13 +702,13 @@ Public Class SellatorTempWriter
                                 End If
 
                                 OldVisible = NewVisible
-                                NewXPos = XPos
-                                NewYPos = YPos
+                                LastXPos = XPos
+                                LastYPos = YPos
                             End If
 
                         Else
-                            NewXPos = Double.NaN
-                            NewYPos = Double.NaN
+                            LastXPos = Double.NaN
+                            LastYPos = Double.NaN
                             OldVisible = False
                         End If
                     Next
@@ -774,7 +772,7 @@ Public Class SellatorTempWriter
 
                 g.DrawString(clsMain.Base.Language.GetText("colTempActual", "T-ist") & " [" & clsMain.Base.SystemSettings.TempUnitString & "]", m_FontMenu, m_BrushCurves(0), m_AxisLeftStart.X + (Diff / 6) * 1, m_BorderTop / 2)
                 If Not CurveZone.hasSensorError Then
-                    g.DrawString(CurveZone.TempActualValueDisplay.ToString("##0").ToString(), m_FontMenu, m_BruchAxis, m_AxisLeftStart.X + (Diff / 6) * 1, m_BorderTop + 5)
+                    g.DrawString(CurveZone.TempActualValueDisplay.ToString("##0"), m_FontMenu, m_BruchAxis, m_AxisLeftStart.X + (Diff / 6) * 1, m_BorderTop + 5)
                 Else
                     g.DrawString("---", m_FontMenu, m_BruchAxis, m_AxisLeftStart.X + (Diff / 6) * 1, m_BorderTop + 5)
                 End If
@@ -1153,7 +1151,7 @@ Public Class SellatorTempWriter
         End Select
     End Sub
 
-    Private Sub m_GraficScrollBar_ValueChanged(sender As Object, e As EventArgs) Handles m_TimeScrollBar.ValueChanged
+    Private Sub m_TimeScrollBar_ValueChanged(sender As Object, e As EventArgs) Handles m_TimeScrollBar.ValueChanged
         Invalidate()
     End Sub
 
