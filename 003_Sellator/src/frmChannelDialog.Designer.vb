@@ -54,7 +54,7 @@ Partial Class frmChannelDialog
         Me.PictureBox_Absolute = New System.Windows.Forms.PictureBox
         Me.PictureBox_Relative = New System.Windows.Forms.PictureBox
         Me.LabUnit5 = New SellatorLabel
-        Me.SellatorButton1 = New SellatorButton
+        Me.btnOnOff = New SellatorButton
         Me.LabUnit4 = New SellatorLabel
         Me.LabUnit3 = New SellatorLabel
         Me.LabUnit2 = New SellatorLabel
@@ -424,7 +424,7 @@ Partial Class frmChannelDialog
         Me.panSetting.Controls.Add(Me.btnExit)
         Me.panSetting.Controls.Add(Me.btnEnter)
         Me.panSetting.Controls.Add(Me.LabUnit5)
-        Me.panSetting.Controls.Add(Me.SellatorButton1)
+        Me.panSetting.Controls.Add(Me.btnOnOff)
         Me.panSetting.Controls.Add(Me.LabUnit4)
         Me.panSetting.Controls.Add(Me.LabUnit3)
         Me.panSetting.Controls.Add(Me.LabUnit2)
@@ -502,24 +502,24 @@ Partial Class frmChannelDialog
         Me.LabUnit5.TabIndex = 33
         Me.LabUnit5.Text = "... 5"
         '
-        'SellatorButton1
+        'btnOnOff
         '
-        Me.SellatorButton1.ButtonType = SellatorButton.eButtonType.btBigEmpty
-        Me.SellatorButton1.Checked = False
-        Me.SellatorButton1.ClickDelay = 0
-        Me.SellatorButton1.DesignTimeVisible = 0
-        Me.SellatorButton1.DesktopCompatible = 0
-        Me.SellatorButton1.Font = New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Bold)
-        Me.SellatorButton1.Location = New System.Drawing.Point(15, 167)
-        Me.SellatorButton1.Name = "SellatorButton1"
-        Me.SellatorButton1.SendStartCurrentMeasurementEvent = False
-        Me.SellatorButton1.Size = New System.Drawing.Size(125, 48)
-        Me.SellatorButton1.TabIndex = 17
-        Me.SellatorButton1.Tag = "btnOnOff"
-        Me.SellatorButton1.Text = "On/Off"
-        Me.SellatorButton1.UserActiveImage = Nothing
-        Me.SellatorButton1.UserDisableImage = Nothing
-        Me.SellatorButton1.UserPassivImage = Nothing
+        Me.btnOnOff.ButtonType = SellatorButton.eButtonType.btBigEmpty
+        Me.btnOnOff.Checked = False
+        Me.btnOnOff.ClickDelay = 0
+        Me.btnOnOff.DesignTimeVisible = 0
+        Me.btnOnOff.DesktopCompatible = 0
+        Me.btnOnOff.Font = New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Bold)
+        Me.btnOnOff.Location = New System.Drawing.Point(15, 167)
+        Me.btnOnOff.Name = "btnOnOff"
+        Me.btnOnOff.SendStartCurrentMeasurementEvent = False
+        Me.btnOnOff.Size = New System.Drawing.Size(125, 48)
+        Me.btnOnOff.TabIndex = 17
+        Me.btnOnOff.Tag = "btnOnOff"
+        Me.btnOnOff.Text = "On/Off"
+        Me.btnOnOff.UserActiveImage = Nothing
+        Me.btnOnOff.UserDisableImage = Nothing
+        Me.btnOnOff.UserPassivImage = Nothing
         '
         'LabUnit4
         '
@@ -791,7 +791,7 @@ Partial Class frmChannelDialog
     Friend WithEvents LabUnit1 As SellatorLabel
     Friend WithEvents btnCopy As SellatorButton
     Friend WithEvents btnPaste As SellatorButton
-    Friend WithEvents SellatorButton1 As SellatorButton
+    Friend WithEvents btnOnOff As SellatorButton
     Friend WithEvents btnValveClose As SellatorButton
     Friend WithEvents PictureBox_Relative As System.Windows.Forms.PictureBox
     Friend WithEvents PictureBox_Absolute As System.Windows.Forms.PictureBox

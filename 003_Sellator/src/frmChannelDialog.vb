@@ -577,13 +577,13 @@ Partial Public Class frmChannelDialog
         Next
         btnPaste.Enabled = setActive And m_CopyButtonStatus
         If clsMain.Base.Tools.ActiveTool.NVSChannels(m_ActualChannelNo - 1).DialogTemp.IsActive Then
-            SellatorButton1.Text = clsMain.Base.Language.GetText("btnDeactivate", "Deaktivieren")
+            btnOnOff.Text = clsMain.Base.Language.GetText("btnDeactivate", "Deaktivieren")
         Else
-            SellatorButton1.Text = clsMain.Base.Language.GetText("btnActivate", "Aktivieren")
+            btnOnOff.Text = clsMain.Base.Language.GetText("btnActivate", "Aktivieren")
         End If
     End Sub
 
-    Private Sub SellatorButton1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SellatorButton1.Click
+    Private Sub btnOnOff_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOnOff.Click
         ' Only the temp flag changes here. The channel itself takes the flag on OK.
         clsMain.Base.Tools.ActiveTool.NVSChannels(m_ActualChannelNo - 1).DialogTemp.IsActive = Not clsMain.Base.Tools.ActiveTool.NVSChannels(m_ActualChannelNo - 1).DialogTemp.IsActive
         Me.SetActive(clsMain.Base.Tools.ActiveTool.NVSChannels(m_ActualChannelNo - 1).DialogTemp.IsActive)

@@ -107,11 +107,11 @@ Public Class frmChannelSettings
         Sellator.Base.Tools.ActiveTool.DmsData.ApplySecondaryToPrimaryDialogDisplaySettings()
     End Sub
 
-    Private Sub btnExit2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
+    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         Me.Close()
     End Sub
 
-    Private Sub btnEnter2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnter.Click
+    Private Sub btnEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnter.Click
         m_DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

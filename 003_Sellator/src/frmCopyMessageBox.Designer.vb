@@ -26,7 +26,7 @@ Partial Class frmCopyMessageBox
         Me.btnNo = New SellatorButton()
         Me.btnCancel = New SellatorButton()
         Me.btnYes = New SellatorButton()
-        Me.Label1 = New SellatorLabel()
+        Me.labMessage = New SellatorLabel()
         Me.HeaderMsgBox = New SellatorHeader()
         Me.chkOverrideAllFiles = New SellatorCheckBox()
         Me.labOverrideAllFiles = New SellatorLabel()
@@ -81,15 +81,15 @@ Partial Class frmCopyMessageBox
         Me.btnYes.UserDisableImage = Nothing
         Me.btnYes.UserPassivImage = Nothing
         '
-        'Label1
+        'labMessage
         '
-        Me.Label1.Font = New System.Drawing.Font("Arial", 14.0!, System.Drawing.FontStyle.Bold)
-        Me.Label1.ForeColor = System.Drawing.Color.White
-        Me.Label1.Location = New System.Drawing.Point(29, 47)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(477, 63)
-        Me.Label1.Text = "Message Line 1" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Message Line 2" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
-        Me.Label1.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.labMessage.Font = New System.Drawing.Font("Arial", 14.0!, System.Drawing.FontStyle.Bold)
+        Me.labMessage.ForeColor = System.Drawing.Color.White
+        Me.labMessage.Location = New System.Drawing.Point(29, 47)
+        Me.labMessage.Name = "labMessage"
+        Me.labMessage.Size = New System.Drawing.Size(477, 63)
+        Me.labMessage.Text = "Message Line 1" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Message Line 2" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
+        Me.labMessage.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
         'HeaderMsgBox
         '
@@ -129,7 +129,7 @@ Partial Class frmCopyMessageBox
         Me.Controls.Add(Me.btnNo)
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnYes)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.labMessage)
         Me.Controls.Add(Me.HeaderMsgBox)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Name = "frmCopyMessageBox"
@@ -139,7 +139,7 @@ Partial Class frmCopyMessageBox
     Friend WithEvents btnNo As Sellator.SellatorButton
     Friend WithEvents btnCancel As Sellator.SellatorButton
     Friend WithEvents btnYes As Sellator.SellatorButton
-    Friend WithEvents Label1 As Sellator.SellatorLabel
+    Friend WithEvents labMessage As Sellator.SellatorLabel
     Friend WithEvents HeaderMsgBox As Sellator.SellatorHeader
     Friend WithEvents chkOverrideAllFiles As Sellator.SellatorCheckBox
     Friend WithEvents labOverrideAllFiles As Sellator.SellatorLabel

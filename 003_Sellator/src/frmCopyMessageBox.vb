@@ -16,8 +16,8 @@ Public Class frmCopyMessageBox
             .Location = New System.Drawing.Point(CInt(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width / 2 - Me.Width / 2), CInt(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height / 2 - Me.Height / 2))
         End With
         HeaderMsgBox.Text = Caption
-        Label1.Text = String.Format(clsMain.Base.Language.GetText("msgToolExist", "Werkzeug {0} existiert bereits."), Filename)
-        With Label1
+        labMessage.Text = String.Format(clsMain.Base.Language.GetText("msgToolExist", "Werkzeug {0} existiert bereits."), Filename)
+        With labMessage
             .Text = .Text & Chr(13) + Chr(10) & clsMain.Base.Language.GetText("msgToolExistOverrideQuestion", "Überschreiben?")
         End With
         ' Blocks until a button handler calls Close.

@@ -328,12 +328,12 @@ Public Class frmDMSSettings
         Me.Close()
     End Sub
 
-    Private Sub SellatorButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLeft.Click
+    Private Sub btnLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLeft.Click
         m_CurrentPage -= 1
         CheckButtons()
     End Sub
 
-    Private Sub SellatorButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRight.Click
+    Private Sub btnRight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRight.Click
         m_CurrentPage += 1
         CheckButtons()
     End Sub
@@ -342,7 +342,7 @@ Public Class frmDMSSettings
     ''' This runs on every Activated, including the return from a channel settings dialog, so the
     ''' layout follows the current DialogChannelCount.
     ''' </summary>
-    Private Sub frmDMSSettings_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmDMSSettings_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         AdaptLayout()
         CheckButtons()
     End Sub

@@ -3,7 +3,7 @@ Public Class frmDiagDetails
     Private m_Zone As Zone
 
 
-    Private Sub btnExit_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
+    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         ' The result is kept in this field, and the return value of ShowDialog is not used.
         m_DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Close()

@@ -48,7 +48,7 @@ Public Class frmDiagnosticDialog
         End If
     End Sub
 
-    Private Sub SellatorButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDefaultTool.Click
+    Private Sub btnDefaultTool_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDefaultTool.Click
         clsMain.Base.Tools.ActiveTool = clsMain.Base.Tools.GetLocalToolByFilename(clsMain.Base.Tools.DeviceDefaultToolFileName)
 
         m_frmMain.HandleToolSwitch()

@@ -23,11 +23,11 @@ Partial Class frmExtraInformation
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.SellatorHeader1 = New Sellator.SellatorHeader()
-        Me.SellatorButton1 = New Sellator.SellatorButton()
+        Me.btnEnter = New Sellator.SellatorButton()
         Me.SellatorLabel1 = New Sellator.SellatorLabel()
-        Me.lstAdvanced1 = New System.Windows.Forms.ListBox()
-        Me.lstAdvanced2 = New System.Windows.Forms.ListBox()
-        Me.SellatorButton2 = New Sellator.SellatorButton()
+        Me.lstAdvancedNames = New System.Windows.Forms.ListBox()
+        Me.lstAdvancedValues = New System.Windows.Forms.ListBox()
+        Me.btnExportAll = New Sellator.SellatorButton()
         Me.btnAll = New Sellator.SellatorButton()
         Me.btnOperation = New Sellator.SellatorButton()
         Me.btnHardware = New Sellator.SellatorButton()
@@ -36,7 +36,7 @@ Partial Class frmExtraInformation
         Me.btnMed = New Sellator.SellatorButton()
         Me.btnHigh = New Sellator.SellatorButton()
         Me.btnAllSeverity = New Sellator.SellatorButton()
-        Me.SellatorButton3 = New Sellator.SellatorButton()
+        Me.btnExportShown = New Sellator.SellatorButton()
         Me.SuspendLayout()
         '
         'SellatorHeader1
@@ -47,21 +47,21 @@ Partial Class frmExtraInformation
         Me.SellatorHeader1.Size = New System.Drawing.Size(771, 35)
         Me.SellatorHeader1.Text = "SellatorHeader1"
         '
-        'SellatorButton1
+        'btnEnter
         '
-        Me.SellatorButton1.ButtonType = Sellator.SellatorButton.eButtonType.btSmallEmpty
-        Me.SellatorButton1.Checked = False
-        Me.SellatorButton1.ClickDelay = 0
-        Me.SellatorButton1.DesignTimeVisible = 0
-        Me.SellatorButton1.DesktopCompatible = 0
-        Me.SellatorButton1.Location = New System.Drawing.Point(706, 394)
-        Me.SellatorButton1.Name = "SellatorButton1"
-        Me.SellatorButton1.SendStartCurrentMeasurementEvent = False
-        Me.SellatorButton1.Size = New System.Drawing.Size(60, 60)
-        Me.SellatorButton1.Text = "Enter"
-        Me.SellatorButton1.UserActiveImage = Nothing
-        Me.SellatorButton1.UserDisableImage = Nothing
-        Me.SellatorButton1.UserPassivImage = Nothing
+        Me.btnEnter.ButtonType = Sellator.SellatorButton.eButtonType.btSmallEmpty
+        Me.btnEnter.Checked = False
+        Me.btnEnter.ClickDelay = 0
+        Me.btnEnter.DesignTimeVisible = 0
+        Me.btnEnter.DesktopCompatible = 0
+        Me.btnEnter.Location = New System.Drawing.Point(706, 394)
+        Me.btnEnter.Name = "btnEnter"
+        Me.btnEnter.SendStartCurrentMeasurementEvent = False
+        Me.btnEnter.Size = New System.Drawing.Size(60, 60)
+        Me.btnEnter.Text = "Enter"
+        Me.btnEnter.UserActiveImage = Nothing
+        Me.btnEnter.UserDisableImage = Nothing
+        Me.btnEnter.UserPassivImage = Nothing
         '
         'SellatorLabel1
         '
@@ -72,33 +72,33 @@ Partial Class frmExtraInformation
         Me.SellatorLabel1.Size = New System.Drawing.Size(183, 22)
         Me.SellatorLabel1.Text = "Sondereinstellungen"
         '
-        'lstAdvanced1
+        'lstAdvancedNames
         '
-        Me.lstAdvanced1.Location = New System.Drawing.Point(642, 67)
-        Me.lstAdvanced1.Name = "lstAdvanced1"
-        Me.lstAdvanced1.Size = New System.Drawing.Size(47, 213)
+        Me.lstAdvancedNames.Location = New System.Drawing.Point(642, 67)
+        Me.lstAdvancedNames.Name = "lstAdvancedNames"
+        Me.lstAdvancedNames.Size = New System.Drawing.Size(47, 213)
         '
-        'lstAdvanced2
+        'lstAdvancedValues
         '
-        Me.lstAdvanced2.Location = New System.Drawing.Point(695, 67)
-        Me.lstAdvanced2.Name = "lstAdvanced2"
-        Me.lstAdvanced2.Size = New System.Drawing.Size(35, 213)
+        Me.lstAdvancedValues.Location = New System.Drawing.Point(695, 67)
+        Me.lstAdvancedValues.Name = "lstAdvancedValues"
+        Me.lstAdvancedValues.Size = New System.Drawing.Size(35, 213)
         '
-        'SellatorButton2
+        'btnExportAll
         '
-        Me.SellatorButton2.ButtonType = Sellator.SellatorButton.eButtonType.btBigEmpty
-        Me.SellatorButton2.Checked = False
-        Me.SellatorButton2.ClickDelay = 0
-        Me.SellatorButton2.DesignTimeVisible = 0
-        Me.SellatorButton2.DesktopCompatible = 0
-        Me.SellatorButton2.Location = New System.Drawing.Point(642, 340)
-        Me.SellatorButton2.Name = "SellatorButton2"
-        Me.SellatorButton2.SendStartCurrentMeasurementEvent = False
-        Me.SellatorButton2.Size = New System.Drawing.Size(125, 48)
-        Me.SellatorButton2.Text = "Export All"
-        Me.SellatorButton2.UserActiveImage = Nothing
-        Me.SellatorButton2.UserDisableImage = Nothing
-        Me.SellatorButton2.UserPassivImage = Nothing
+        Me.btnExportAll.ButtonType = Sellator.SellatorButton.eButtonType.btBigEmpty
+        Me.btnExportAll.Checked = False
+        Me.btnExportAll.ClickDelay = 0
+        Me.btnExportAll.DesignTimeVisible = 0
+        Me.btnExportAll.DesktopCompatible = 0
+        Me.btnExportAll.Location = New System.Drawing.Point(642, 340)
+        Me.btnExportAll.Name = "btnExportAll"
+        Me.btnExportAll.SendStartCurrentMeasurementEvent = False
+        Me.btnExportAll.Size = New System.Drawing.Size(125, 48)
+        Me.btnExportAll.Text = "Export All"
+        Me.btnExportAll.UserActiveImage = Nothing
+        Me.btnExportAll.UserDisableImage = Nothing
+        Me.btnExportAll.UserPassivImage = Nothing
         '
         'btnAll
         '
@@ -219,21 +219,21 @@ Partial Class frmExtraInformation
         Me.btnAllSeverity.UserDisableImage = Nothing
         Me.btnAllSeverity.UserPassivImage = Nothing
         '
-        'SellatorButton3
+        'btnExportShown
         '
-        Me.SellatorButton3.ButtonType = Sellator.SellatorButton.eButtonType.btBigEmpty
-        Me.SellatorButton3.Checked = False
-        Me.SellatorButton3.ClickDelay = 0
-        Me.SellatorButton3.DesignTimeVisible = 0
-        Me.SellatorButton3.DesktopCompatible = 0
-        Me.SellatorButton3.Location = New System.Drawing.Point(642, 286)
-        Me.SellatorButton3.Name = "SellatorButton3"
-        Me.SellatorButton3.SendStartCurrentMeasurementEvent = False
-        Me.SellatorButton3.Size = New System.Drawing.Size(125, 48)
-        Me.SellatorButton3.Text = "Export Shown"
-        Me.SellatorButton3.UserActiveImage = Nothing
-        Me.SellatorButton3.UserDisableImage = Nothing
-        Me.SellatorButton3.UserPassivImage = Nothing
+        Me.btnExportShown.ButtonType = Sellator.SellatorButton.eButtonType.btBigEmpty
+        Me.btnExportShown.Checked = False
+        Me.btnExportShown.ClickDelay = 0
+        Me.btnExportShown.DesignTimeVisible = 0
+        Me.btnExportShown.DesktopCompatible = 0
+        Me.btnExportShown.Location = New System.Drawing.Point(642, 286)
+        Me.btnExportShown.Name = "btnExportShown"
+        Me.btnExportShown.SendStartCurrentMeasurementEvent = False
+        Me.btnExportShown.Size = New System.Drawing.Size(125, 48)
+        Me.btnExportShown.Text = "Export Shown"
+        Me.btnExportShown.UserActiveImage = Nothing
+        Me.btnExportShown.UserDisableImage = Nothing
+        Me.btnExportShown.UserPassivImage = Nothing
         '
         'frmExtraInformation
         '
@@ -242,7 +242,7 @@ Partial Class frmExtraInformation
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(31, Byte), Integer), CType(CType(70, Byte), Integer), CType(CType(125, Byte), Integer))
         Me.ClientSize = New System.Drawing.Size(778, 466)
         Me.ControlBox = False
-        Me.Controls.Add(Me.SellatorButton3)
+        Me.Controls.Add(Me.btnExportShown)
         Me.Controls.Add(Me.btnMed)
         Me.Controls.Add(Me.btnHigh)
         Me.Controls.Add(Me.btnAllSeverity)
@@ -251,11 +251,11 @@ Partial Class frmExtraInformation
         Me.Controls.Add(Me.btnHardware)
         Me.Controls.Add(Me.btnOperation)
         Me.Controls.Add(Me.btnAll)
-        Me.Controls.Add(Me.SellatorButton2)
-        Me.Controls.Add(Me.lstAdvanced2)
-        Me.Controls.Add(Me.lstAdvanced1)
+        Me.Controls.Add(Me.btnExportAll)
+        Me.Controls.Add(Me.lstAdvancedValues)
+        Me.Controls.Add(Me.lstAdvancedNames)
         Me.Controls.Add(Me.SellatorLabel1)
-        Me.Controls.Add(Me.SellatorButton1)
+        Me.Controls.Add(Me.btnEnter)
         Me.Controls.Add(Me.SellatorHeader1)
         Me.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Bold)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
@@ -265,11 +265,11 @@ Partial Class frmExtraInformation
 
     End Sub
     Friend WithEvents SellatorHeader1 As SellatorHeader
-    Friend WithEvents SellatorButton1 As Sellator.SellatorButton
+    Friend WithEvents btnEnter As Sellator.SellatorButton
     Friend WithEvents SellatorLabel1 As Sellator.SellatorLabel
-    Friend WithEvents lstAdvanced1 As System.Windows.Forms.ListBox
-    Friend WithEvents lstAdvanced2 As System.Windows.Forms.ListBox
-    Friend WithEvents SellatorButton2 As Sellator.SellatorButton
+    Friend WithEvents lstAdvancedNames As System.Windows.Forms.ListBox
+    Friend WithEvents lstAdvancedValues As System.Windows.Forms.ListBox
+    Friend WithEvents btnExportAll As Sellator.SellatorButton
     Friend WithEvents btnAll As Sellator.SellatorButton
     Friend WithEvents btnOperation As Sellator.SellatorButton
     Friend WithEvents btnHardware As Sellator.SellatorButton
@@ -278,5 +278,5 @@ Partial Class frmExtraInformation
     Friend WithEvents btnMed As Sellator.SellatorButton
     Friend WithEvents btnHigh As Sellator.SellatorButton
     Friend WithEvents btnAllSeverity As Sellator.SellatorButton
-    Friend WithEvents SellatorButton3 As Sellator.SellatorButton
+    Friend WithEvents btnExportShown As Sellator.SellatorButton
 End Class

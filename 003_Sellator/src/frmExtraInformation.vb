@@ -8,8 +8,8 @@ Public Class frmExtraInformation
 
         ' Hintergrundfarbe in Listview anpassen
         lstLog.BackColor = System.Drawing.SystemColors.Control
-        lstAdvanced1.BackColor = System.Drawing.SystemColors.Control
-        lstAdvanced2.BackColor = System.Drawing.SystemColors.Control
+        lstAdvancedNames.BackColor = System.Drawing.SystemColors.Control
+        lstAdvancedValues.BackColor = System.Drawing.SystemColors.Control
 
 
         ' Centres the form on the primary screen. For example, an 800x480 screen and this 778x466
@@ -32,22 +32,22 @@ Public Class frmExtraInformation
 
         ' An empty settings array shows "None" in both lists, so neither is left blank.
         If Settings.Count = 0 Then
-            Me.lstAdvanced1.Items.Add("None")
-            Me.lstAdvanced2.Items.Add("None")
+            Me.lstAdvancedNames.Items.Add("None")
+            Me.lstAdvancedValues.Items.Add("None")
         Else
             For Each SettingBlock As String() In Settings
                 Try
                     ' The two lists are filled row by row, so row n of each belongs to the same
                     ' setting.
-                    Me.lstAdvanced1.Items.Add(SettingBlock(0))
-                    Me.lstAdvanced2.Items.Add(SettingBlock(1))
+                    Me.lstAdvancedNames.Items.Add(SettingBlock(0))
+                    Me.lstAdvancedValues.Items.Add(SettingBlock(1))
                 Catch ex As Exception
                 End Try
             Next
         End If
     End Sub
 
-    Private Sub SellatorButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SellatorButton1.Click
+    Private Sub btnEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnter.Click
         Me.Close()
     End Sub
 
@@ -101,7 +101,7 @@ Public Class frmExtraInformation
         Me.selectedCategorie = CentralLog.eCategory.ExternalInterface
     End Sub
 
-    Private Sub SellatorButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SellatorButton2.Click
+    Private Sub btnExportAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExportAll.Click
 
         If clsMain.Base.isUSBStickAvailable Then
             Dim writer As IO.TextWriter = Nothing
@@ -136,7 +136,7 @@ Public Class frmExtraInformation
         Me.selectedSeverity = CentralLog.eSeverity.High
     End Sub
 
-    Private Sub SellatorButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SellatorButton3.Click
+    Private Sub btnExportShown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExportShown.Click
         If clsMain.Base.isUSBStickAvailable Then
             Dim writer As IO.TextWriter = Nothing
             Try

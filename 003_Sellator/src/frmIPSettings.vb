@@ -485,9 +485,9 @@ Public Class frmIPSettings
     End Sub
 
     ''' <summary>
-    ''' Start button click event
+    ''' Enter button click event
     ''' </summary>
-    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnter.Click
+    Private Sub btnEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnter.Click
         ' Must be set before Close, because the calling Show function reads m_DialogResult as soon
         ' as ShowDialog returns.
         m_DialogResult = Windows.Forms.DialogResult.OK
@@ -724,7 +724,7 @@ Public Class frmIPSettings
     ''' <summary>
     ''' Click event of button Reset
     ''' </summary>
-    Private Sub SellatorButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
+    Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
         txtIPPart1.Text = 0
         txtIPPart2.Text = 0
         txtIPPart3.Text = 0

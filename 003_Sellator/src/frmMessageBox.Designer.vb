@@ -20,7 +20,7 @@ Partial Class frmMessageBox
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.HeaderMsgBox = New Sellator.SellatorHeader
-        Me.Label1 = New Sellator.SellatorLabel
+        Me.labMessage = New Sellator.SellatorLabel
         Me.btnYes = New Sellator.SellatorButton
         Me.btnOK = New Sellator.SellatorButton
         Me.btnNo = New Sellator.SellatorButton
@@ -36,15 +36,15 @@ Partial Class frmMessageBox
         Me.HeaderMsgBox.TabIndex = 0
         Me.HeaderMsgBox.Text = "MessageBoxTitel"
         '
-        'Label1
+        'labMessage
         '
-        Me.Label1.Font = New System.Drawing.Font("Arial", 14.0!, System.Drawing.FontStyle.Bold)
-        Me.Label1.ForeColor = System.Drawing.Color.White
-        Me.Label1.Location = New System.Drawing.Point(13, 47)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(477, 48)
-        Me.Label1.Text = "Message Line 1" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Message Line 2" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
-        Me.Label1.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.labMessage.Font = New System.Drawing.Font("Arial", 14.0!, System.Drawing.FontStyle.Bold)
+        Me.labMessage.ForeColor = System.Drawing.Color.White
+        Me.labMessage.Location = New System.Drawing.Point(13, 47)
+        Me.labMessage.Name = "labMessage"
+        Me.labMessage.Size = New System.Drawing.Size(477, 48)
+        Me.labMessage.Text = "Message Line 1" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Message Line 2" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
+        Me.labMessage.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
         'btnYes
         '
@@ -114,14 +114,14 @@ Partial Class frmMessageBox
         Me.Controls.Add(Me.btnNo)
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.btnYes)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.labMessage)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Name = "frmMessageBox"
         Me.ResumeLayout(False)
 
     End Sub
     Friend WithEvents HeaderMsgBox As SellatorHeader
-    Friend WithEvents Label1 As SellatorLabel
+    Friend WithEvents labMessage As SellatorLabel
     Friend WithEvents btnYes As SellatorButton
     Friend WithEvents btnOK As SellatorButton
     Friend WithEvents btnNo As SellatorButton

@@ -12,7 +12,7 @@ Public Class frmMessageBox
         Me.Height = btnOK.Top + btnOK.Height + 6
         Me.Location = New Point((Screen.PrimaryScreen.Bounds.Width / 2) - (Me.Width / 2), (Screen.PrimaryScreen.Bounds.Height / 2) - (Me.Height / 2))
         HeaderMsgBox.Text = Caption
-        Label1.Text = MessageText
+        labMessage.Text = MessageText
         Select Case Buttons
             Case Windows.Forms.MessageBoxButtons.AbortRetryIgnore
                 btnYes.Visible = False
@@ -20,7 +20,7 @@ Public Class frmMessageBox
                 btnOK.Visible = False
                 ' With every button hidden, the text takes the freed space, e.g. 173 - 47 - 6 =
                 ' 120 pixels high.
-                Label1.Height = Me.Height - Label1.Top - 6
+                labMessage.Height = Me.Height - labMessage.Top - 6
                 ' This mode has no buttons and closes itself with OK after the timer interval.
                 TimerAutoClose.Enabled = True
             Case Windows.Forms.MessageBoxButtons.OK

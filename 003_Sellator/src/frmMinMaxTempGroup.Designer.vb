@@ -19,7 +19,7 @@ Partial Class frmMinMaxTempGroup
     'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.HeaderDiagDetails = New Sellator.SellatorHeader
+        Me.HeaderMinMaxTempGroup = New Sellator.SellatorHeader
         Me.btnEnter = New Sellator.SellatorButton
         Me.btnExit = New Sellator.SellatorButton
         Me.txtMinMaxTempLower = New Sellator.SellatorInputLabel
@@ -31,14 +31,14 @@ Partial Class frmMinMaxTempGroup
         Me.labRateLevelBorder = New Sellator.SellatorLabel
         Me.SuspendLayout()
         '
-        'HeaderDiagDetails
+        'HeaderMinMaxTempGroup
         '
-        Me.HeaderDiagDetails.GroupText = ""
-        Me.HeaderDiagDetails.Location = New System.Drawing.Point(3, 3)
-        Me.HeaderDiagDetails.Name = "HeaderDiagDetails"
-        Me.HeaderDiagDetails.Size = New System.Drawing.Size(382, 35)
-        Me.HeaderDiagDetails.Tag = ""
-        Me.HeaderDiagDetails.Text = "###"
+        Me.HeaderMinMaxTempGroup.GroupText = ""
+        Me.HeaderMinMaxTempGroup.Location = New System.Drawing.Point(3, 3)
+        Me.HeaderMinMaxTempGroup.Name = "HeaderMinMaxTempGroup"
+        Me.HeaderMinMaxTempGroup.Size = New System.Drawing.Size(382, 35)
+        Me.HeaderMinMaxTempGroup.Tag = ""
+        Me.HeaderMinMaxTempGroup.Text = "###"
         '
         'btnEnter
         '
@@ -181,7 +181,7 @@ Partial Class frmMinMaxTempGroup
         Me.Controls.Add(Me.labMinMaxUpper)
         Me.Controls.Add(Me.btnEnter)
         Me.Controls.Add(Me.btnExit)
-        Me.Controls.Add(Me.HeaderDiagDetails)
+        Me.Controls.Add(Me.HeaderMinMaxTempGroup)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -189,7 +189,7 @@ Partial Class frmMinMaxTempGroup
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents HeaderDiagDetails As SellatorHeader
+    Friend WithEvents HeaderMinMaxTempGroup As SellatorHeader
     Friend WithEvents btnEnter As SellatorButton
     Friend WithEvents btnExit As SellatorButton
     Friend WithEvents txtMinMaxTempLower As SellatorInputLabel

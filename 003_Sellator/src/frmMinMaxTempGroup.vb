@@ -1,7 +1,7 @@
 Public Class frmMinMaxTempGroup
     Dim m_DialogResult As System.Windows.Forms.DialogResult
 
-    Private Sub btnExit_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
+    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         m_DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Close()
     End Sub
@@ -18,7 +18,7 @@ Public Class frmMinMaxTempGroup
             Me.Location = New Point((Screen.PrimaryScreen.Bounds.Width / 2) - (Me.Width / 2), (Screen.PrimaryScreen.Bounds.Height / 2) - (Me.Height / 2))
         End With
 
-        Me.HeaderDiagDetails.Text = clsMain.Base.Language.GetText("ZoneDialogGroup", "Gruppe") & " " & g.Name
+        Me.HeaderMinMaxTempGroup.Text = clsMain.Base.Language.GetText("ZoneDialogGroup", "Gruppe") & " " & g.Name
 
         clsMain.Base.Language.TranslateForm(Me)
 

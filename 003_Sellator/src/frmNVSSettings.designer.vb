@@ -34,7 +34,7 @@ Partial Class frmNVSSettings
         Me.cmbNVSType = New Sellator.SellatorComboBox
         Me.txtWaySensorLenght = New Sellator.SellatorInputLabel
         Me.txtChannelCount = New Sellator.SellatorInputLabel
-        Me.SellatorHeader1 = New Sellator.SellatorHeader
+        Me.HeaderNVSSettings = New Sellator.SellatorHeader
         Me.SuspendLayout()
         '
         'labCycleTime
@@ -181,14 +181,14 @@ Partial Class frmNVSSettings
         Me.txtChannelCount.TabIndex = 8
         Me.txtChannelCount.ZeroAlias = ""
         '
-        'SellatorHeader1
+        'HeaderNVSSettings
         '
-        Me.SellatorHeader1.GroupText = ""
-        Me.SellatorHeader1.Location = New System.Drawing.Point(3, 3)
-        Me.SellatorHeader1.Name = "SellatorHeader1"
-        Me.SellatorHeader1.Size = New System.Drawing.Size(652, 35)
-        Me.SellatorHeader1.TabIndex = 12
-        Me.SellatorHeader1.Text = "NVS Einstellungen"
+        Me.HeaderNVSSettings.GroupText = ""
+        Me.HeaderNVSSettings.Location = New System.Drawing.Point(3, 3)
+        Me.HeaderNVSSettings.Name = "HeaderNVSSettings"
+        Me.HeaderNVSSettings.Size = New System.Drawing.Size(652, 35)
+        Me.HeaderNVSSettings.TabIndex = 12
+        Me.HeaderNVSSettings.Text = "NVS Einstellungen"
         '
         'frmNVSSettings
         '
@@ -208,14 +208,14 @@ Partial Class frmNVSSettings
         Me.Controls.Add(Me.labChannelCount)
         Me.Controls.Add(Me.labNVSSeconds)
         Me.Controls.Add(Me.labNVSmm)
-        Me.Controls.Add(Me.SellatorHeader1)
+        Me.Controls.Add(Me.HeaderNVSSettings)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Name = "frmNVSSettings"
         Me.Text = "frmNVSSettings"
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents SellatorHeader1 As Sellator.SellatorHeader
+    Friend WithEvents HeaderNVSSettings As Sellator.SellatorHeader
     Friend WithEvents txtCycleTime As Sellator.SellatorInputLabel
     Friend WithEvents cmbNVSType As Sellator.SellatorComboBox
     Friend WithEvents labCycleTime As Sellator.SellatorLabel

@@ -45,7 +45,7 @@ Public Class frmNVSSettings
     Public Function ShowNVSDialog() As Integer
         clsMain.Base.Language.TranslateForm(Me)
 
-        SellatorHeader1.Text = clsMain.Base.Language.GetText("labNVSSettings", "NVS Einstellungen")
+        HeaderNVSSettings.Text = clsMain.Base.Language.GetText("labNVSSettings", "NVS Einstellungen")
 
         ' Centred on the primary screen and shifted 75 px down, using the height from before the
         ' shrink below. With a 1024x768 screen and a 659x225 form: X = 182, Y = 346.

@@ -22,25 +22,25 @@ Partial Class frmPannelSelect
     'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.SellatorHeader1 = New SellatorHeader()
+        Me.panTiles = New System.Windows.Forms.Panel()
+        Me.HeaderPannelSelect = New SellatorHeader()
         Me.SuspendLayout()
         '
-        'Panel1
+        'panTiles
         '
-        Me.Panel1.Location = New System.Drawing.Point(12, 44)
-        Me.Panel1.Name = "Panel1"
-        Me.Panel1.Size = New System.Drawing.Size(662, 348)
-        Me.Panel1.Visible = False
+        Me.panTiles.Location = New System.Drawing.Point(12, 44)
+        Me.panTiles.Name = "panTiles"
+        Me.panTiles.Size = New System.Drawing.Size(662, 348)
+        Me.panTiles.Visible = False
         '
-        'SellatorHeader1
+        'HeaderPannelSelect
         '
-        Me.SellatorHeader1.GroupText = ""
-        Me.SellatorHeader1.Location = New System.Drawing.Point(3, 3)
-        Me.SellatorHeader1.Name = "SellatorHeader1"
-        Me.SellatorHeader1.Size = New System.Drawing.Size(674, 35)
-        Me.SellatorHeader1.TabIndex = 0
-        Me.SellatorHeader1.Text = "Schnellauswahl"
+        Me.HeaderPannelSelect.GroupText = ""
+        Me.HeaderPannelSelect.Location = New System.Drawing.Point(3, 3)
+        Me.HeaderPannelSelect.Name = "HeaderPannelSelect"
+        Me.HeaderPannelSelect.Size = New System.Drawing.Size(674, 35)
+        Me.HeaderPannelSelect.TabIndex = 0
+        Me.HeaderPannelSelect.Text = "Schnellauswahl"
         '
         'frmPannelSelect
         '
@@ -48,14 +48,14 @@ Partial Class frmPannelSelect
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(31, Byte), Integer), CType(CType(70, Byte), Integer), CType(CType(125, Byte), Integer))
         Me.ClientSize = New System.Drawing.Size(681, 406)
         Me.ControlBox = False
-        Me.Controls.Add(Me.SellatorHeader1)
-        Me.Controls.Add(Me.Panel1)
+        Me.Controls.Add(Me.HeaderPannelSelect)
+        Me.Controls.Add(Me.panTiles)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Name = "frmPannelSelect"
         Me.Text = "frmPannelSelect"
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents Panel1 As System.Windows.Forms.Panel
-    Friend WithEvents SellatorHeader1 As SellatorHeader
+    Friend WithEvents panTiles As System.Windows.Forms.Panel
+    Friend WithEvents HeaderPannelSelect As SellatorHeader
 End Class

@@ -2,14 +2,14 @@ Partial Class frmPannelSelect
 
     ''' <summary>
     ''' PanelSize is the size of the main panel whose views the tiles stand for: each tile keeps its
-    ''' proportions and fits into one of the 4 x 2 boxes of Panel1. Grid, box, diagnosis and
+    ''' proportions and fits into one of the 4 x 2 boxes of panTiles. Grid, box, diagnosis and
     ''' temperature writer are shown; RefreshPannels adds NVS and DMS. The dialog closes by itself
     ''' after 10 seconds without a tap.
     ''' </summary>
     Public Sub New(ByVal PanelSize As Size)
         InitializeComponent()
 
-        BoxSize = New Size(Panel1.Width \ 4, Panel1.Height \ 2)
+        BoxSize = New Size(panTiles.Width \ 4, panTiles.Height \ 2)
         Dim Scale As Double = Math.Min((BoxSize.Width - 10) / PanelSize.Width, (BoxSize.Height - 10) / PanelSize.Height)
         TargetSize = New Size(CInt(PanelSize.Width * Scale), CInt(PanelSize.Height * Scale))
 

@@ -34,10 +34,10 @@ Public Class frmPannelSelect
         g.Clear(Me.BackColor)
         For cnt As Integer = 0 To BoxCount - 1
             ' Each tile is centred in its BoxSize cell, offset by half the size difference,
-            ' relative to Panel1.
+            ' relative to panTiles.
             Dim box As New Rectangle( _
-                (cnt Mod 4) * BoxSize.Width + ((BoxSize.Width - TargetSize.Width) / 2) + Panel1.Left, _
-                (cnt \ 4) * BoxSize.Height + ((BoxSize.Height - TargetSize.Height) / 2) + Panel1.Top, _
+                (cnt Mod 4) * BoxSize.Width + ((BoxSize.Width - TargetSize.Width) / 2) + panTiles.Left, _
+                (cnt \ 4) * BoxSize.Height + ((BoxSize.Height - TargetSize.Height) / 2) + panTiles.Top, _
                 TargetSize.Width, _
                 TargetSize.Height)
 
@@ -66,9 +66,9 @@ Public Class frmPannelSelect
     End Sub
 
     Private Sub frmPannelSelect_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
-        Dim nX As Integer = (e.X - Panel1.Left) \ BoxSize.Width
-        Dim nY As Integer = (e.Y - Panel1.Top) \ BoxSize.Height
-        If e.X < Panel1.Left OrElse e.Y < Panel1.Top Then
+        Dim nX As Integer = (e.X - panTiles.Left) \ BoxSize.Width
+        Dim nY As Integer = (e.Y - panTiles.Top) \ BoxSize.Height
+        If e.X < panTiles.Left OrElse e.Y < panTiles.Top Then
             nY = -1
             nX = 0
         End If
@@ -113,7 +113,7 @@ Public Class frmPannelSelect
         Me.Location = New Point( _
             System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width / 2 - Me.Width / 2, _
             System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height / 2 - Me.Height / 2)
-        SellatorHeader1.Text = clsMain.Base.Language.GetText("labPannelSellect", "Schnellauswahl")
+        HeaderPannelSelect.Text = clsMain.Base.Language.GetText("labPannelSellect", "Schnellauswahl")
         Me.Invalidate()
         ' This blocks until a tap or the timer closes the form.
         Me.ShowDialog()

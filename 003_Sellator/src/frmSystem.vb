@@ -451,7 +451,7 @@ Public Class frmSystem
         End Select
     End Sub
 
-    Private Sub FoceToolServerChanged(ByVal Sender As Object, ByVal NewSelectedIndex As System.Int32) Handles cmbForceToolServer.SelectedIndexChanged
+    Private Sub cmbForceToolServer_SelectedIndexChanged(ByVal Sender As Object, ByVal NewSelectedIndex As System.Int32) Handles cmbForceToolServer.SelectedIndexChanged
         CHeckToolServerButton()
     End Sub
 
@@ -721,7 +721,7 @@ Public Class frmSystem
     ''' Wired to btnNVSIPSet. It stores the NVS address locally and restarts the server on it
     ''' without contacting the device.
     ''' </summary>
-    Private Sub btnDMSSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNVSIPSet.Click
+    Private Sub btnNVSIPSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNVSIPSet.Click
         Dim frmIPSets As New frmIPSettings
         Dim ip As String = ""
         Dim subn As String = ""
@@ -838,7 +838,7 @@ Public Class frmSystem
 
     End Sub
 
-    Private Sub btnSetServerGateway_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetServer.Click
+    Private Sub btnSetServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetServer.Click
         Dim ip As String
         Dim frmIPSets As New frmIPSettings
         ip = Base.SystemSettings.ToolServerIP

@@ -770,7 +770,7 @@ Public Class frmToolManagement
         If Me.chkImportAll.Visible And Me.chkImportAll.Enabled Then Me.chkImportAll.Checked = False
     End Sub
 
-    Private Sub btnHelp_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
+    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         ShowHelpBox(eHelpTyp.htToolManagement)
     End Sub
 

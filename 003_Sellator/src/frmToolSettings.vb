@@ -29,7 +29,7 @@ Public Class frmToolSettings
             .ItemAdd(clsMain.Base.Language.GetText("optHeatupTypZoneSynchronisation", "Synchronisiert (Zonen)"))
             .ItemAdd(clsMain.Base.Language.GetText("optHeatupTypGroupHeatupForward", "Aufheizfolge (Gruppen)"))
         End With
-        ' Item order must match Tool.eNVSType and the index tests in cmbNVSType_Click: 0 and 2 are
+        ' Item order must match Tool.eNVSType and the index tests in m_NVSSettings_NVSTypeIndexChanged: 0 and 2 are
         ' time based, 1 and 3 way based.
         With m_NVSSettings.cmbNVSType
             .ItemAdd(clsMain.Base.Language.GetText("labNVSTimeNoLimitContact", "Zeit (ohne Endlagen Kontakte)"))
@@ -399,7 +399,7 @@ Public Class frmToolSettings
         ' Acts on m_Tool at once; Exit does not undo it here.
         m_Tool.ResetZoneValues()
     End Sub
-    Private Sub cmbNVSType_Click(ByVal sender As System.Object, ByVal e As Integer) Handles m_NVSSettings.NVSTypeIndexChanged
+    Private Sub m_NVSSettings_NVSTypeIndexChanged(ByVal sender As System.Object, ByVal e As Integer) Handles m_NVSSettings.NVSTypeIndexChanged
         If m_showReadOnly Then
             m_NVSSettings.txtWaySensorLenght.Enabled = False
             m_NVSSettings.txtCycleTime.Enabled = False
@@ -436,7 +436,7 @@ Public Class frmToolSettings
     Private Sub EnableNVSButtons(ByVal showNVSButtons As Boolean)
         If showNVSButtons Then
             ' Reuses the type handler to set the field visibility for the current type.
-            cmbNVSType_Click(Nothing, 0)
+            m_NVSSettings_NVSTypeIndexChanged(Nothing, 0)
             m_NVSSettings.cmbNVSType.Visible = True
             m_NVSSettings.labNVSType.Visible = True
         Else
@@ -452,11 +452,11 @@ Public Class frmToolSettings
         End If
     End Sub
 
-    Private Sub txtChannelCount_ValueChanged(ByVal NewValue As Double) Handles m_NVSSettings.NVSChannelCountChanged
+    Private Sub m_NVSSettings_NVSChannelCountChanged(ByVal NewValue As Double) Handles m_NVSSettings.NVSChannelCountChanged
         EnableNVSButtons(NewValue > 0)
     End Sub
 
-    Private Sub SellatorButton1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDMS.Click
+    Private Sub btnDMS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDMS.Click
         ' Cancel restores stored DMS values. The cycle time is shared with the NVS dialog, so it
         ' is copied across either way.
         If m_DMSSettings.ShowDMSBoxDialog(m_showReadOnly) <> Windows.Forms.DialogResult.OK Then Call ResetDMSValues()

@@ -118,8 +118,8 @@ Public Class DialogTests
                                           Using TelroZoFixture.Answer(Of frmExtraInformation)(Sub(x)
                                                                                    TelroZoFixture.Pump(Function() x.lstLog.Items.Count > 0, 3)
                                                                                    shown = x.lstLog.Items.Count
-                                                                                   TelroZoFixture.Press(x.SellatorButton2)
-                                                                                   TelroZoFixture.Press(x.SellatorButton1)
+                                                                                   TelroZoFixture.Press(x.btnExportAll)
+                                                                                   TelroZoFixture.Press(x.btnEnter)
                                                                                End Sub)
                                               Digits(f.NumericKeyboard, "1231231")
                                           End Using
