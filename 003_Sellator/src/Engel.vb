@@ -80,10 +80,10 @@ Public Class Engel
                     With Base.Tools.ActiveTool.Zones(.ZoneNo - 1)
                         ' A current warning is passed on only with a nonzero current set
                         ' point, RunModeDuration above 10 and no adaption running.
-                        Dim NewTempWarningStatus As Boolean = (.CurrentSetPoint <> 0 And .isCurrentWarning = True And .RunModeDuration > 10 And .isAdaptionInProcess(False) = False)
+                        Dim CurrentWarningStatus As Boolean = (.CurrentSetPoint <> 0 And .isCurrentWarning = True And .RunModeDuration > 10 And .isAdaptionInProcess(False) = False)
                         ' Status is refreshed for every existing zone, whatever the request
                         ' type.
-                        ZR.UpdateZoneStatus(.isActiv, .hasSensorError, NewTempWarningStatus, .isTempWarning)
+                        ZR.UpdateZoneStatus(.isActiv, .hasSensorError, CurrentWarningStatus, .isTempWarning)
                     End With
 
                 Else

@@ -181,15 +181,13 @@ Public Module clsMain
         Dim dirToolMaster As IO.DirectoryInfo
         Dim dirToolStandard As IO.DirectoryInfo
         Dim fi As IO.FileInfo
-        Dim velrafenToolRamFileNmae As String
+        Dim DeviceDefaultToolPath As String
         Dim NewTools As Integer
 
         Dim fiFlagDoMasterClear As IO.FileInfo
-        Dim a As System.AppDomain
 
         Threading.Thread.CurrentThread.Name = "MainUIThread"
-        a = AppDomain.CurrentDomain
-        AddHandler a.UnhandledException, AddressOf GeneralErrorHandler
+        AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf GeneralErrorHandler
 
         clsMain.IsDesignTime = False
         ' The forms are laid out for the panel's 800 x 600 screen and scaled to the screen at hand.
@@ -353,9 +351,9 @@ Public Module clsMain
             ' the controller type and the hardware diagnosis the zones read.
             Base.Hardware = New DRV_TR4_CB1(Base.SystemSettings.SlaveIp)
             Base.ControllerType = Base.Hardware.ControllerTyp
-            velrafenToolRamFileNmae = IO.Path.Combine(dirToolStandard.FullName, Base.Tools.DeviceDefaultToolFileName)
+            DeviceDefaultToolPath = IO.Path.Combine(dirToolStandard.FullName, Base.Tools.DeviceDefaultToolFileName)
             ' The device default tool file is removed before the V1 import runs.
-            If IO.File.Exists(velrafenToolRamFileNmae) Then IO.File.Delete((velrafenToolRamFileNmae))
+            If IO.File.Exists(DeviceDefaultToolPath) Then IO.File.Delete((DeviceDefaultToolPath))
 
             NewTools = Base.Tools.ImportV1Tools
             ' With no moulds imported, only the init message is shown and no V1Update flag is

@@ -250,7 +250,7 @@ Partial Public Class frmChannelDialog
 
             'update anzeige
             SetDisplayValues()
-            m_NVSCtrl_HandleChange()
+            HandleValueChange()
             SetActive(.NVSChannels(m_ActualChannelNo - 1).DialogTemp.IsActive)
         End With
         SetDisplayValues()
@@ -356,7 +356,7 @@ Partial Public Class frmChannelDialog
             If sellatorON.Value = -1 Then sellatorON.Value = 0
         Next
         'Durchführen der Maskenlogic
-        m_NVSCtrl_HandleChange()
+        HandleValueChange()
     End Sub
 
     Private Sub btnEnter_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnEnter.Click
@@ -381,42 +381,42 @@ Partial Public Class frmChannelDialog
     Private Function CheckValues() As Integer
         Dim set_off As Decimal
         Dim set_on As Decimal
-        Dim ExecuteError As Double
-        Dim GoodBadStart As Boolean
+        Dim MaxValueSoFar As Double
+        Dim isEndReached As Boolean
         ' Geladene Werte abrufen
         GetDisplayValue()
 
         ' Werte prüfen
         ' 1. Wert 0- next
         ' 2. prüfen ob daten ist
-        ExecuteError = 0
-        GoodBadStart = False
+        MaxValueSoFar = 0
+        isEndReached = False
 
         For Ind = 1 To 5
             set_on = m_CurrentValues(((Ind - 1) * 2))
             set_off = m_CurrentValues(((Ind - 1) * 2) + 1)
 
-            If GoodBadStart And set_on > 0 Then Return 2
+            If isEndReached And set_on > 0 Then Return 2
 
-            If set_on > ExecuteError Then
-                ExecuteError = set_on
+            If set_on > MaxValueSoFar Then
+                MaxValueSoFar = set_on
             ElseIf (set_on = (-1) And Ind = 1) Then
-                ExecuteError = (-1)
+                MaxValueSoFar = (-1)
             ElseIf set_on = 0 Then
-                GoodBadStart = True
+                isEndReached = True
             Else
                 'On Überschritten
                 Return 2
             End If
 
-            If GoodBadStart And set_off <> 0 Then Return 2
+            If isEndReached And set_off <> 0 Then Return 2
 
             If set_off = 0 Then
-                GoodBadStart = True
-            ElseIf set_off > 0 And GoodBadStart Then
+                isEndReached = True
+            ElseIf set_off > 0 And isEndReached Then
                 Return 2
-            ElseIf set_off > ExecuteError Then
-                ExecuteError = set_off
+            ElseIf set_off > MaxValueSoFar Then
+                MaxValueSoFar = set_off
             Else
                 'OFF Überschritten
                 Return 2
@@ -425,7 +425,7 @@ Partial Public Class frmChannelDialog
         Return 0
     End Function
 
-    Private Sub m_NVSCtrl_HandleChange() Handles txtON1.ValueChanged, txtOFF1.ValueChanged, txtOFF2.ValueChanged, txtON2.ValueChanged, txtOFF3.ValueChanged, txtON3.ValueChanged, txtOFF4.ValueChanged, txtON4.ValueChanged, txtOFF5.ValueChanged, txtON5.ValueChanged
+    Private Sub HandleValueChange() Handles txtON1.ValueChanged, txtOFF1.ValueChanged, txtOFF2.ValueChanged, txtON2.ValueChanged, txtOFF3.ValueChanged, txtON3.ValueChanged, txtOFF4.ValueChanged, txtON4.ValueChanged, txtOFF5.ValueChanged, txtON5.ValueChanged
         Dim sellatorON As SellatorInputLabel
         Dim sellatorOFF As SellatorInputLabel
         Dim currentValue As Double = 0
@@ -535,9 +535,7 @@ Partial Public Class frmChannelDialog
 
     Private Sub btnCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCopy.Click
         GetDisplayValue()
-        Dim valresult As Integer
-        valresult = CheckValues()
-        Select Case valresult
+        Select Case CheckValues()
             Case 0  'Alles OK
             Case 1  ' Checkerror ok
                 clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgChangesInChannel", "Es wurden automatische Anpassungen an dern Werten druchgeführt." & vbCrLf & "Bitte überprüfen und erneut bestätigen"), clsMain.Base.Language.GetText("HeaderNVS", "NVS Steuerung"), MessageBoxButtons.AbortRetryIgnore)

@@ -138,7 +138,7 @@ Public Class frmDMSSettings
         Dim BoxLast As Integer
         Dim BoxFirst As Integer
         Dim RefZoneName As String
-        Dim AlarmSource As String
+        Dim SensitivityText As String
 
         ' Collect relevand data
         With clsMain.Base.Tools.ActiveTool.DmsData
@@ -150,7 +150,7 @@ Public Class frmDMSSettings
             i = 0
             For BoxIndex As Integer = (m_CurrentPage * m_BoxesPerPage) To BoxLast
                 RefZoneName = "-"
-                AlarmSource = .DialogChannels(BoxIndex).PrimaryDialogSettings.Sensitivity.ToString & " pC/bar"
+                SensitivityText = .DialogChannels(BoxIndex).PrimaryDialogSettings.Sensitivity.ToString & " pC/bar"
                 ' RefZoneNo is 1-based. A value of 0 or one beyond the zone count keeps the "-"
                 ' placeholder.
                 If .DialogChannels(BoxIndex).PrimaryDialogSettings.RefZoneNo > 0 And _
@@ -164,7 +164,7 @@ Public Class frmDMSSettings
                 End If
                 PaintBox(graphics, i, clsMain.Base.Tools.ActiveTool.DmsData.DialogChannels(BoxIndex).No.ToString, _
                     RefZoneName, _
-                    AlarmSource, _
+                    SensitivityText, _
                     IIf((BoxIndex Mod 2 = 0) Or True, BrushPartBottonOK, BrushPartBottonWarning), _
                     BrushBackground)
                 i += 1
@@ -227,7 +227,7 @@ Public Class frmDMSSettings
         Dim Col As Integer = -1
         Dim Row As Integer = -1
         Dim MouseRelXY As Point
-        Dim Cntr As frmChannelSettings
+        Dim ChannelSettingsDialog As frmChannelSettings
         Dim ChannelNo As Integer
 
         ' get Col/Row out of MousePosition
@@ -261,8 +261,8 @@ Public Class frmDMSSettings
             ' Clicks on empty cells after the last channel open nothing.
             If ChannelNo <= clsMain.Base.Tools.ActiveTool.DmsData.DialogChannelCount Then
                 ' Now we can show the settings-dialog
-                Cntr = New frmChannelSettings
-                If Cntr.ShowChannelSettingDialog(ChannelNo, m_ShowReadonly) = Windows.Forms.DialogResult.OK Then
+                ChannelSettingsDialog = New frmChannelSettings
+                If ChannelSettingsDialog.ShowChannelSettingDialog(ChannelNo, m_ShowReadonly) = Windows.Forms.DialogResult.OK Then
                     ' The change flag is set only when the channel dialog returned OK.
                     ' ShowDMSBoxDialog uses it to decide whether to reset.
                     m_ChangesMade = True
@@ -313,7 +313,7 @@ Public Class frmDMSSettings
 
     End Sub
     Private BrushBackground As New SolidBrush(Color.DarkGray)
-    Private BrushPartTop As New SolidBrush(Color.FromArgb(CType(CType(31, Byte), Integer), CType(CType(70, Byte), Integer), CType(CType(125, Byte), Integer)))
+    Private BrushPartTop As New SolidBrush(Color.FromArgb(31, 70, 125))
     Private BrushPartBottonOK As New SolidBrush(Color.Yellow)
     Private BrushPartBottonWarning As New SolidBrush(Color.Red)
     Private BrushText As New SolidBrush(Color.Black)

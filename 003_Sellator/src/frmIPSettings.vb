@@ -551,8 +551,8 @@ Public Class frmIPSettings
         m_IPArray = newIp
         m_SubnetArray = newSubnet
 
-        Dim newIp1 As String
-        Dim newSubnet1 As String
+        Dim editedIp As String
+        Dim editedSubnet As String
 
         ' With a single entry the combo box is not used and SelectionStrings may be Nothing. With
         ' more entries SelectionStrings must hold one caption per array entry, and For Each over
@@ -586,18 +586,18 @@ Public Class frmIPSettings
         Me.ShowDialog()
 
         If m_DialogResult = Windows.Forms.DialogResult.OK Then
-            newIp1 = txtIPPart1.Text & "." & txtIPPart2.Text & "." & txtIPPart3.Text & "." & txtIPPart4.Text
-            newSubnet1 = txtSubNetPart1.Text & "." & txtSubNetPart2.Text & "." & txtSubNetPart3.Text & "." & txtSubNetPart4.Text
+            editedIp = txtIPPart1.Text & "." & txtIPPart2.Text & "." & txtIPPart3.Text & "." & txtIPPart4.Text
+            editedSubnet = txtSubNetPart1.Text & "." & txtSubNetPart2.Text & "." & txtSubNetPart3.Text & "." & txtSubNetPart4.Text
 
             If newIp.Length = 1 Then
-                m_IPArray(0) = newIp1
-                m_SubnetArray(0) = newSubnet1
+                m_IPArray(0) = editedIp
+                m_SubnetArray(0) = editedSubnet
             Else
                 ' Writes the last shown entry back through the ByRef parameter, so the caller
                 ' knows which computer was edited.
                 SelectedIndex = cmbDMS.SelectedIndex
-                m_IPArray(SelectedIndex) = newIp1
-                m_SubnetArray(SelectedIndex) = newSubnet1
+                m_IPArray(SelectedIndex) = editedIp
+                m_SubnetArray(SelectedIndex) = editedSubnet
             End If
 
             ' These are the same references the parameters already held. The assignment only makes

@@ -4,7 +4,7 @@ Public Class frmMessageBox
     Private m_AlwaysTop As Boolean = False
     Private AlreadyActive As Boolean = False
 
-    Private Sub PrepaerMessageBox(ByVal Caption As String, ByVal MessageText As String, ByVal Buttons As System.Windows.Forms.MessageBoxButtons)
+    Private Sub PrepareMessageBox(ByVal Caption As String, ByVal MessageText As String, ByVal Buttons As System.Windows.Forms.MessageBoxButtons)
         btnNo.Text = clsMain.Base.Language.GetText("btnNo", "Nein")
         btnYes.Text = clsMain.Base.Language.GetText("btnYes", "Ja")
         ' Fits the form to the bottom of the buttons plus a 6 pixel margin, e.g. 107 + 60 + 6 =
@@ -44,7 +44,7 @@ Public Class frmMessageBox
         ' A call made while this dialog is already showing returns OK without showing anything.
         If AlreadyActive = False Then
             AlreadyActive = True
-            PrepaerMessageBox(Caption, MessageText, Windows.Forms.MessageBoxButtons.AbortRetryIgnore)
+            PrepareMessageBox(Caption, MessageText, Windows.Forms.MessageBoxButtons.AbortRetryIgnore)
             ShowMessageBox(Caption, MessageText, Windows.Forms.MessageBoxButtons.AbortRetryIgnore)
             AlreadyActive = False
         End If
@@ -52,13 +52,13 @@ Public Class frmMessageBox
     End Function
 
     Public Function ShowMessageBox(ByVal Caption As String, ByVal MessageText As String, ByVal Buttons As System.Windows.Forms.MessageBoxButtons) As Windows.Forms.DialogResult
-        PrepaerMessageBox(Caption, MessageText, Buttons)
+        PrepareMessageBox(Caption, MessageText, Buttons)
         ShowDialog()
         Return m_DialogResult
     End Function
 
     Public Function ShowMessageBoxLong(ByVal Caption As String, ByVal MessageText As String, ByVal Buttons As System.Windows.Forms.MessageBoxButtons) As Windows.Forms.DialogResult
-        PrepaerMessageBox(Caption, MessageText, Buttons)
+        PrepareMessageBox(Caption, MessageText, Buttons)
         ' Not modal, so this returns before any choice and gives the result stored earlier, None
         ' if nothing was chosen yet.
         Show()

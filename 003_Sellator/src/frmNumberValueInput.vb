@@ -85,7 +85,7 @@ Public Class frmNumberValueInput
 
         ' This runs after Cancel as well, so Value holds the keypad's value whatever the result;
         ' callers must check the returned result before using it.
-        m_Value = CDbl(NumericKeyboard.Value)
+        m_Value = NumericKeyboard.Value
 
         Return m_DialogResult
     End Function

@@ -146,7 +146,7 @@ Public Class frmSystem
             Next
         End With
 
-        ' Index 1 (never) disables btnSetServer in CHeckToolServerButton.
+        ' NoToolServer (never) disables btnSetServer in CHeckToolServerButton.
         With cmbForceToolServer
             .ItemAdd(Base.Language.GetText("optToolServerOptional", "Optional"))
             .ItemAdd(Base.Language.GetText("optToolServerNever", "Deaktiviert"))
@@ -237,7 +237,7 @@ Public Class frmSystem
             cmbSettingsEthernet.SelectedItem = .ProtocolSettingsEthernet
 
             'Die Settings Combo Box aktualisieren
-            Dim isSerialSerialSettingsSet As Boolean = False
+            Dim isSerialSettingsSet As Boolean = False
             ' The stored serial setting is selected only if the chosen protocol still offers it.
             ' Otherwise its first setting string is used, so a stale string is never shown as
             ' selected.
@@ -245,10 +245,10 @@ Public Class frmSystem
                 Dim Protocol As IProtocol = cmbProtocolsSerial.SelectedItem
                 For Each liStr As String In Protocol.PossibleSettingStrings
                     If liStr = .ProtocolSettingsSerial Then
-                        isSerialSerialSettingsSet = True
+                        isSerialSettingsSet = True
                     End If
                 Next
-                If isSerialSerialSettingsSet Then
+                If isSerialSettingsSet Then
                     cmbSettingsSerial.SelectedItem = .ProtocolSettingsSerial
                 Else
                     cmbSettingsSerial.SelectedItem = Protocol.PossibleSettingStrings(0)
@@ -313,13 +313,12 @@ Public Class frmSystem
                 'Festlegen, welche steuerungsrelevante Einstellung für einen Start verwendet wird.
                 .FirstDisplayZoneNo = 1
                 ' Both values are reset to 1 first so that only the field of the active protocol
-                ' carries the entry. The literal 2 and 3 are combo indexes and must agree with
-                ' Protocols.eProtocols.Koax and ModbusRTU as used in CheckFirstZoneNoEntry.
+                ' carries the entry.
                 .DeviceID = 1
                 Select Case cmbProtocolsSerial.SelectedIndex
-                    Case 2  'RKL / Koax
+                    Case Protocols.eProtocols.Koax  'RKL / Koax
                         .DeviceID = txtFirstZoneNo.Text
-                    Case 3  'ModbusRTU
+                    Case Protocols.eProtocols.ModbusRTU
                         If cmbSettingsSerial.SelectedIndex = 1 Then 'Slave
                             .FirstDisplayZoneNo = txtFirstZoneNo.Text
                         End If
@@ -416,7 +415,7 @@ Public Class frmSystem
     End Sub
 
     Private Sub CHeckToolServerButton()
-        btnSetServer.Enabled = (Me.cmbForceToolServer.SelectedIndex <> 1)
+        btnSetServer.Enabled = (Me.cmbForceToolServer.SelectedIndex <> SellatorBase.eForceToolServer.NoToolServer)
     End Sub
 
     ''' <summary>
@@ -659,21 +658,21 @@ Public Class frmSystem
             ' Every caption without "Moxa", including "Import FTP Set", takes the Modbus FTP path.
             Dim isModbusFTP As Boolean = Not btnFTPSettings.Text.Contains("Moxa")
             If Base.isUSBStickAvailable Then
-                Dim MoxaDefFileInfo As IO.FileInfo
+                Dim DefinitionFileInfo As IO.FileInfo
                 If isModbusFTP Then
-                    MoxaDefFileInfo = New IO.FileInfo(IO.Path.Combine(Base.USBStickDirName, Base.SystemSettings.ModBusFTPDefinitionFilename))
+                    DefinitionFileInfo = New IO.FileInfo(IO.Path.Combine(Base.USBStickDirName, Base.SystemSettings.ModBusFTPDefinitionFilename))
                 Else
-                    MoxaDefFileInfo = New IO.FileInfo(IO.Path.Combine(Base.USBStickDirName, Base.SystemSettings.MoxaDefinitionFilename))
+                    DefinitionFileInfo = New IO.FileInfo(IO.Path.Combine(Base.USBStickDirName, Base.SystemSettings.MoxaDefinitionFilename))
                 End If
-                If MoxaDefFileInfo.Exists Then
+                If DefinitionFileInfo.Exists Then
                     Dim resFlag As Boolean
                     If isModbusFTP Then
-                        resFlag = Base.SystemSettings.ImportModbusFTPSettings(MoxaDefFileInfo)
+                        resFlag = Base.SystemSettings.ImportModbusFTPSettings(DefinitionFileInfo)
                         ' Loading runs only after a successful import, and a failure in either
                         ' step gives the error message.
                         If resFlag Then resFlag = Base.SystemSettings.LoadModbusFTPSettings()
                     Else
-                        resFlag = Base.SystemSettings.ImportMoxaSettings(MoxaDefFileInfo)
+                        resFlag = Base.SystemSettings.ImportMoxaSettings(DefinitionFileInfo)
                         If resFlag Then resFlag = Base.SystemSettings.LoadMoxaSettings()
                     End If
                     If resFlag Then

@@ -105,7 +105,7 @@ Public Class frmToolManagement
                             CopyToServer = True
                         End If
 
-                        If CType(Me.chkImportAll.Checked, Boolean) = True Then
+                        If Me.chkImportAll.Checked = True Then
                             Dim AllreadyAskedForAll As Boolean = False
                             Dim copyResult As Boolean
                             Dim MaxCount As Integer = Me.lstTools.Items.Count
@@ -206,21 +206,21 @@ Public Class frmToolManagement
                             ' Looked up by file name, so after an import this is the copy that was
                             ' just written to local storage.
                             Dim SrcTool As Tool = Base.Tools.GetLocalToolByFilename(ToolFileItem.Filename)
-                            Dim result1 As Boolean = True
+                            Dim isLoadConfirmed As Boolean = True
 
                             ' A non-empty tool comment becomes a confirmation step: answering No
                             ' keeps the current active tool.
                             If SrcTool.Comment <> "" Then
-                                result1 = ShowMessagebox(Base.Language.GetText("msgToolComment", "Anmerkung zum Werkzeug:") & vbNewLine & SrcTool.Comment, Base.Language.GetText("msgHeaderLoadToolQuestion", "Werkzeug laden?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes
+                                isLoadConfirmed = ShowMessagebox(Base.Language.GetText("msgToolComment", "Anmerkung zum Werkzeug:") & vbNewLine & SrcTool.Comment, Base.Language.GetText("msgHeaderLoadToolQuestion", "Werkzeug laden?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes
                             End If
 
                             ' Check for maxZoneCount when loading a tool into the device (only the original tool data!)
                             If SrcTool.OriginalZoneCount > Base.SystemSettings.DeviceZoneCount Then
                                 ShowMessagebox(Base.Language.GetText("msgTooHighZoneCount", "Werkzeug kann nicht geladen werden, da es zu viele Zonen enthält"), "Import", MessageBoxButtons.OK)
-                                result1 = False
+                                isLoadConfirmed = False
                             End If
 
-                            If result1 Then
+                            If isLoadConfirmed Then
                                 ' Set active Tool
                                 Base.Tools.ActiveTool = Base.Tools.GetLocalToolByFilename(ToolFileItem.Filename)
 
@@ -266,14 +266,14 @@ Public Class frmToolManagement
                         MaxCounter = Base.Tools.GetToolFileItems(eToolLocation.tlLocal, "").Count
 
                         For Each ToolFile As ToolFileItem In Base.Tools.GetToolFileItems(eToolLocation.tlLocal, "")
-                            Dim ImportTool As Boolean = False
+                            Dim ExportTool As Boolean = False
                             ' Range index 0 is the active tool only, matched by file name ignoring
                             ' case; index 1 is every local tool. This relies on the item order in
                             ' InitExport.
                             If Me.cmbExportRange.SelectedIndex = 0 Then
-                                ImportTool = ToolFile.Filename.ToUpper = Base.Tools.ActiveTool.Filename.ToUpper
+                                ExportTool = ToolFile.Filename.ToUpper = Base.Tools.ActiveTool.Filename.ToUpper
                             Else
-                                ImportTool = True
+                                ExportTool = True
                                 Me.btnEnter.Enabled = False
                                 Me.btnExit.Enabled = False
                                 actCounter += 1
@@ -283,7 +283,7 @@ Public Class frmToolManagement
 
                             End If
 
-                            If ImportTool Then
+                            If ExportTool Then
                                 ' Same check-then-copy pattern as loading: a failed check goes to
                                 ' the overwrite prompt below.
                                 CopyToServer = ToolFile.CopyTo(ExportTo, True)
@@ -792,8 +792,7 @@ Public Class frmToolManagement
         Dim frm As New frmToolSearch
         ' Searches the location in slot 0. The found tool is passed on through m_SelectedTool, not
         ' through the list selection.
-        Dim dirray1 As DialogResult = frm.ShowToolSearchDialog(Me.m_index(0), Me.cmbToolLocations.SelectedItem)
-        If dirray1 = Windows.Forms.DialogResult.OK Then
+        If frm.ShowToolSearchDialog(Me.m_index(0), Me.cmbToolLocations.SelectedItem) = Windows.Forms.DialogResult.OK Then
             If frm.SelectedToolName <> "" Then
                 For Each toolItem As ToolFileItem In Me.lstTools.Items
                     If toolItem.Toolname.ToUpper = frm.SelectedToolName.ToUpper Then
@@ -810,8 +809,7 @@ Public Class frmToolManagement
         Dim frm As New frmToolSearch
         ' The location comes from the current combo slot. Only tools already in the filtered list
         ' can be chosen; if none matches, nothing happens.
-        Dim dirray1 As DialogResult = frm.ShowToolSearchDialog(Me.m_index(Me.cmbToolLocations.SelectedIndex), Me.cmbToolLocations.SelectedItem)
-        If dirray1 = Windows.Forms.DialogResult.OK Then
+        If frm.ShowToolSearchDialog(Me.m_index(Me.cmbToolLocations.SelectedIndex), Me.cmbToolLocations.SelectedItem) = Windows.Forms.DialogResult.OK Then
             If frm.SelectedToolName <> "" Then
                 For Each toolItem As ToolFileItem In Me.lstTools.Items
                     If toolItem.Toolname.ToUpper = frm.SelectedToolName.ToUpper Then

@@ -87,7 +87,7 @@ Public Class frmToolSettings
         ' Blocks until Close; the values below are read from the controls afterwards.
         Me.ShowDialog()
 
-        Dim Counter As Integer
+        Dim SwapTemp As Integer
         Dim ActualZone As Zone
         If m_DialogResult = DialogResult.OK Then
             With m_Tool
@@ -105,9 +105,9 @@ Public Class frmToolSettings
                 ' pushed 5 apart on each side and kept within 0..500 in system units: 200/200
                 ' becomes 195/205, 0/0 becomes 0/5, and 498/498 becomes 493/500.
                 If .MinTemp > .MaxTemp Then
-                    Counter = CInt(.MinTemp)
+                    SwapTemp = CInt(.MinTemp)
                     .MinTemp = .MaxTemp
-                    .MaxTemp = Counter
+                    .MaxTemp = SwapTemp
                 ElseIf .MinTemp = .MaxTemp Then
                     .MinTemp -= 5
                     If .MinTemp < 0 Then .MinTemp = 0
@@ -404,11 +404,11 @@ Public Class frmToolSettings
             m_NVSSettings.txtWaySensorLenght.Enabled = False
             m_NVSSettings.txtCycleTime.Enabled = False
         End If
-        ' Indexes 1 and 3 show the way sensor field and 0 and 2 the cycle time. Any other index,
+        ' The way types show the way sensor field and the time types the cycle time. Any other index,
         ' such as -1, hides both inputs.
-        If m_NVSSettings.cmbNVSType.SelectedIndex = 3 Or m_NVSSettings.cmbNVSType.SelectedIndex = 1 Then
+        If m_NVSSettings.cmbNVSType.SelectedIndex = Tool.eNVSType.Way_WithEndContacts Or m_NVSSettings.cmbNVSType.SelectedIndex = Tool.eNVSType.Way_WithoutEndContacts Then
             Call SetNVSLabels(False)
-        ElseIf m_NVSSettings.cmbNVSType.SelectedIndex = 2 Or m_NVSSettings.cmbNVSType.SelectedIndex = 0 Then
+        ElseIf m_NVSSettings.cmbNVSType.SelectedIndex = Tool.eNVSType.Time_WithEndContacts Or m_NVSSettings.cmbNVSType.SelectedIndex = Tool.eNVSType.Time_WithoutEndContacts Then
             Call SetNVSLabels(True)
         Else
             m_NVSSettings.txtWaySensorLenght.Enabled = False

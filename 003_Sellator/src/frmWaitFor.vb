@@ -17,13 +17,13 @@ Public Class frmWaitFor
         m_ShowTimer.Interval = 1000
         m_BackupCloseTimer.Interval = 100
 
-        AddHandler clsMain.Base.ToolClient.ToolClientEvent, AddressOf NewMethod
+        AddHandler clsMain.Base.ToolClient.ToolClientEvent, AddressOf ToolClientEventHandler
 
     End Sub
 
     Private m_done As Boolean = False
 
-    Private Sub NewMethod(ByVal WaitTime As Integer)
+    Private Sub ToolClientEventHandler(ByVal WaitTime As Integer)
         If WaitTime <= 0 Then
             ' Completion is only flagged here. The timers poll it and close the form.
             m_done = True
@@ -81,7 +81,7 @@ Public Class frmWaitFor
         m_BackupCloseTimer.Enabled = False
         m_ShowTimer.Enabled = False
         m_CountDown = -1
-        RemoveHandler clsMain.Base.ToolClient.ToolClientEvent, AddressOf NewMethod
+        RemoveHandler clsMain.Base.ToolClient.ToolClientEvent, AddressOf ToolClientEventHandler
     End Sub
 
 End Class

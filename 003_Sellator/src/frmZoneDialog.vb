@@ -54,7 +54,7 @@ Public Class frmZoneDialog
     Dim m_LeastOneMonitoringZoneDisplay As Boolean = False
 
     Public Function ShowZoneDialog(ByVal Type As eDialogType, ByVal CurrentZone As Zone) As DialogResult
-        Dim iMonZoneOffCount As Integer = 0
+        Dim iMonZoneAlarm2Count As Integer = 0
         m_Tool = CurrentZone.Parent
         m_DialogType = Type
         m_ActualZoneNo = CurrentZone.No
@@ -159,7 +159,7 @@ Public Class frmZoneDialog
                                     If .MonitoringZoneAlarmAction = SellatorBase.eMonitoringZoneAlarmAction.Alarm2 Then
                                         ' Counts zones set to Alarm2. This drives the ALARM 2 hint
                                         ' after the loop, and it can only rise after OK.
-                                        iMonZoneOffCount += 1
+                                        iMonZoneAlarm2Count += 1
                                     End If
                                     Zone.TempMonitoringUpper = Base.GetSystemTempDiffOnly((.TempMonitoringUpper))
                                     Zone.TempMonitoringLower = Base.GetSystemTempDiffOnly((.TempMonitoringLower))
@@ -260,7 +260,7 @@ Public Class frmZoneDialog
         End If
         ' The ALARM 2 hint appears only after OK in the set-point dialog, when the zone shown last
         ' was a monitoring zone and alarm contact two is not set to monitoring alarms.
-        If iMonZoneOffCount > 0 Then
+        If iMonZoneAlarm2Count > 0 Then
             If m_DialogType = eDialogType.dtTempSetPoint Then
                 If m_LeastOneMonitoringZoneDisplay Then
                     If Base.SystemSettings.AlarmContactTwoUse <> SellatorBase.eAlarmContactTwoUse.MonitorZones Then
@@ -1029,8 +1029,7 @@ Public Class frmZoneDialog
             m_ActualZone.DialogTempValues.GroupKey = MonitoringZoneString
         ElseIf CType(sender, SellatorButton).Tag = "btnGroupSettings" Then
             'Die Min Max Punkte editieren'
-            Dim activeTool As Tool = Base.Tools.ActiveTool
-            Dim GroupToChange As Group = activeTool.GetGroupByKey(m_ActualZone.DialogTempValues.GroupKey)
+            Dim GroupToChange As Group = Base.Tools.ActiveTool.GetGroupByKey(m_ActualZone.DialogTempValues.GroupKey)
             Call My.Forms.frmMinMaxTempGroup.ShowMinMaxTempGroupDialog(GroupToChange)
         Else
             m_ActualZone.DialogTempValues.GroupKey = CType(sender, SellatorButton).Text
