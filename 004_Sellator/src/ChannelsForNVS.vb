@@ -92,8 +92,7 @@ Public Class NVSChannel
     ''' and extra entries are ignored. An empty entry makes Decimal.Parse throw FormatException.
     ''' </summary>
     Private Function GetOpenCloseValues(ByVal Values As String) As Decimal()
-        Dim CloseValuesBC As String = Values
-        Dim CloseValues() As String = CloseValuesBC.Split(","c)
+        Dim CloseValues() As String = Values.Split(","c)
 
         Dim Result(9) As Decimal
         For CloseValueStep = 0 To 9

@@ -364,42 +364,42 @@ Public Class LogBook
         Dim s As String
         ' Direction 0 is Comes. Every other value is shown as Goes.
         s = d.Time.ToString("dd.MM.yyyy HH:mm:ss") & ": " & _
-        IIf(d.Direction = 0, clsMain.Base.Language.GetText("msgLOGEntryComes", "Kommt"), clsMain.Base.Language.GetText("msgLOGEntryGoes", "Geht")) & ": "
+        IIf(d.Direction = eLogEntryDirection.Comes, clsMain.Base.Language.GetText("msgLOGEntryComes", "Kommt"), clsMain.Base.Language.GetText("msgLOGEntryGoes", "Geht")) & ": "
 
         ' These case numbers are the eLogBookEntryType values. Reordering the enum changes how
         ' existing files are read.
         Select Case d.Type
-            Case 0 ' eLogBookEntryType.ProcessStart
+            Case eLogBookEntryType.ProcessStart
                 s &= clsMain.Base.Language.GetText("LOGEntryType0", "Process Start")
-            Case 7 ' eLogBookEntryType.ProcessEnd
+            Case eLogBookEntryType.ProcessEnd
                 s &= clsMain.Base.Language.GetText("LOGEntryType7", "Process End")
-            Case 3 ' eLogBookEntryType.CurrentFailed
+            Case eLogBookEntryType.CurrentFailed
                 s &= clsMain.Base.Language.GetText("LOGEntryType3", "current error") & " - " & _
                     clsMain.Base.Language.GetText("LOGEntryZone", "Zone") & " " & d.ZoneNo.ToString & _
                     " (" & d.CurrentActual.ToString("0.00") & "A " & clsMain.Base.Language.GetText("LOGEntryOf", "of") & " " & d.CurrentSetPoint.ToString("0.00") & "A)"
-            Case 4  ' eLogBookEntryType.SetPointChanged
+            Case eLogBookEntryType.SetPointChanged
                 s &= clsMain.Base.Language.GetText("LOGEntryType4", "Setpoint changed") & " - " & _
                     clsMain.Base.Language.GetText("LOGEntryZone", "Zone") & " " & d.ZoneNo.ToString & _
                     " (" & clsMain.Base.Language.GetText("LOGEntryTo", "to") & " " & d.TempSetPoint.ToString & ")"
-            Case 1 ' eLogBookEntryType.TempUpper
+            Case eLogBookEntryType.TempUpper
                 s &= clsMain.Base.Language.GetText("LOGEntryType2", "Upper temp") & " - " & _
                     clsMain.Base.Language.GetText("LOGEntryZone", "Zone") & " " & d.ZoneNo.ToString & _
                     " (" & d.TempActual.ToString & " " & clsMain.Base.Language.GetText("LOGEntryOf", "of") & " " & d.TempSetPoint.ToString & ")"
-            Case 2 ' eLogBookEntryType.TempLower
+            Case eLogBookEntryType.TempLower
                 s &= clsMain.Base.Language.GetText("LOGEntryType1", "Lower temp") & " - " & _
                     clsMain.Base.Language.GetText("LOGEntryZone", "Zone") & " " & d.ZoneNo.ToString & _
                     " (" & d.TempActual.ToString & " " & clsMain.Base.Language.GetText("LOGEntryOf", "of") & " " & d.TempSetPoint.ToString & ")"
-            Case 6 ' eLogBookEntryType.ReductionActivated
+            Case eLogBookEntryType.ReductionActivated
                 s &= clsMain.Base.Language.GetText("LOGEntryType6", "Reduction activated")
-            Case 5 ' eLogBookEntryType.BoostActivated
+            Case eLogBookEntryType.BoostActivated
                 s &= clsMain.Base.Language.GetText("LOGEntryType5", "Boost activated")
-            Case 8 ' eLogBookEntryType.Leak
+            Case eLogBookEntryType.Leak
                 ' Leak entries reuse the current fields, so the rate levels were stored ×10 and
                 ' show one decimal. For example, a level of 45 is stored as 450 and shown as 45.0.
                 s &= clsMain.Base.Language.GetText("LOGEntryType8", "Leak warning") & " - " & _
                     clsMain.Base.Language.GetText("LOGEntryZone", "Zone") & " " & d.ZoneNo.ToString & _
                     " (" & d.CurrentActual.ToString("0.0") & "% " & clsMain.Base.Language.GetText("LOGEntryOf", "of") & " " & d.CurrentSetPoint.ToString("0.0") & " Grp.%)"
-            Case 9 ' eLogBookEntryType.LeakGroupValueChanged
+            Case eLogBookEntryType.LeakGroupValueChanged
                 ' The group number is kept in the zone field and shown as a letter. Group 1
                 ' becomes "A" and group 2 becomes "B".
                 s &= clsMain.Base.Language.GetText("LOGEntryType9", "Leakage limit value changed") & " - " & _
@@ -530,9 +530,9 @@ Public Class LogFiles : Inherits List(Of LogFile)
 End Class
 
 Public Class LogFile
-    Friend Sub New(LogFile As FileInfo, isActualLofFile As Boolean)
+    Friend Sub New(LogFile As FileInfo, isActualLogFile As Boolean)
         m_LogFile = LogFile
-        m_isActualLOGFile = isActualLofFile
+        m_isActualLOGFile = isActualLogFile
 
         ' Extract stuff from the filename
         Dim h As String = m_LogFile.Name.Replace(".RAW", "")

@@ -56,12 +56,12 @@ Public Class NetTools
 
         Dim adress As String = "0.0.0.0"
 
-        Dim IPStrinngs = TCPIP.GetValue("IpAddress", "0.0.0.0")
+        Dim IPStrings = TCPIP.GetValue("IpAddress", "0.0.0.0")
         Try
-            adress = CType(IPStrinngs, String())(0)
+            adress = CType(IPStrings, String())(0)
         Catch ex As Exception
             Try
-                adress = IPStrinngs.ToString 'Kann grundsätzlich nur bei win7 pro vorkommen
+                adress = IPStrings.ToString 'Kann grundsätzlich nur bei win7 pro vorkommen
             Catch ex2 As Exception
 
             End Try

@@ -252,7 +252,7 @@ Public Class SellatorBase
         If m_isSlave = False Then
             System.Threading.Thread.Sleep(2000)
             For Each d As DiscoveryData In m_UDPDiscovery.Discoverd
-                If (CLng(d.SelectedFeatures) And 32L) = 0L Then
+                If (CLng(d.SelectedFeatures) And DiscoveryData.Features.SlaveSearching) = 0L Then
                     Continue For
                 End If
                 If ((d.ZoneCount + m_SystemSettings.DeviceZoneCount) > 32) Then

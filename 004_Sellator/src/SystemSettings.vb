@@ -696,9 +696,9 @@ Public Class SystemSettings
         Get
             Return m_Language
         End Get
-        Set(ByVal NewMode As Integer)
+        Set(ByVal NewLanguageNo As Integer)
             'Change Language Setting
-            m_Language = NewMode
+            m_Language = NewLanguageNo
             m_ChangesMade = True
         End Set
     End Property
@@ -808,10 +808,7 @@ Public Class SystemSettings
             m_DMS_MultipleIPList(count) = m_DMS_IPAdress
             m_DMS_MultipleSubList(count) = m_DMS_SubNetMask
         Next
-        Dim vfi As String
-        vfi = System.Reflection.Assembly.GetExecutingAssembly().Location
-
-        m_Filename = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(vfi), "System")
+        m_Filename = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "System")
         LanguageNo = language
     End Sub
 
@@ -1408,10 +1405,10 @@ Public Class SystemSettings
     End Function
 
     Public Function LoadMoxaSettings() As Boolean
-        Dim ModBusTTCDefinitionLnkFile As New System.IO.FileInfo(Path.Combine(clsMain.SystemPath.FullName, MoxaDefinitionFilename))
-        If ModBusTTCDefinitionLnkFile.Exists = True Then
+        Dim MoxaDefinitionLnkFile As New System.IO.FileInfo(Path.Combine(clsMain.SystemPath.FullName, MoxaDefinitionFilename))
+        If MoxaDefinitionLnkFile.Exists = True Then
 
-            Dim FileReader As StreamReader = ModBusTTCDefinitionLnkFile.OpenText
+            Dim FileReader As StreamReader = MoxaDefinitionLnkFile.OpenText
             Dim tmp_line As String
             While Not (FileReader.EndOfStream)
                 tmp_line = FileReader.ReadLine
@@ -1439,9 +1436,9 @@ Public Class SystemSettings
     Public Sub CreateBackupIni()
         Dim BackupPath As String = Path.Combine(clsMain.Base.ApplicationPath, "System")
         BackupPath = Path.Combine(BackupPath, "Backup")
-        Dim BakcupPathDirInfo As New DirectoryInfo(BackupPath)
-        If BakcupPathDirInfo.Exists = False Then
-            BakcupPathDirInfo.Create()
+        Dim BackupPathDirInfo As New DirectoryInfo(BackupPath)
+        If BackupPathDirInfo.Exists = False Then
+            BackupPathDirInfo.Create()
         End If
 
         For count As Integer = 1 To 5
@@ -1592,12 +1589,12 @@ Public Class SystemSettings
 
             .WriteAttributeString("NVSIPAddress", CStr(m_NVS_Address))
             .WriteAttributeString("NVSSubNetMask", CStr(m_NVS_SubNetMask))
-            .WriteAttributeString("NetworkInterface", CStr(Me.m_NetworkInterface))
+            .WriteAttributeString("NetworkInterface", Me.m_NetworkInterface)
             'additional DMS
 
             ' DMS New trying
-            .WriteAttributeString("DMSIPAddress", CStr(m_DMS_IPAdress))
-            .WriteAttributeString("DMSSubNetMask", CStr(m_DMS_SubNetMask))
+            .WriteAttributeString("DMSIPAddress", m_DMS_IPAdress)
+            .WriteAttributeString("DMSSubNetMask", m_DMS_SubNetMask)
             .WriteAttributeString("DMSAdditionalAddresses", CStr(m_DMS_AdditionalIPs))
             .WriteAttributeString("DMS_MultipleIPList", String.Join(";", m_DMS_MultipleIPList))
             .WriteAttributeString("DMS_MultipleSubList", String.Join(";", m_DMS_MultipleSubList))
@@ -1607,9 +1604,9 @@ Public Class SystemSettings
             .WriteAttributeString("TempWriterScaleTime", m_TempWriterScaleTimeSec.ToString)
             .WriteAttributeString("TempWriterScaleTemp", m_TempWriterScaleTemp.ToString)
 
-            .WriteAttributeString("LocationName", CStr(Me.m_LocationName))
+            .WriteAttributeString("LocationName", Me.m_LocationName)
             .WriteAttributeString("DeviceMappingNumber", Me.m_DeviceMappingNumber.ToString)
-            .WriteAttributeString("UserMachineName", CStr(Me.m_UserMachineName))
+            .WriteAttributeString("UserMachineName", Me.m_UserMachineName)
             .WriteAttributeString("SerialOPCUA_IP", CStr(Me.m_SerialOPCUA_IP))
             .WriteAttributeString("SerialOPCUA_Subnet", CStr(Me.m_SerialOPCUA_Subnet))
             .WriteAttributeString("ForceToolServer", CInt(Me.m_ForceToolServer).ToString)

@@ -380,7 +380,7 @@ Public Class Tool
     Public Function SetNewNVSChannelCount(ByVal NewChannelCount As Integer) As Boolean
 
         If NewChannelCount = Me.NVSChannels.Count Then Return Nothing
-        If NewChannelCount > 32 Or NewChannelCount < 0 Then Return Nothing
+        If NewChannelCount > clsMain.CONSTMaxNVSChannels Or NewChannelCount < 0 Then Return Nothing
 
         If NewChannelCount < m_NVSChannels.Count Then
             Dim chns As NVSChannels = New NVSChannels
@@ -422,7 +422,7 @@ Public Class Tool
 
             cntZonesDiagNotDone = 0
             For Each Z As Zone In Me.Zones
-                If Z.Diagnostic.Status > 0 And Z.Diagnostic.Status < 20 Then
+                If Z.Diagnostic.Status > eZoneDiagStatus.zdeDiagNotDone And Z.Diagnostic.Status < eZoneDiagStatus.zdePart1NoError Then
                     cntZonesDiagNotDone += 1
                     Exit For
                 End If
@@ -445,7 +445,7 @@ Public Class Tool
 
             cntZonesDiagNotDone = 0
             For Each Z As Zone In Me.Zones
-                If Z.Diagnostic.Status > 20 And Z.Diagnostic.Status < 30 Then
+                If Z.Diagnostic.Status > eZoneDiagStatus.zdePart1NoError And Z.Diagnostic.Status < eZoneDiagStatus.zdePart2NoError Then
                     cntZonesDiagNotDone += 1
                     Exit For
                 End If
@@ -472,7 +472,7 @@ Public Class Tool
             ' When every zone is at status 20 or higher, for example some at part 1 OK and some at
             ' part 2 OK, the result is Part1OK.
             For Each Z As Zone In Me.Zones
-                If Z.Diagnostic.Status >= 20 Then
+                If Z.Diagnostic.Status >= eZoneDiagStatus.zdePart1NoError Then
                     cntZonesDiagNotDone += 1
                 End If
             Next
@@ -494,13 +494,13 @@ Public Class Tool
     Public Function ExportDiagnosticReport(Optional ByVal CheckOnly As Boolean = True) As Boolean
         Try
             If clsMain.isUSBStickAvailable = True Or clsMain.Base.Tools.isToolServerAvailable = True Then
-                Dim fiNVSDiagFile As New FileInfo(Path.Combine(clsMain.GetUSBDirName, Name & ".FDF"))
+                Dim fiDiagFile As New FileInfo(Path.Combine(clsMain.GetUSBDirName, Name & ".FDF"))
 
                 If CheckOnly = True Then
-                    Return Not fiNVSDiagFile.Exists
+                    Return Not fiDiagFile.Exists
                 Else
-                    If fiNVSDiagFile.Exists Then
-                        fiNVSDiagFile.Delete()
+                    If fiDiagFile.Exists Then
+                        fiDiagFile.Delete()
                     End If
 
                     ' Set before Save so the saved file carries the diagnostic attributes.
@@ -508,7 +508,7 @@ Public Class Tool
                     Save()
 
                     If clsMain.isUSBStickAvailable = True Then
-                        m_File.CopyTo(fiNVSDiagFile.FullName, True)
+                        m_File.CopyTo(fiDiagFile.FullName, True)
                     Else
                         Dim str As String = System.IO.File.ReadAllText(m_File.FullName)
                         clsMain.Base.ToolClient.SendGraphToServer(Name & ".FDF", str)
@@ -572,7 +572,7 @@ Public Class Tool
     Private Function BuildLines() As String
         ' The capacity assumes 12 characters per value row and zone, so 8 zones reserve 346,600
         ' characters.
-        Dim bs As New Text.StringBuilder(CInt(Me.Zones.Count * 3600 * 12 + 1000))
+        Dim bs As New Text.StringBuilder(Me.Zones.Count * 3600 * 12 + 1000)
         Dim ZoneLine As String = "Zones;"
         With bs
             For Each z As Zone In Me.Zones
@@ -823,9 +823,9 @@ Public Class Tool
                                         ' numbers are ignored. A non-numeric suffix makes CInt
                                         ' throw, which fails the load.
                                         If .Name.Length > 7 AndAlso .Name.ToUpper.Substring(0, 7) = "PICTURE" Then
-                                            Dim PitureNo As Integer = CInt(.Name.Substring(7))
-                                            If PitureNo >= 1 And PitureNo <= 10 Then
-                                                m_PictureNames(PitureNo - 1) = .Value
+                                            Dim PictureNo As Integer = CInt(.Name.Substring(7))
+                                            If PictureNo >= 1 And PictureNo <= 10 Then
+                                                m_PictureNames(PictureNo - 1) = .Value
                                             End If
                                         End If
 
@@ -1015,14 +1015,14 @@ Public Class Tool
     ''' to 4 on 230 V give 1840.
     ''' </summary>
     Friend Sub CalculateToolPowerInstalled()
-        Dim tmp As Double = 0
+        Dim PowerSum As Double = 0
 
         For Each z As Zone In m_Zones
             If z.isActiv = True Then
-                tmp += (z.CurrentSetPoint * clsMain.Base.SystemSettings.MainsVoltage)
+                PowerSum += (z.CurrentSetPoint * clsMain.Base.SystemSettings.MainsVoltage)
             End If
         Next
-        m_PowerInstalled = tmp
+        m_PowerInstalled = PowerSum
         m_ChangesMade = True
     End Sub
 

@@ -104,7 +104,7 @@ Public Class ToolClient
             Dim cmd() As Byte = GetCommandBytes(NetworkCommand.FileListRequest, m_param1)
             stream.Write(cmd, 0, cmd.Length)
             Dim payload(0) As Byte
-            If CType(GetResponse(stream, payload), NetworkCommand) = NetworkCommand.FileListResonse Then
+            If GetResponse(stream, payload) = NetworkCommand.FileListResonse Then
                 m_worked = True
                 Dim list As String = System.Text.Encoding.ASCII.GetString(payload, 0, payload.Length)
                 Dim listItems As String() = list.Split(";")
@@ -154,8 +154,8 @@ Public Class ToolClient
     Private Sub _GetToolFromServer()
         m_worked = False
 
-        Dim fn As String = m_param1
-        Dim ffn As String = m_param2
+        Dim filename As String = m_param1
+        Dim destFilename As String = m_param2
 
         Try
             Dim server As String = clsMain.Base.UdpDiscovery.GetToolServerIP
@@ -169,11 +169,11 @@ Public Class ToolClient
                 'no funk!
             End Try
             Dim stream As NetworkStream = serverConnection.GetStream()
-            Dim cmd() As Byte = GetCommandBytes(NetworkCommand.FileRequest, fn)
+            Dim cmd() As Byte = GetCommandBytes(NetworkCommand.FileRequest, filename)
             stream.Write(cmd, 0, cmd.Length)
             Dim payload(0) As Byte
-            If CType(GetResponse(stream, payload), NetworkCommand) = NetworkCommand.FileResponse Then
-                Dim fi As FileInfo = New FileInfo(ffn)
+            If GetResponse(stream, payload) = NetworkCommand.FileResponse Then
+                Dim fi As FileInfo = New FileInfo(destFilename)
                 Dim fs As FileStream = fi.OpenWrite()
                 fs.Write(payload, 0, payload.Length)
                 fs.Flush()
@@ -243,7 +243,7 @@ Public Class ToolClient
             stream.Write(tmp, 0, fi.Length)
 
             Dim result(0) As Byte
-            If CType(GetResponse(stream, result), NetworkCommand) = NetworkCommand.FileRecievedConfirmation Then
+            If GetResponse(stream, result) = NetworkCommand.FileRecievedConfirmation Then
                 If result(0) = eSendToServerResult.Success Then
                     m_worked = True
                 End If
@@ -287,7 +287,7 @@ Public Class ToolClient
     End Function
 
     Private Sub _SendGraphToServer()
-        Dim toolname As String = m_param1
+        Dim graphName As String = m_param1
         Dim data As String = m_param2
         m_worked = False
         Try
@@ -302,14 +302,14 @@ Public Class ToolClient
                 'no funk!
             End Try
             Dim stream As NetworkStream = serverConnection.GetStream()
-            Dim cmd() As Byte = GetCommandBytes(NetworkCommand.FileAnnouncement, toolname)
+            Dim cmd() As Byte = GetCommandBytes(NetworkCommand.FileAnnouncement, graphName)
             stream.Write(cmd, 0, cmd.Length)
             Dim tmp() As Byte = System.Text.Encoding.UTF8.GetBytes(data)
             cmd = GetCommandBytes(NetworkCommand.FileSend, tmp.Length)
             stream.Write(cmd, 0, 8)
             stream.Write(tmp, 0, tmp.Length)
             Dim result(0) As Byte
-            If CType(GetResponse(stream, result), NetworkCommand) = NetworkCommand.FileRecievedConfirmation Then
+            If GetResponse(stream, result) = NetworkCommand.FileRecievedConfirmation Then
                 m_worked = True
             End If
             stream.Close()

@@ -121,13 +121,13 @@ Public Class ToolFileItem
     Public Function CopyTo(ByVal newLocation As eToolLocation, Optional ByVal CheckOnlyIfPossible As Boolean = True) As Boolean
         Try
             If newLocation = m_Location Then Return False
-            Dim srcDir As String = ""
+            Dim srcFile As String = ""
             Dim destName As String = ""
             Select Case m_Location
                 Case eToolLocation.tlLocal
-                    srcDir = Path.Combine(clsMain.ToolsPath.FullName, m_Filename)
+                    srcFile = Path.Combine(clsMain.ToolsPath.FullName, m_Filename)
                 Case eToolLocation.tlUSB
-                    srcDir = Path.Combine(clsMain.GetUSBDirName(), m_Filename)
+                    srcFile = Path.Combine(clsMain.GetUSBDirName(), m_Filename)
             End Select
             Select Case newLocation
                 Case eToolLocation.tlLocal
@@ -142,13 +142,13 @@ Public Class ToolFileItem
             ' Does ftf or fcf already exist?
             Dim fileExist As Boolean = False
 
-            Dim tmp2 As String = ""
+            Dim existingName As String = ""
 
-            tmp2 = destName.Replace(".FCF", ".FTF")
-            fileExist = File.Exists(tmp2)
+            existingName = destName.Replace(".FCF", ".FTF")
+            fileExist = File.Exists(existingName)
             If Not fileExist Then
-                tmp2 = destName.Replace(".FTF", ".FCF")
-                fileExist = File.Exists(tmp2)
+                existingName = destName.Replace(".FTF", ".FCF")
+                fileExist = File.Exists(existingName)
             End If
 
             If CheckOnlyIfPossible Then
@@ -157,7 +157,7 @@ Public Class ToolFileItem
             End If
 
             If fileExist Then
-                File.Delete(tmp2)
+                File.Delete(existingName)
             End If
 
             ' -------Convert old JETmasterTP (Version 1.x) to new JETmasterTP (Version 2.x) 
@@ -165,7 +165,7 @@ Public Class ToolFileItem
                 Dim tmp As String = destName.Replace(".XML", ".FTF")
 
 
-                Dim valid As Boolean = clsMain.Base.Tools.ImportJETmasterV1ToolFile(New System.IO.FileInfo(srcDir))
+                Dim valid As Boolean = clsMain.Base.Tools.ImportJETmasterV1ToolFile(New System.IO.FileInfo(srcFile))
 
                 If valid Then
                     m_Filename = Toolname & ".FTF"
@@ -191,7 +191,7 @@ Public Class ToolFileItem
                     Dim res = clsMain.Base.ToolClient.GetToolFromServer(Filename, destName)
                 End If
 
-                Using containerFile As New ZipFile(If(Location = eToolLocation.tlServer, destName, srcDir))
+                Using containerFile As New ZipFile(If(Location = eToolLocation.tlServer, destName, srcFile))
                     For Each item As ZipEntry In containerFile
                         If item.IsFile Then
                             Using fi As Stream = containerFile.GetInputStream(item)
@@ -219,7 +219,7 @@ Public Class ToolFileItem
             ElseIf Location = eToolLocation.tlServer And newLocation = eToolLocation.tlLocal Then
                 Return clsMain.Base.ToolClient.GetToolFromServer(Filename, destName)
             ElseIf Location = eToolLocation.tlLocal And newLocation = eToolLocation.tlServer Then
-                Select Case clsMain.Base.ToolClient.SendToolToServer(Filename, srcDir)
+                Select Case clsMain.Base.ToolClient.SendToolToServer(Filename, srcFile)
                     Case ToolClient.eSendToServerResult.Success
                         m_LastServerErrorText = ""
                         Return True
@@ -232,7 +232,7 @@ Public Class ToolFileItem
                 End Select
 
             Else
-                File.Copy(srcDir, destName, True)
+                File.Copy(srcFile, destName, True)
                 Return True
 
             End If

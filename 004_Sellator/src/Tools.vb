@@ -102,14 +102,14 @@ Public Class Tools
         ' Only ".FCF" and ".fcf" are mapped to ".FTF", and ".FTF" is added when no extension
         ' of that kind is present in any case. Examples: "Mould1" -> "Mould1.FTF" and
         ' "Mould1.fcf" -> "Mould1.FTF".
-        Dim NorrmalizeStr As String = Filename.Replace(".FCF", ".FTF")
-        NorrmalizeStr = NorrmalizeStr.Replace(".fcf", ".FTF")
-        If NorrmalizeStr.ToUpper.IndexOf(".FTF") = -1 Then
-            NorrmalizeStr = NorrmalizeStr & ".FTF"
+        Dim NormalizedName As String = Filename.Replace(".FCF", ".FTF")
+        NormalizedName = NormalizedName.Replace(".fcf", ".FTF")
+        If NormalizedName.ToUpper.IndexOf(".FTF") = -1 Then
+            NormalizedName = NormalizedName & ".FTF"
         End If
 
 
-        Dim FI As New FileInfo(System.IO.Path.Combine(clsMain.ToolsPath.FullName, NorrmalizeStr))
+        Dim FI As New FileInfo(System.IO.Path.Combine(clsMain.ToolsPath.FullName, NormalizedName))
         If FI.Exists Then
             Try
                 Return New Tool(FI, False)
@@ -371,7 +371,7 @@ Public Class Tools
 
     Public Function ImportJETmasterV1ToolFile(ByVal V1ToolFile As FileInfo) As Boolean
         Dim T As Tool = Nothing
-        Dim D As Zone = Nothing
+        Dim CurrentZone As Zone = Nothing
         Dim Str As String, StrTemp As String
 
 
@@ -514,8 +514,8 @@ Public Class Tools
                             XmlReader.MoveToNextAttribute()
                             If CInt(XmlReader.Value) > 0 Then
                                 If CInt(XmlReader.Value) > T.Zones.Count Then Exit While
-                                D = T.GetZoneByNo(CInt(XmlReader.Value))
-                                D.hasAdaptionRequestFlag(False) = True
+                                CurrentZone = T.GetZoneByNo(CInt(XmlReader.Value))
+                                CurrentZone.hasAdaptionRequestFlag(False) = True
                             End If
                         ' Zone-level elements apply to the most recent ZONE. The value is a
                         ' character code, e.g. 65 -> "A". Code 32, a space, keeps the existing
@@ -523,7 +523,7 @@ Public Class Tools
                         Case "GRUPPE"
                             XmlReader.Read()
                             If CInt(XmlReader.Value) <> 32 Then
-                                D.GroupKey = Chr(CInt(XmlReader.Value))
+                                CurrentZone.GroupKey = Chr(CInt(XmlReader.Value))
                             End If
 
                         Case "ZName".ToUpper
@@ -531,54 +531,54 @@ Public Class Tools
                             Str = XmlReader.Value
                             ' Zone names are cut to 11 characters.
                             If Str.Length > 11 Then Str = Str.Substring(0, 11)
-                            D.Name = Str
+                            CurrentZone.Name = Str
 
                         Case "Activ".ToUpper
                             XmlReader.Read()
-                            D.isActiv = CBool(XmlReader.Value)
+                            CurrentZone.isActiv = CBool(XmlReader.Value)
 
                         Case "SollTemperatur".ToUpper
                             XmlReader.Read()
-                            D.TempSetPoint(False) = CInt(XmlReader.Value)
+                            CurrentZone.TempSetPoint(False) = CInt(XmlReader.Value)
 
                         Case "SollStellgrad".ToUpper
                             XmlReader.Read()
-                            D.RateLevelManual = CInt(XmlReader.Value)
+                            CurrentZone.RateLevelManual = CInt(XmlReader.Value)
 
                         Case "SollStrom".ToUpper
                             XmlReader.Read()
                             ' The file stores the current setpoint in tenths, e.g. 25 -> 2.5.
-                            D.CurrentSetPoint = CDbl(XmlReader.Value) / 10
+                            CurrentZone.CurrentSetPoint = CDbl(XmlReader.Value) / 10
 
                         Case "Absenkung".ToUpper
                             XmlReader.Read()
-                            D.TempReduction = CInt(XmlReader.Value)
+                            CurrentZone.TempReduction = CInt(XmlReader.Value)
                         Case "Boost".ToUpper
                             XmlReader.Read()
-                            D.TempBoost = CInt(XmlReader.Value)
+                            CurrentZone.TempBoost = CInt(XmlReader.Value)
                         Case "Steller".ToUpper
                             XmlReader.Read()
-                            D.isAdjusterModeManual = CBool(XmlReader.Value)
+                            CurrentZone.isAdjusterModeManual = CBool(XmlReader.Value)
 
                         Case "ZoneParallel".ToUpper
                             XmlReader.Read()
-                            D.ParallelZoneNo = CInt(XmlReader.Value)
+                            CurrentZone.ParallelZoneNo = CInt(XmlReader.Value)
                         Case "MesswertKorr".ToUpper
                             XmlReader.Read()
-                            D.TempOffset = CInt(XmlReader.Value)
+                            CurrentZone.TempOffset = CInt(XmlReader.Value)
 
 
                         Case "PSoll".ToUpper
                             XmlReader.Read()
                             StrTemp = XmlReader.Value
                             ' The file stores P in tenths, e.g. 35 -> 3.5.
-                            D.Parameter_P = CDbl(XmlReader.Value) / 10
+                            CurrentZone.Parameter_P = CDbl(XmlReader.Value) / 10
                         Case "ISoll".ToUpper
                             XmlReader.Read()
-                            D.Parameter_I = CInt(XmlReader.Value)
+                            CurrentZone.Parameter_I = CInt(XmlReader.Value)
                         Case "DSoll".ToUpper
                             XmlReader.Read()
-                            D.Parameter_D = CInt(XmlReader.Value)
+                            CurrentZone.Parameter_D = CInt(XmlReader.Value)
 
                         Case Else
 
@@ -590,7 +590,7 @@ Public Class Tools
         End Try
         ' The tool is saved only if at least one zone was read. Otherwise the file stays as
         ' CreateNewTool saved it: the template with the new name and zone count.
-        If Not D Is Nothing Then
+        If Not CurrentZone Is Nothing Then
             T.Save()
         End If
 

@@ -7,7 +7,7 @@ Imports Kernel.Base
 Public Class UDPDiscovery
     Private Const RequestString As String = "Sellator Discovery Request"
 
-    Private m_UPDPort As Integer = 16753
+    Private m_UDPPort As Integer = 16753
     Private m_UDPSender As UdpClient
     ''' <summary>
     ''' Reciever for all other clients
@@ -36,7 +36,7 @@ Public Class UDPDiscovery
     ''' broadcast address of that port, and ages the list on a one-second timer.
     ''' </summary>
     Public Sub New(ByVal Port As Integer)
-        m_UPDPort = Port
+        m_UDPPort = Port
         m_Discoverd = New List(Of DiscoveryData)
         m_MyDiscoveryData = New DiscoveryData() With {.Identifier = RequestString, .ZoneCount = clsMain.Base.SystemSettings.DeviceZoneCount, .SerialNumber = clsMain.Base.SystemSettings.SerialNumber}
         m_BroadcastEndpoint = New IPEndPoint(IPAddress.Broadcast, Port)
@@ -95,7 +95,7 @@ Public Class UDPDiscovery
         Try
             m_running = True
             m_UDPSender = New UdpClient()
-            m_UDPReciever = New UdpClient(m_UPDPort)
+            m_UDPReciever = New UdpClient(m_UDPPort)
             m_Thread = New Thread(AddressOf HandleServer)
             m_Thread.Name = "UDPDiscovery Thread"
             m_Thread.Start()
@@ -117,7 +117,7 @@ Public Class UDPDiscovery
                 ' go false within about 100 ms when idle.
                 If m_UDPReciever.Client.Available Then
                     ' Receive overwrites this endpoint with the sender's address and port.
-                    Dim RemoteEndpoint As New IPEndPoint(IPAddress.Any, m_UPDPort)
+                    Dim RemoteEndpoint As New IPEndPoint(IPAddress.Any, m_UDPPort)
                     Dim recievedBytes As Byte() = m_UDPReciever.Receive(RemoteEndpoint)
 
                     Try

@@ -86,11 +86,10 @@ Public Class Zone
         Next
         CreateLongTermStorage()
 
-        Dim AFninfo As String
-        Dim AindexFn() As String
-        Dim ApictureFN As String
-        Dim aIndex() As String
-        Dim AZoneNo As Integer
+        Dim PictureLocationEntries() As String
+        Dim PictureLocationEntry As String
+        Dim PictureLocationFields() As String
+        Dim PicNo As Integer
 
 
         With Reader
@@ -134,12 +133,11 @@ Public Class Zone
                     ' The format is "no,width,height" entries separated by ";" with numbers 1 to
                     ' 10. A number outside that range fails on the array index.
                     Case "PICTURELOCATION"
-                        AFninfo = .Value
-                        AindexFn = AFninfo.Split(";")
-                        For Each ApictureFN In AindexFn
-                            aIndex = ApictureFN.Split(",")
-                            AZoneNo = aIndex(0)
-                            m_PictureLocations(AZoneNo - 1) = New ZonePictureLocation(AZoneNo, aIndex(1), aIndex(2))
+                        PictureLocationEntries = .Value.Split(";")
+                        For Each PictureLocationEntry In PictureLocationEntries
+                            PictureLocationFields = PictureLocationEntry.Split(",")
+                            PicNo = PictureLocationFields(0)
+                            m_PictureLocations(PicNo - 1) = New ZonePictureLocation(PicNo, PictureLocationFields(1), PictureLocationFields(2))
                         Next
                     Case "ZONETYPE" : m_ZoneTyp = .Value
                     Case "TEMPMONITORINGUPPER" : m_TempMonitoringUpper = clsMain.StringToDouble(.Value)
@@ -521,7 +519,7 @@ Public Class Zone
             If LeckargeControlReady Then
                 If Group Is Nothing Then Return False
                 If LeckargeControlRateLevelAvg <= Group.RateLevel Then Return False
-                If LeckargeControlRateLevelAvg <= Group.RateLevel + 5 And Group.IncreasedLeakLimit Then Return False
+                If LeckargeControlRateLevelAvg <= Group.RateLevel + LeakAcknowledgedOffset And Group.IncreasedLeakLimit Then Return False
                 Return True
             Else
                 Return False
@@ -542,7 +540,7 @@ Public Class Zone
             If LeckargeControlReady Then
                 If Group Is Nothing Then Return False
                 If LeckargeControlRateLevelAvg <= Group.RateLevel Then Return False
-                If LeckargeControlRateLevelAvg <= Group.RateLevel + 5 And Group.IncreasedLeakLimit Then Return True
+                If LeckargeControlRateLevelAvg <= Group.RateLevel + LeakAcknowledgedOffset And Group.IncreasedLeakLimit Then Return True
                 Return False
             Else
                 Return False
@@ -801,7 +799,7 @@ Public Class Zone
 
             ' This gross limit applies outside boost, even during reduction. Example: with
             ' setpoint 230 and upper level 10, anything above 270 warns.
-            If Not clsMain.Base.SystemState.BoostInProcess AndAlso TempActualValue > TempSetPoint(False) + TempUpperLevel + 30 Then Return True
+            If Not clsMain.Base.SystemState.BoostInProcess AndAlso TempActualValue > TempSetPoint(False) + TempUpperLevel + clsMain.CONSTFixOverTempValue Then Return True
 
             If Not clsMain.Base.SystemState.BoostInProcess And Not clsMain.Base.SystemState.ReductionInProcess Then
                 ' While boost cooling is pending, the upper band is widened by the boost. Example:
@@ -2573,9 +2571,9 @@ Public Class Zone
             APID.m_isAdaptionDone = False
             m_PIDList(Device.eControllerType.v1) = APID
             APID = New Intern_PID
-            APID.m_Parameter_P = 4
+            APID.m_Parameter_P = defaultParam_v2_P
             APID.m_Parameter_I = defaultParam_v2_I
-            APID.m_Parameter_D = 3
+            APID.m_Parameter_D = defaultParam_v2_D
             APID.m_isAdaptionDone = False
             m_PIDList(Device.eControllerType.v2) = APID
         End Sub
@@ -2778,7 +2776,7 @@ Public Class Zone
         ''' </summary>
         Public ReadOnly Property RawStatus() As SellatorBase.eZoneDiagStatus
             Get
-                If m_DiagStatus <= 20 Then
+                If m_DiagStatus <= SellatorBase.eZoneDiagStatus.zdePart1NoError Then
                     m_DiagStatus = CalculateZoneDiagState()
                 Else
                     Return m_DiagStatus
@@ -2793,7 +2791,7 @@ Public Class Zone
         ''' </summary>
         Public Property Status() As SellatorBase.eZoneDiagStatus
             Get
-                If m_DiagStatus <= 20 Then
+                If m_DiagStatus <= SellatorBase.eZoneDiagStatus.zdePart1NoError Then
                     m_DiagStatus = CalculateZoneDiagState()
                     If (m_DiagStatus = SellatorBase.eZoneDiagStatus.zde11 Or m_DiagStatus = SellatorBase.eZoneDiagStatus.zde12) And m_Parent.IgnoreOverCurrent Then
                         m_DiagStatus = SellatorBase.eZoneDiagStatus.zdePart1NoError
@@ -2804,7 +2802,7 @@ Public Class Zone
                 Return m_DiagStatus
             End Get
             Set(ByVal Value As SellatorBase.eZoneDiagStatus)
-                If Value > 20 Then
+                If Value > SellatorBase.eZoneDiagStatus.zdePart1NoError Then
                     m_DiagStatus = Value
                 End If
             End Set
@@ -2846,9 +2844,9 @@ Public Class Zone
                         Else
                             ' Fehler 11 - 12 nicht schön aber Leider ist es im Software PC so das die Werte so oft umgelagert werden das die Diag Werte nur recht weit unten der methode in empfang genommen werden
                             ' Dies ist noch einmal zu berücksichtigen wenn an der methode was verändert wird.
-                            If .DiagnosticCurrent > 17 Then
+                            If .DiagnosticCurrent > SellatorBase.FuseCurrent Then
                                 CalculateZoneDiagState = SellatorBase.eZoneDiagStatus.zde12
-                            ElseIf .DiagnosticCurrent > 14 Then
+                            ElseIf .DiagnosticCurrent > SellatorBase.QuestionableCurrent Then
                                 CalculateZoneDiagState = SellatorBase.eZoneDiagStatus.zde11
                             Else
                                 ' Fehler 4-5 beim Ads betrieb
@@ -2961,9 +2959,9 @@ Public Class Zone
                         ' While this zone is under test, the text shows the step, the seconds left
                         ' and the rate level instead of the rating.
                         If .DiagZonesSortedByCurrent(.DiagZoneIdx).No = m_Parent.No Then
-                            Dim StepSecandsLeft As Integer = StepDuration - Math.Abs(DateDiff(DateInterval.Second, Now, ActualStepStartTime))
-                            Dim Temp As String = clsMain.Base.Language.GetText("StatusDiagRunning", "Test ({0}) ...")
-                            Return String.Format(Temp, String.Concat(m_ActualStep.ToString(), ",", StepSecandsLeft.ToString, "s,", StepRateLevel.ToString, "%"))
+                            Dim StepSecondsLeft As Integer = StepDuration - Math.Abs(DateDiff(DateInterval.Second, Now, ActualStepStartTime))
+                            Dim FormatText As String = clsMain.Base.Language.GetText("StatusDiagRunning", "Test ({0}) ...")
+                            Return String.Format(FormatText, String.Concat(m_ActualStep.ToString(), ",", StepSecondsLeft.ToString, "s,", StepRateLevel.ToString, "%"))
                         End If
                     End If
 
