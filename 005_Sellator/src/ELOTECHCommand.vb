@@ -310,7 +310,7 @@ Public Class ELOTECHCommand
         Dim iParamIdx As Integer
         Dim iParamValueStartIdx As Integer
         Dim sParamHex As String
-        Dim ParameterValue As Integer
+        Dim ParameterNo As Integer
         Dim CheckSum As String
 
         ' A malformed device field is swallowed and DeviceNo stays 0. The same fault in the
@@ -457,12 +457,12 @@ Public Class ELOTECHCommand
                             ' Entry 1 starts at 6, entry 2 at 14, entry 3 at 22.
                             iParamValueStartIdx = 6 + (iParamIdx - 1) * 8
                             ' The first two chars of an entry are its parameter number.
-                            ParameterValue = CInt("&h" & GetByteVal(Data(iParamValueStartIdx)) & GetByteVal(Data(iParamValueStartIdx + 1)))
+                            ParameterNo = CInt("&h" & GetByteVal(Data(iParamValueStartIdx)) & GetByteVal(Data(iParamValueStartIdx + 1)))
                             sParamHex = Me.GetParameterHexValue(Data, iParamValueStartIdx + 2)
 
 
                             Me.m_Parameters.Add(New ELOTechParameter( _
-                                CType(ParameterValue, ZoneRequest.eParameterTyp), sParamHex))
+                                CType(ParameterNo, ZoneRequest.eParameterTyp), sParamHex))
                         Next
                 End Select
         End Select
@@ -589,24 +589,24 @@ Public Class ELOTECHCommand
         aBytes(2) = CByte(Asc(Hex$(Me.m_DeviceNo)))
 
         'Adresse 3 und 4: Zone Number
-        Dim sZheNul As String
-        Dim sZoneNo As String
+        Dim sZoneNoHex As String
+        Dim sHexDigit As String
         ' The zone is padded to two chars: 5 gives "05". Above &HFF only the low byte is kept,
         ' so 300 gives "2C".
-        sZheNul = Right$("00" & Hex(Me.m_ZoneNo), 2)
-        sZoneNo = Left$(sZheNul, 1)
-        aBytes(3) = CByte(Asc(sZoneNo))
-        sZoneNo = Right$(sZheNul, 1)
-        aBytes(4) = CByte(Asc(sZoneNo))
+        sZoneNoHex = Right$("00" & Hex(Me.m_ZoneNo), 2)
+        sHexDigit = Left$(sZoneNoHex, 1)
+        aBytes(3) = CByte(Asc(sHexDigit))
+        sHexDigit = Right$(sZoneNoHex, 1)
+        aBytes(4) = CByte(Asc(sHexDigit))
 
         'Adresse 5 und 6: Command Code
-        Dim sZheNul2 As String
+        Dim sCommandCodeHex As String
         ' &H15 gives "15".
-        sZheNul2 = Right$("00" & Hex(Me.m_CommandCode), 2)
-        sZoneNo = Left$(sZheNul2, 1)
-        aBytes(5) = CByte(Asc(sZoneNo))
-        sZoneNo = Right$(sZheNul2, 1)
-        aBytes(6) = CByte(Asc(sZoneNo))
+        sCommandCodeHex = Right$("00" & Hex(Me.m_CommandCode), 2)
+        sHexDigit = Left$(sCommandCodeHex, 1)
+        aBytes(5) = CByte(Asc(sHexDigit))
+        sHexDigit = Right$(sCommandCodeHex, 1)
+        aBytes(6) = CByte(Asc(sHexDigit))
         '---------------------------------------------------
 
         'Start Parameter-Loop
@@ -677,14 +677,14 @@ Public Class ELOTECHCommand
                     ' checksum at 23-24 and the CR at 25.
                     For Each Parameter In Me.m_Parameters
                         'Parameter
-                        aBytes(iParamIdx) = CByte(Asc(CType(Parameter, ELOTechParameter).ParameterHex.Substring(0, 1)))
+                        aBytes(iParamIdx) = CByte(Asc(Parameter.ParameterHex.Substring(0, 1)))
                         iParamIdx = iParamIdx + 1
-                        aBytes(iParamIdx) = CByte(Asc(CType(Parameter, ELOTechParameter).ParameterHex.Substring(1, 1)))
+                        aBytes(iParamIdx) = CByte(Asc(Parameter.ParameterHex.Substring(1, 1)))
                         iParamIdx = iParamIdx + 1
 
                         'VALUE
                         Dim sValueHex As String
-                        sValueHex = CType(Parameter, ELOTechParameter).ValueHex
+                        sValueHex = Parameter.ValueHex
                         aBytes(iParamIdx) = CByte(Asc(sValueHex.Substring(0, 1)))
                         iParamIdx = iParamIdx + 1
                         aBytes(iParamIdx) = CByte(Asc(sValueHex.Substring(1, 1)))
@@ -804,12 +804,12 @@ Public Class ELOTECHCommand
         ' The result has six chars only if all six bytes are hex digits; "(n)" pieces from
         ' GetByteVal make it longer. Data too short for ValueStartIdx + 5 throws
         ' IndexOutOfRangeException.
-        Dim sValueStartIdx0 As String = ""
-        Dim sValueStartIdx1 As String = ""
-        sValueStartIdx0 = GetByteVal(Data(ValueStartIdx)) + GetByteVal(Data(ValueStartIdx + 1)) + GetByteVal(Data(ValueStartIdx + 2)) + GetByteVal(Data(ValueStartIdx + 3))
-        sValueStartIdx1 = GetByteVal(Data(ValueStartIdx + 4)) + GetByteVal(Data(ValueStartIdx + 5))
+        Dim sMantissaHex As String = ""
+        Dim sExponentHex As String = ""
+        sMantissaHex = GetByteVal(Data(ValueStartIdx)) + GetByteVal(Data(ValueStartIdx + 1)) + GetByteVal(Data(ValueStartIdx + 2)) + GetByteVal(Data(ValueStartIdx + 3))
+        sExponentHex = GetByteVal(Data(ValueStartIdx + 4)) + GetByteVal(Data(ValueStartIdx + 5))
 
-        Return sValueStartIdx0 + sValueStartIdx1
+        Return sMantissaHex + sExponentHex
     End Function
 
     ''' <summary>

@@ -262,7 +262,7 @@ Public Class ProtocolEngelTCP
 
                     Dim Request As New DeviceRequest(Me)
                     'Read from device:
-                    Request.AddZoneRequest(CInt(DeviceZoneNo), ZoneRequest.eParameterTyp.ptElotechDeviceID, ZoneRequest.eRequestTyp.rtWriteParameter, Temperature / 10)
+                    Request.AddZoneRequest(DeviceZoneNo, ZoneRequest.eParameterTyp.ptElotechDeviceID, ZoneRequest.eRequestTyp.rtWriteParameter, Temperature / 10)
 
                     Select Case Command
                         Case 97 'Open
@@ -271,21 +271,21 @@ Public Class ProtocolEngelTCP
                         Case 111 'None (not used value)
                         Case 112 'get Parameter
                         Case 114 'reset
-                            Request.AddZoneRequest(CInt(DeviceZoneNo), ZoneRequest.eParameterTyp.ptElotechClampsTemp, ZoneRequest.eRequestTyp.rtWriteParameter, 1)
+                            Request.AddZoneRequest(DeviceZoneNo, ZoneRequest.eParameterTyp.ptElotechClampsTemp, ZoneRequest.eRequestTyp.rtWriteParameter, 1)
                         Case 115 'Set
-                            Request.AddZoneRequest(CInt(DeviceZoneNo), ZoneRequest.eParameterTyp.ptFanucCurrentActual, ZoneRequest.eRequestTyp.rtWriteParameter, 0)
+                            Request.AddZoneRequest(DeviceZoneNo, ZoneRequest.eParameterTyp.ptFanucCurrentActual, ZoneRequest.eRequestTyp.rtWriteParameter, 0)
                     End Select
 
                     RaiseEvent ParameterRequest(Request)
 
-                    Dim Answer As Boolean = False
+                    Dim isInvalidZone As Boolean = False
                     For Each z In Request.ZoneRequests
                         If z.RequestResult = ZoneRequest.eRequestResult.rrInvalidZoneNo Then
-                            Answer = True
+                            isInvalidZone = True
                             Exit For
                         End If
                     Next
-                    If Answer = False Then
+                    If isInvalidZone = False Then
                         'Answer mit Sensorfehler zurücksenden, wenn Device über LS angesprochen
                         Dim Message As Byte()
                         If Reaction = 32 Then 'Space

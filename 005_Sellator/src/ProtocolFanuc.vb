@@ -309,7 +309,7 @@ Public Class ProtocolFanuc
                     Dim ValueReceive As Double = ReceiveArray(4) * &H100 + ReceiveArray(5)
                     If ValueReceive <> 0 Then ValueReceive = ValueReceive / 10
                     Dim NumberOfParameters As Integer = StartAddress
-                    Dim NumberOfBytes As Integer = ReceiveArray(4) * &H100 + ReceiveArray(5)
+                    Dim RegisterCount As Integer = ReceiveArray(4) * &H100 + ReceiveArray(5)
 
                     Dim ValueSet As Double = StartAddress
                     Dim ValueGet As Double = ReceiveArray(4) * &H100 + ReceiveArray(5)
@@ -333,7 +333,7 @@ Public Class ProtocolFanuc
                         Case 16 'writing
                             ZoneReq = New DeviceRequest(Me)
                             Dim COunter As Integer = 0
-                            For LoopCtr As Integer = StartAddress To StartAddress + NumberOfBytes - 1
+                            For LoopCtr As Integer = StartAddress To StartAddress + RegisterCount - 1
                                 COunter = COunter + 1
                                 Dim Offset As Integer = 7 + (COunter - 1) * 2
                                 If ReceiveArray(Offset) = 255 And ReceiveArray(Offset + 1) = 236 Then
@@ -351,7 +351,7 @@ Public Class ProtocolFanuc
                             Next LoopCtr
                         Case 3 'Reading
                             ZoneReq = New DeviceRequest(Me)
-                            For LoopCtr As Integer = StartAddress To StartAddress + NumberOfBytes - 1
+                            For LoopCtr As Integer = StartAddress To StartAddress + RegisterCount - 1
                                 Select Case LoopCtr
                                     Case ZoneRequest.eParameterTyp.ptElotechDeviceID To ZoneRequest.eParameterTyp.ptElotechReserved
                                         ZoneReq.AddZoneRequest(DestinationID, CType(LoopCtr, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtSendParameter, 0)
@@ -384,10 +384,10 @@ Public Class ProtocolFanuc
                         'No error
                         Select Case FunctionCode
                             Case 3 'Read Holding Register Response
-                                ReDim TransmitArray((5 + (NumberOfBytes * 2)) - 1)
+                                ReDim TransmitArray((5 + (RegisterCount * 2)) - 1)
                                 TransmitArray(0) = DestinationID
                                 TransmitArray(1) = FunctionCode
-                                TransmitArray(2) = NumberOfBytes * 2
+                                TransmitArray(2) = RegisterCount * 2
                                 For LoopCtr As Integer = 0 To ZoneReq.ZoneRequests.Count - 1
                                     Select Case ZoneReq.ZoneRequests(LoopCtr).ParameterTyp
                                         Case ZoneRequest.eParameterTyp.ptElotechClampsTemp, ZoneRequest.eParameterTyp.ptFanucStateWord1, ZoneRequest.eParameterTyp.ptFanucStateWord2

@@ -36,7 +36,7 @@ Public Class ProtocolFanucOldNurRS485
     Public Event DataSend As IProtocol.DataSendEventHandler Implements IProtocol.DataSend
 
     Private m_UDPServer As UdpClient
-    Private m_UPPServerThread As Thread
+    Private m_UDPServerThread As Thread
     Private m_UDPPort As Integer
     Private m_UDP_SGM_IPAddress As String
 
@@ -129,17 +129,17 @@ Public Class ProtocolFanucOldNurRS485
 
                 End Try
                 Try
-                    If Not m_UPPServerThread Is Nothing Then
-                        m_UPPServerThread.Abort()
-                        m_UPPServerThread = Nothing
+                    If Not m_UDPServerThread Is Nothing Then
+                        m_UDPServerThread.Abort()
+                        m_UDPServerThread = Nothing
                     End If
                 Catch ex As Exception
 
                 End Try
                 m_UDPPort = SettingString
                 m_UDPServer = New System.Net.Sockets.UdpClient(m_UDPPort, Net.Sockets.AddressFamily.InterNetwork)
-                m_UPPServerThread = New Thread(AddressOf UDPServerWorker)
-                m_UPPServerThread.Start()
+                m_UDPServerThread = New Thread(AddressOf UDPServerWorker)
+                m_UDPServerThread.Start()
                 RaiseEvent LogEntry("Init UDP port successfull")
             End If
             Return True
@@ -169,7 +169,7 @@ Public Class ProtocolFanucOldNurRS485
             RaiseEvent LogEntry("Error " & ex.ToString & " in UDPServerWorker")
             Try
                 m_UDPServer.Close()
-                m_UPPServerThread.Abort()
+                m_UDPServerThread.Abort()
             Catch ex1 As Exception
             End Try
         End Try
@@ -213,7 +213,7 @@ Public Class ProtocolFanucOldNurRS485
         Dim HI_Byte As Integer
         Dim LO_Byte As Integer
 
-        Dim ReplayValue As Double
+        Dim ReceivedValue As Double
         Dim RegisterCount As Integer
         Dim I As Integer
 
@@ -302,15 +302,15 @@ Public Class ProtocolFanucOldNurRS485
                 'Bestimmung der Zonennummer
                 MasterZoneNo = TestMessage(0)
 
-                Fanuc_ZoneNo = CInt(TestMessage(0))
-                Fanuc_FunctionCode = CInt(TestMessage(1))
+                Fanuc_ZoneNo = TestMessage(0)
+                Fanuc_FunctionCode = TestMessage(1)
                 Fanuc_ErrorCode = eFanucError.errNone
 
-                HI_Byte = CInt(TestMessage(2))
-                LO_Byte = CInt(TestMessage(3))
+                HI_Byte = TestMessage(2)
+                LO_Byte = TestMessage(3)
                 Fanuc_StartingParameterOffset = HI_Byte * 256 + LO_Byte
-                ReplayValue = ((TestMessage(4) * 256 + TestMessage(5)))
-                If ReplayValue <> 0 Then ReplayValue = ReplayValue / 10
+                ReceivedValue = ((TestMessage(4) * 256 + TestMessage(5)))
+                If ReceivedValue <> 0 Then ReceivedValue = ReceivedValue / 10
                 Fanuc_ActParameterOffset = Fanuc_StartingParameterOffset
                 Fanuc_ParameterCount = ((TestMessage(4)) * 256 + TestMessage(5))
                 Fanuc_Value = Fanuc_StartingParameterOffset
@@ -326,8 +326,8 @@ Public Class ProtocolFanucOldNurRS485
                         DeviceRequest = New DeviceRequest(Me)
                         Select Case CType(Fanuc_StartingParameterOffset, ZoneRequest.eParameterTyp)
                             Case ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eParameterTyp.ptFanucLimitValueHigh, ZoneRequest.eParameterTyp.ptElotechSensor, ZoneRequest.eParameterTyp.ptFanucTempUnit, ZoneRequest.eParameterTyp.ptFanucAdaption
-                                If TestMessage(4) = 255 And TestMessage(5) = 236 Then ReplayValue = -2
-                                DeviceRequest.AddZoneRequest(Fanuc_ZoneNo, CType(Fanuc_StartingParameterOffset, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ReplayValue)
+                                If TestMessage(4) = 255 And TestMessage(5) = 236 Then ReceivedValue = -2
+                                DeviceRequest.AddZoneRequest(Fanuc_ZoneNo, CType(Fanuc_StartingParameterOffset, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ReceivedValue)
                             Case Else
                                 Fanuc_ErrorCode = eFanucError.errIllegalParameter
                         End Select
@@ -339,16 +339,16 @@ Public Class ProtocolFanucOldNurRS485
                             RegisterIndex += 1
                             ByteIndex = 7 + (RegisterIndex - 1) * 2
                             If TestMessage(ByteIndex) = 255 And TestMessage(ByteIndex + 1) = 236 Then
-                                ReplayValue = -2
+                                ReceivedValue = -2
                             Else
-                                ReplayValue = ((TestMessage(ByteIndex) * 256 + TestMessage(ByteIndex + 1)))
-                                If ReplayValue <> 0 Then ReplayValue = ReplayValue / 10
+                                ReceivedValue = ((TestMessage(ByteIndex) * 256 + TestMessage(ByteIndex + 1)))
+                                If ReceivedValue <> 0 Then ReceivedValue = ReceivedValue / 10
                             End If
 
 
                             Select Case CType(I, ZoneRequest.eParameterTyp)
                                 Case ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eParameterTyp.ptFanucLimitValueHigh, ZoneRequest.eParameterTyp.ptElotechSensor, ZoneRequest.eParameterTyp.ptFanucTempUnit, ZoneRequest.eParameterTyp.ptFanucAdaption
-                                    DeviceRequest.AddZoneRequest(Fanuc_ZoneNo, CType(I, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ReplayValue)
+                                    DeviceRequest.AddZoneRequest(Fanuc_ZoneNo, CType(I, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, ReceivedValue)
                                 Case Else
                                     Fanuc_ErrorCode = eFanucError.errIllegalParameter
                             End Select
@@ -482,7 +482,7 @@ Public Class ProtocolFanucOldNurRS485
 
             End Try
             Try
-                m_UPPServerThread.Abort()
+                m_UDPServerThread.Abort()
             Catch ex As Exception
 
             End Try

@@ -167,7 +167,7 @@ Public Class ProtocolModbus
         ' Writing register 203 loads a tool: "<n>.FTF" is downloaded from the FTP server into
         ' the Tools folder. Data(0) = 0 means the number comes from the high/low pair
         ' previously written to registers 209/210.
-        If Command.Unit = 0 And Command.Offset = 203 And (Command.FunctionCode = 6 Or Command.FunctionCode = 16) Then 'Request for Toolnummer
+        If Command.Unit = 0 And Command.Offset = ZoneRequest.eParameterTyp.ptModbusTCPDeviceFTPOperation And (Command.FunctionCode = ModbusCommand.FunctionCodes.WriteSingleRegister Or Command.FunctionCode = ModbusCommand.FunctionCodes.WriteMultipleRegisters) Then 'Request for Toolnummer
             Dim RequestCheckMode As New DeviceRequest(Me)
             RequestCheckMode.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusTCPDeviceOperationMode, ZoneRequest.eRequestTyp.rtSendParameter)
             RaiseEvent ParameterRequest(RequestCheckMode)
@@ -211,7 +211,7 @@ Public Class ProtocolModbus
 
         ' Reading register 203 as a single register uploads the current tool's file from the
         ' Tools folder to the FTP server before answering with the tool number.
-        If Command.Unit = 0 And Command.Offset = 203 And Command.FunctionCode = 3 And Command.Count = 1 Then 'Read Toolnummer
+        If Command.Unit = 0 And Command.Offset = ZoneRequest.eParameterTyp.ptModbusTCPDeviceFTPOperation And Command.FunctionCode = ModbusCommand.FunctionCodes.ReadHoldingRegister And Command.Count = 1 Then 'Read Toolnummer
             Dim RequestCheckMode As New DeviceRequest(Me)
             RequestCheckMode.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusTCPDeviceOperationMode, ZoneRequest.eRequestTyp.rtSendParameter)
             RaiseEvent ParameterRequest(RequestCheckMode)
@@ -256,7 +256,7 @@ Public Class ProtocolModbus
         ' Register 209 holds the high part and 210 the low part of tool numbers above 65535,
         ' split with base 65535. A two-register read returns both parts; a one-register read
         ' returns only the high part.
-        If Command.Unit = 0 And Command.Offset = 209 And Command.FunctionCode = 3 Then 'Read Toolnummer for Devices with more than 65535 Tools
+        If Command.Unit = 0 And Command.Offset = ZoneRequest.eParameterTyp.ptModbusTCPDeviceToolNoHigh And Command.FunctionCode = ModbusCommand.FunctionCodes.ReadHoldingRegister Then 'Read Toolnummer for Devices with more than 65535 Tools
             Dim RequestToolNumber As New DeviceRequest(Me)
 
 
@@ -276,7 +276,7 @@ Public Class ProtocolModbus
                 Command.Data(1) = m_ToolNo_Low
             End If
             Exit Sub
-        ElseIf Command.Unit = 0 And Command.Offset = 209 And Command.FunctionCode = 16 Then 'Write Toolnummer for Devices with more than 65535 Tools
+        ElseIf Command.Unit = 0 And Command.Offset = ZoneRequest.eParameterTyp.ptModbusTCPDeviceToolNoHigh And Command.FunctionCode = ModbusCommand.FunctionCodes.WriteMultipleRegisters Then 'Write Toolnummer for Devices with more than 65535 Tools
             ' Writes only store the pair locally. Nothing reaches the device until 0 is
             ' written to register 208 or 203.
             m_ToolNo_High = Command.Data(0)
@@ -284,10 +284,10 @@ Public Class ProtocolModbus
                 m_ToolNo_Low = Command.Data(1)
             End If
             Exit Sub
-        ElseIf Command.Unit = 0 And Command.Offset = 210 And Command.FunctionCode = 16 Then 'Write Toolnummer for Devices with more than 65535 Tools
+        ElseIf Command.Unit = 0 And Command.Offset = ZoneRequest.eParameterTyp.ptModbusTCPDeviceToolNoLow And Command.FunctionCode = ModbusCommand.FunctionCodes.WriteMultipleRegisters Then 'Write Toolnummer for Devices with more than 65535 Tools
             m_ToolNo_Low = Command.Data(0)
             Exit Sub
-        ElseIf Command.Unit = 0 And Command.Offset = 208 And Command.FunctionCode = 16 And Command.Data.Length = 1 Then 'Write Toolnummer for Devices with more than 65535 Tools / Select Tool to production
+        ElseIf Command.Unit = 0 And Command.Offset = ZoneRequest.eParameterTyp.ptModbusTCPDeviceActualTool And Command.FunctionCode = ModbusCommand.FunctionCodes.WriteMultipleRegisters And Command.Data.Length = 1 Then 'Write Toolnummer for Devices with more than 65535 Tools / Select Tool to production
             Dim Toolnumber As Integer = Command.Data(0)
             If Toolnumber = 0 Then
                 Toolnumber = 65535 * m_ToolNo_High + m_ToolNo_Low
@@ -301,7 +301,7 @@ Public Class ProtocolModbus
                 End If
                 Exit Sub
             End If
-        ElseIf Command.Unit = 0 And Command.Offset = 208 And Command.FunctionCode = 3 And Command.Data.Length = 1 Then 'Read Toolnummer for Devices with more than 65535 Tools
+        ElseIf Command.Unit = 0 And Command.Offset = ZoneRequest.eParameterTyp.ptModbusTCPDeviceActualTool And Command.FunctionCode = ModbusCommand.FunctionCodes.ReadHoldingRegister And Command.Data.Length = 1 Then 'Read Toolnummer for Devices with more than 65535 Tools
             Dim RequestToolNumber As New DeviceRequest(Me)
 
 
@@ -324,7 +324,7 @@ Public Class ProtocolModbus
         End If
 
         Select Case Command.FunctionCode
-            Case 6, 16
+            Case ModbusCommand.FunctionCodes.WriteSingleRegister, ModbusCommand.FunctionCodes.WriteMultipleRegisters
                 Dim Index As Integer = 0
                 Dim Value As Double
                 ' Each register address in the range is one parameter, and Index walks
@@ -376,7 +376,7 @@ Public Class ProtocolModbus
                     Request.AddZoneRequest(Command.Unit, CType(Parameter, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, Value)
                     Index += 1
                 Next
-            Case 3           'Read holding register
+            Case ModbusCommand.FunctionCodes.ReadHoldingRegister
                 If Command.Offset = 501 Then
                     ' Block read of all zones: two registers for the tool number (high, low),
                     ' then five per zone starting at Command.Unit. Unit 0 starts at zone 1.
@@ -404,11 +404,11 @@ Public Class ProtocolModbus
                         Request.AddZoneRequest(ZoneNo, ZoneRequest.eParameterTyp.ptFanucStateWord1, ZoneRequest.eRequestTyp.rtSendParameter)
                         Request.AddZoneRequest(ZoneNo, ZoneRequest.eParameterTyp.ptModbusTCPZoneSW1, ZoneRequest.eRequestTyp.rtSendParameter)
                     Next
-                ElseIf Command.Offset = 10101 Then
+                ElseIf Command.Offset = ZoneRequest.eParameterTyp.ptModbusName Then
                     Request.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusName, ZoneRequest.eRequestTyp.rtSendParameter)
-                ElseIf Command.Offset = 10133 Then
+                ElseIf Command.Offset = ZoneRequest.eParameterTyp.ptModbusVersionString Then
                     Request.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusVersionString, ZoneRequest.eRequestTyp.rtSendParameter)
-                ElseIf Command.Offset = 10500 Then
+                ElseIf Command.Offset = ZoneRequest.eParameterTyp.ptModbusDeviceStatus Then
                     'Permanent read values
                     Request.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusTCPDeviceOnOff, ZoneRequest.eRequestTyp.rtSendParameter)
                     ' Device-level block, all taken from zone 0. The order matches the reply
@@ -419,7 +419,7 @@ Public Class ProtocolModbus
                     Request.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusTCPDeviceReductionOnOff, ZoneRequest.eRequestTyp.rtSendParameter)
                     Request.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusTCPDeviceBoostOnOff, ZoneRequest.eRequestTyp.rtSendParameter)
                     Request.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusCheckDiagMode, ZoneRequest.eRequestTyp.rtSendParameter)
-                ElseIf Command.Offset = 10501 Then
+                ElseIf Command.Offset = ZoneRequest.eParameterTyp.ptModbusZoneStatus Then
                     'Permanent read values
                     Request.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptElotechDeviceID, ZoneRequest.eRequestTyp.rtSendParameter)
                     ' The order matches the reply registers one to one, so inserting or
@@ -518,7 +518,7 @@ Public Class ProtocolModbus
         Next
 
         Select Case Command.FunctionCode
-            Case 3 'Holding Register
+            Case ModbusCommand.FunctionCodes.ReadHoldingRegister
                 Dim ReqestIndex As Integer = 0
                 ' ReqestIndex indexes Request.ZoneRequests, and the position of Parameter in
                 ' the range indexes Command.Data. The order in which requests were added is
@@ -629,9 +629,7 @@ Public Class ProtocolModbus
 
     Public ReadOnly Property PossibleSettingStrings() As String() Implements IProtocol.PossibleSettingStrings
         Get
-            Dim ReturnListe As String()
-            ReturnListe = m_SettingStrings.Split(";")
-            Return ReturnListe
+            Return m_SettingStrings.Split(";")
         End Get
     End Property
 

@@ -32,7 +32,7 @@ Public Class ProtocolRFID_Dumy
 
     Private m_UDPServer As System.Net.Sockets.UdpClient
 
-    Private m_UPPServerThread As System.Threading.Thread
+    Private m_UDPServerThread As System.Threading.Thread
     Private m_UDPPort As Integer
     Private m_UDP_SGM_IPAddress As String
 
@@ -107,12 +107,9 @@ Public Class ProtocolRFID_Dumy
 
     Public ReadOnly Property PossibleSettingStrings() As String() Implements IProtocol.PossibleSettingStrings
         Get
-            Dim strarray() As String
-            Dim tmpstr As String = m_SettingStrings
             ' Each ';' starts a new entry, so "A;B" gives two entries, "" gives one empty entry,
             ' and a trailing ';' adds an empty last entry.
-            strarray = tmpstr.Split(";"c)
-            Return strarray
+            Return m_SettingStrings.Split(";"c)
         End Get
     End Property
 

@@ -111,7 +111,7 @@ Public Class ProtocolSerielOPCUAModbus
         ' other code is answered with exception 1.
         Select Case Command.FunctionCode
 
-            Case 6, 16
+            Case ModbusCommand.FunctionCodes.WriteSingleRegister, ModbusCommand.FunctionCodes.WriteMultipleRegisters
                 Dim j As Integer = 0
                 For i As Integer = Command.Offset To Command.Offset + Command.Count - 1
 
@@ -161,7 +161,7 @@ Public Class ProtocolSerielOPCUAModbus
                             Dim strName As String = System.Text.Encoding.Unicode.GetString(bNameBytes, 0, bNameBytes.Length)
                             strName = strName.Trim(Chr(0))
 
-                            oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, strName)
+                            oDeviceRequest.AddZoneRequest(Command.Unit, CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, strName)
                             ' Moving i past the words the text occupied keeps the loop from
                             ' reading the same words again as further parameters.
                             i += Command.Data.Length
@@ -178,18 +178,18 @@ Public Class ProtocolSerielOPCUAModbus
                             ' The mapping number is sent high word first. For example, Data(0) = 1
                             ' and Data(1) = 2 give 1 * 65536 + 2 = 65538.
                             Dim DeviceMapping As UInt32 = CType(Command.Data(0) * 65536 + Command.Data(1), UInt32)
-                            oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, DeviceMapping)
+                            oDeviceRequest.AddZoneRequest(Command.Unit, CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, DeviceMapping)
                             i += Command.Data.Length
 
                             Continue For
                     End Select
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, value)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, value)
                     j += 1
 
                 Next
 
-            Case 3
+            Case ModbusCommand.FunctionCodes.ReadHoldingRegister
 
                 ' A block read at 501 returns two tool-number registers, then five registers per
                 ' zone from the first zone to the last.
@@ -230,11 +230,11 @@ Public Class ProtocolSerielOPCUAModbus
                         Next
                     End If
 
-                ElseIf Command.Offset = 10101 Then
+                ElseIf Command.Offset = ZoneRequest.eParameterTyp.ptModbusName Then
                     ' Offset 10101 reads the name of the zone given by Unit.
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusName, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusName, ZoneRequest.eRequestTyp.rtSendParameter)
 
-                ElseIf Command.Offset = 10500 Then
+                ElseIf Command.Offset = ZoneRequest.eParameterTyp.ptModbusDeviceStatus Then
                     ' Offset 10500 reads device-wide flags, which are addressed as zone 0
                     ' regardless of Unit.
                     oDeviceRequest.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusTCPDeviceOnOff, ZoneRequest.eRequestTyp.rtSendParameter)
@@ -246,52 +246,52 @@ Public Class ProtocolSerielOPCUAModbus
                     oDeviceRequest.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusCheckDiagMode, ZoneRequest.eRequestTyp.rtSendParameter)
 
 
-                ElseIf Command.Offset = 10501 Then
+                ElseIf Command.Offset = ZoneRequest.eParameterTyp.ptModbusZoneStatus Then
                     ' Zone Commands
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptElotechDeviceID, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptElotechClampsTemp, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptFanucStateWord1, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptElotechDeviceID, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptElotechClampsTemp, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptFanucStateWord1, ZoneRequest.eRequestTyp.rtSendParameter)
 
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusTCPZoneOperationMode, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusReferenceZoneActivate, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusTCPZoneOperationMode, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusReferenceZoneActivate, ZoneRequest.eRequestTyp.rtSendParameter)
 
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusTCPZonePID_P_Value, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusTCPZonePID_I_Value, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusTCPZonePID_D_Value, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaptionFlag, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusReferenceZone, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusTCPZonePID_P_Value, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusTCPZonePID_I_Value, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusTCPZonePID_D_Value, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusTCPZoneAdaptionFlag, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusReferenceZone, ZoneRequest.eRequestTyp.rtSendParameter)
 
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptFanucStateWord2, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptFanucStateWord2, ZoneRequest.eRequestTyp.rtSendParameter)
                     ' The maximum boost time is a tool value and is always read from zone 0.
                     oDeviceRequest.AddZoneRequest(0, ZoneRequest.eParameterTyp.ptModbusTCPToolMaxBoostTime, ZoneRequest.eRequestTyp.rtSendParameter)
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusTCPZoneReduction, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusTCPZoneBoost, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusTCPZoneReduction, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusTCPZoneBoost, ZoneRequest.eRequestTyp.rtSendParameter)
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusLowerTolerance, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusUpperTolerance, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusLowerTolerance, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusUpperTolerance, ZoneRequest.eRequestTyp.rtSendParameter)
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusCheckSensorBreak, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusCheckPolError, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusCheckOverTemp, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusCheckUnderTemp, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusCheckOverCurrent, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusCheckUnderCurrent, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusCheckLeakage, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusCheckSensorBreak, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusCheckPolError, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusCheckOverTemp, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusCheckUnderTemp, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusCheckOverCurrent, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusCheckUnderCurrent, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusCheckLeakage, ZoneRequest.eRequestTyp.rtSendParameter)
 
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusUpperOutput, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusZoneManual, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusZoneOn, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusSetClosedLoopMode, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusUpperOutput, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusZoneManual, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusZoneOn, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusSetClosedLoopMode, ZoneRequest.eRequestTyp.rtSendParameter)
 
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusMinValue, ZoneRequest.eRequestTyp.rtSendParameter)
-                    oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), ZoneRequest.eParameterTyp.ptModbusMaxValue, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusMinValue, ZoneRequest.eRequestTyp.rtSendParameter)
+                    oDeviceRequest.AddZoneRequest(Command.Unit, ZoneRequest.eParameterTyp.ptModbusMaxValue, ZoneRequest.eRequestTyp.rtSendParameter)
 
 
                 Else
@@ -323,7 +323,7 @@ Public Class ProtocolSerielOPCUAModbus
 
                         End Select
 
-                        oDeviceRequest.AddZoneRequest(CType(Command.Unit, Integer), CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtSendParameter, value)
+                        oDeviceRequest.AddZoneRequest(Command.Unit, CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtSendParameter, value)
 
                         Select Case CType(i, ZoneRequest.eParameterTyp)
                             Case ZoneRequest.eParameterTyp.ptModbusName, ZoneRequest.eParameterTyp.ptModbusDeviceMappingNumber, ZoneRequest.eParameterTyp.ptModbusSerialNumber, ZoneRequest.eParameterTyp.ptModbusUserMachineName, ZoneRequest.eParameterTyp.ptModbusLocationName, ZoneRequest.eParameterTyp.ptModbusSerialIP, ZoneRequest.eParameterTyp.ptModbusOPCUA_Variant
@@ -382,7 +382,7 @@ Public Class ProtocolSerielOPCUAModbus
 
         Select Case Command.FunctionCode
 
-            Case 3
+            Case ModbusCommand.FunctionCodes.ReadHoldingRegister
 
                 Dim j As Integer = 0
                 ' The index j selects the ZoneRequest, and the position of i in the range selects

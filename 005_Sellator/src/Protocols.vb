@@ -61,8 +61,7 @@ Public Class Protocols
         Prot = New ProtocolEngelTCP(eProtocolTyp.ptEngel, eInterfaceTyp.itTCP, "Moxa-Settings", "Moxa-Settings")
         Add(Prot)
 
-        Dim toShow As String = "ARBURG;EUROMAP 82.2;ENGEL;FANUC;KISTLER;DEMAG;HAITIAN;BATTENFELD"
-        Prot = New ProtocolSerielOPCUAModbus(eProtocolTyp.ptOPCUA, eInterfaceTyp.itTCP, toShow, "EUROMAP 82.2")
+        Prot = New ProtocolSerielOPCUAModbus(eProtocolTyp.ptOPCUA, eInterfaceTyp.itTCP, "ARBURG;EUROMAP 82.2;ENGEL;FANUC;KISTLER;DEMAG;HAITIAN;BATTENFELD", "EUROMAP 82.2")
         Add(Prot)
     End Sub
 
