@@ -5,7 +5,7 @@ Public Class frmSlaveMain
 
 #Region "Members"
     Private WithEvents m_NetworkWrapper As Sellator.NetworkPairing
-    Private m_StatusText As Sellator.NetworkPairing.NetworkPairingStatus
+    Private m_Status As Sellator.NetworkPairing.NetworkPairingStatus
 
     Private Delegate Sub UpdateLabelDelegate()
     Private Delegate Sub ActivateButtonDelegate(ByVal isActive As Boolean)
@@ -15,7 +15,7 @@ Public Class frmSlaveMain
 
 #Region "Form"
 
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub frmSlaveMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Each stop is in its own Try, so a failure in the first still runs the second.
         Try
             m_NetworkWrapper.StopAll()
@@ -31,7 +31,7 @@ Public Class frmSlaveMain
 #End Region
 
 #Region "Load"
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSlaveMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Order matters. InitKernel sets clsMain.Base, which the next lines read, and the features
         ' are set before the slave starts.
         InitKernel()
@@ -42,11 +42,11 @@ Public Class frmSlaveMain
     End Sub
 
     Private Sub InitKernel()
-        Dim codeBase As String = System.Reflection.Assembly.GetExecutingAssembly.Location
-        If codeBase.Substring(0, 5).ToUpper() = "FILE:" Then
-            codeBase = codeBase.Substring(8)
+        Dim assemblyPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location
+        If assemblyPath.Substring(0, 5).ToUpper() = "FILE:" Then
+            assemblyPath = assemblyPath.Substring(8)
         End If
-        Dim clsDir As New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(codeBase))
+        Dim clsDir As New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(assemblyPath))
         Sellator.clsMain.Base = New Sellator.SellatorBase(clsDir, Sellator.SellatorBase.ePlattformType.WindowsCE, True)
     End Sub
 
@@ -81,7 +81,7 @@ Public Class frmSlaveMain
         Dim Status As String = ""
 
         ' Statuses not listed leave Status empty.
-        Select Case m_StatusText
+        Select Case m_Status
             Case Sellator.NetworkPairing.NetworkPairingStatus.Connected
                 Status = "Connected"
             Case Sellator.NetworkPairing.NetworkPairingStatus.Disconnected
@@ -161,7 +161,7 @@ Public Class frmSlaveMain
                     ActivateButton(True)
                 End If
             End If
-            m_StatusText = status
+            m_Status = status
             InvokeUpdate()
         End If
     End Sub

@@ -18,7 +18,7 @@ Public Class frmMain
     Private m_InitDone As Boolean
 
     Private m_SerialNumber As String
-    Private m_DeviceCount As String
+    Private m_ZoneCount As String
     Private m_Service1Clicked As Boolean = False
     Private m_Service2Clicked As Boolean = False
     Private m_StartParing As Boolean = False
@@ -251,7 +251,7 @@ Public Class frmMain
 
                     m_AppStartInProcess = True
 
-                    pApp.StartInfo = New ProcessStartInfo(System.IO.Path.Combine(m_WorkingDir, "TelroZo.exe"), CStr(IIf(m_InitDone = True, "", m_SerialNumber + " " + m_DeviceCount)))
+                    pApp.StartInfo = New ProcessStartInfo(System.IO.Path.Combine(m_WorkingDir, "TelroZo.exe"), CStr(IIf(m_InitDone = True, "", m_SerialNumber + " " + m_ZoneCount)))
                     pApp.Start()
                     m_RunningState = eRunningState.AppStarted
                 Catch ex As Exception
@@ -289,7 +289,7 @@ Public Class frmMain
 
 
         m_SerialNumber = Me.txtSerialNumber.Text
-        m_DeviceCount = Me.txtZoneCount.Text
+        m_ZoneCount = Me.txtZoneCount.Text
         Me.panDeviceInit.Visible = False
         m_RunningState = eRunningState.AppStartInProcess
     End Sub
@@ -475,7 +475,7 @@ Public Class frmMain
     Private Sub panSellatorService1_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles panSellatorService1.GotFocus
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPairing.Click
+    Private Sub btnPairing_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPairing.Click
         m_StartParing = True
         btnPairing.Enabled = False
         Dim pApp As New Diagnostics.Process

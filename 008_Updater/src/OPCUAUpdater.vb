@@ -8,10 +8,10 @@ Public Class OPCUAUpdater
     ''' The first byte of each framed message gives its type.
     ''' </summary>
     Public Enum eFileTrans As Byte
-        CreateFileData = CType(3, Byte)
-        FileRecieved = CType(4, Byte)
-        ResendRequest = CType(5, Byte)
-        AllDone = CType(6, Byte)
+        CreateFileData = 3
+        FileRecieved = 4
+        ResendRequest = 5
+        AllDone = 6
     End Enum
 
     ''' <summary>

@@ -1,5 +1,5 @@
-' Progress dialog of the OPC UA board update (missing from the first commit, written from its caller
-' frmUpdate.btnUpdate_Click): shows the updater's Progress and closes once it is done or has failed.
+' Progress dialog of the OPC UA board update, shown by frmUpdate.btnUpdate_Click: shows the updater's
+' Progress and closes once it is done or has failed.
 Public Class frmOPCUpdater
     Private m_Updater As OPCUAUpdater
 

@@ -72,16 +72,16 @@ Public Class frmUpdate
             labInitDone.Text = "SN: " & m_Init_SN & " (Zones=" & m_Init_ZoneCount.ToString() & ")"
         End If
 
-        Dim res As FileInfo
+        Dim templateIni As FileInfo
         ' If Template.ini is present, the form switches to repair mode. The repair button is shown
         ' and the update button is disabled, so only one of the two actions is offered.
-        res = New FileInfo(Path.Combine(Path.Combine(m_SourceDir.FullName, "System"), "Template.ini"))
-        If (res.Exists) Then
+        templateIni = New FileInfo(Path.Combine(Path.Combine(m_SourceDir.FullName, "System"), "Template.ini"))
+        If (templateIni.Exists) Then
             cmdRepairConfig.Visible = True
         Else
             cmdRepairConfig.Visible = False
         End If
-        btnUpdate.Enabled = Not res.Exists
+        btnUpdate.Enabled = Not templateIni.Exists
 
         ' The version is read from a copy, so the loaded assembly is the copy rather than the main
         ' program file that the update replaces. The old copy is deleted first because CopyTo
@@ -116,11 +116,11 @@ Public Class frmUpdate
         Me.Close()
         ' restart the splashscreen without update check
         If (m_SplashScreenPath <> "") Then
-            Dim fitrontTP As New Process
-            fitrontTP.StartInfo = New ProcessStartInfo
-            fitrontTP.StartInfo.FileName = m_SplashScreenPath
-            fitrontTP.StartInfo.Arguments = "-SkipUpdate"
-            fitrontTP.Start()
+            Dim splashScreenProcess As New Process
+            splashScreenProcess.StartInfo = New ProcessStartInfo
+            splashScreenProcess.StartInfo.FileName = m_SplashScreenPath
+            splashScreenProcess.StartInfo.Arguments = "-SkipUpdate"
+            splashScreenProcess.Start()
         End If
     End Sub
 
@@ -390,7 +390,7 @@ Public Class frmUpdate
         Public th32ParentProcessID As UInteger
         Public pcPriClassBase As Integer
         Public dwFlags As UInteger
-        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szExeFile As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=MAX_PATH)> Public szExeFile As String
         Public th32MemoryBase As UInteger
         Public th32AccessKey As UInteger
     End Structure
