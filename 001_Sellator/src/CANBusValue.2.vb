@@ -280,7 +280,7 @@ Public Class CANBusValue
             ' Scales by the factor and rounds to a whole number, e.g. 12.5 with factor 10 gives
             ' 125. The low 4 bytes of the two's complement form are sent, low byte first, so -5
             ' gives FB FF FF FF.
-            Dim Daten As Int64 = CDbl(m_Value * CDbl(m_Factor))
+            Dim Daten As Int64 = m_Value * m_Factor
             Dim ByteData = BitConverter.GetBytes(Daten)
             RequestArr(4) = ByteData(0)
             RequestArr(5) = ByteData(1)
@@ -349,7 +349,7 @@ Public Class CANBusValue
     ''' Whole seconds since the last frame was built. This is 0 unless the request is in the
     ''' Transmitted state.
     ''' </summary>
-    Public ReadOnly Property LastCANBusTranmitBefore As Integer
+    Public ReadOnly Property LastCANBusTransmitBefore As Integer
         Get
             If m_ValueRequestState = eValueRequestState.rsTransmitted Then
                 Return Math.Abs(DateDiff(DateInterval.Second, m_LastCanBusTransmit, Now()))

@@ -45,8 +45,7 @@ Public Class DMSChannel
             ' back needs the same culture.
             Dim m3 = CType(System.Globalization.NumberFormatInfo.CurrentInfo.Clone(), System.Globalization.NumberFormatInfo)
             Dim s = (From c1 In m_ReferenceValues Select c1.ToString(m3)).ToArray
-            Dim s1 = String.Join(" ", s)
-            .WriteAttributeString("ReferenceValues", s1)
+            .WriteAttributeString("ReferenceValues", String.Join(" ", s))
 
             .WriteAttributeString("LowerBound", Settings.GoodBadLowerMaxPressureDifference)
             .WriteAttributeString("UpperBound", Settings.GoodBadUpperMaxPressureDifference)

@@ -205,7 +205,7 @@ Public Class DMSCtrl
         If m_isSimulation Then
             If dmsRunMode = DMSCtrl.eDMSMode.Off Then
                 Test_Timer.Enabled = False
-                RestSimulation()
+                ResetSimulation()
             Else
                 Test_Timer.Enabled = True
             End If
@@ -356,8 +356,7 @@ Public Class DMSCtrl
                         ' A data line must carry 16 values after the name. A shorter line
                         ' throws, and the catch below clears m_Connected, so the connection
                         ' loop closes the socket and reconnects.
-                        Dim newVal As Decimal = CDec(parts(1 + ix))
-                        m_DMSData.AllChannels(ix).AppendToCurrentValue(newVal)
+                        m_DMSData.AllChannels(ix).AppendToCurrentValue(CDec(parts(1 + ix)))
                     Next
 
                     If m_DMSRunMode = eDMSMode.WaitForStart Then
@@ -427,7 +426,7 @@ Public Class DMSCtrl
                         Test_Dic(item) += (Test_Random.Next(0, 10) / 10)
 
                     Case Is < 150 + n
-                        Test_Dic(item) += GetM(40, 150, Test_pos)
+                        Test_Dic(item) += GetRampStep(40, 150, Test_pos)
                     Case Is < 250
                         Test_Dic(item) += (Test_Random.Next(-5, 5) / 10)
                         ' One channel (number 0 or 1) dips or peaks between ticks 181 and 220
@@ -450,7 +449,7 @@ Public Class DMSCtrl
                         ' Clamped so noise never drives a simulated value below zero.
                         Test_Dic(item) = Max(Test_Dic(item), 0D)
                     Case Is < 600
-                        Test_Dic(item) -= GetM(250, 600, Test_pos)
+                        Test_Dic(item) -= GetRampStep(250, 600, Test_pos)
                     Case Else
                         Test_Dic(item) -= (Test_Random.Next(0, 5) / 10)
                         Test_Dic(item) = Max(Test_Dic(item), 0D)
@@ -460,10 +459,10 @@ Public Class DMSCtrl
             Next
             Test_pos += 1
         Catch ex As Exception
-            ' A channel missing from Test_Dic throws here. RestSimulation refills the new
+            ' A channel missing from Test_Dic throws here. ResetSimulation refills the new
             ' dictionary with a start value for every channel.
             Test_Dic = New Dictionary(Of DMSChannel, Decimal)
-            Me.RestSimulation()
+            Me.ResetSimulation()
         End Try
 
         If m_HoldValues Then
@@ -476,7 +475,7 @@ Public Class DMSCtrl
 
     End Sub
 
-    Public Sub RestSimulation()
+    Public Sub ResetSimulation()
         ' Picks channel number 0 or 1 as the deviating channel for this run.
         m_BadOne = Test_Random.Next(0, 2)
         m_BadUp = Test_Random.Next Mod 2 = 0
@@ -493,7 +492,7 @@ Public Class DMSCtrl
     ''' steps telescope, so over a full ramp from startvalue to endvalue they add up to close to
     ''' 400 * f(1) = 400.
     ''' </summary>
-    Private Function GetM(ByVal startvalue As Integer, ByVal endvalue As Integer, ByVal value As Integer) As Decimal
+    Private Function GetRampStep(ByVal startvalue As Integer, ByVal endvalue As Integer, ByVal value As Integer) As Decimal
         Dim _anzahl As Integer = endvalue - startvalue
         Dim _pos As Integer = value - startvalue
         Dim _mod As Double = (_pos / _anzahl)
@@ -513,7 +512,7 @@ Public Class DMSCtrl
 #End Region
 
 #Region " General "
-    Public Sub ExternCylce(ByVal CycleStarted As Boolean)
+    Public Sub ExternCycle(ByVal CycleStarted As Boolean)
         ' Stored for SystemBeat, which then sends Running instead of WaitForStart.
         Me.m_StartFromNVS = CycleStarted
 
@@ -526,12 +525,12 @@ Public Class DMSCtrl
         End If
     End Sub
     Private Sub CheckIfResetNeeded()
-        ' Ends a cycle after more than CycleTime * 50 samples. At the simulation's 20 ms tick
+        ' Ends a cycle after more than CycleTime * DMSData.ValuesPerSecond samples. At the simulation's 20 ms tick
         ' that is CycleTime seconds, e.g. CycleTime 10 gives 501 samples.
-        If Me.m_DataCount > Me.m_DMSData.CycleTime * 50 Then
+        If Me.m_DataCount > Me.m_DMSData.CycleTime * DMSData.ValuesPerSecond Then
             SendRunMode(DMSCtrl.eDMSMode.Off)
             Me.m_DataCount = 0
-            ' With zones on and NVS defined the device stays Off until ExternCylce starts the
+            ' With zones on and NVS defined the device stays Off until ExternCycle starts the
             ' next cycle.
             If Me.m_ZonesOn Then
                 If m_NVSDefined Then

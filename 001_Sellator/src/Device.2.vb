@@ -80,24 +80,15 @@ Public Class DeviceZone
 
     Private m_isEnabled As Boolean = False
     Private Function ClearBit(ByVal Value As Integer, ByVal Bit As Integer) As Integer
-        Dim y As Integer
-        Dim x As Integer = Value
         ' Bit must stay within 0 to 30, because CInt(2 ^ 31) overflows. Clearing bit 3 from 10
         ' gives 2.
-        y = CInt(2 ^ Bit)
-        Return x And Not y
+        Return Value And Not CInt(2 ^ Bit)
     End Function
     Private Function CheckBit(ByVal Value As Integer, ByVal Bit As Integer) As Boolean
-        Dim x As Integer = Value
-        Dim y As Integer
-        y = CInt(2 ^ Bit)
-        Return (x And y) > 0
+        Return (Value And CInt(2 ^ Bit)) > 0
     End Function
     Public Function SetBit(ByVal Value As Integer, ByVal Bit As Integer) As Integer
-        Dim y As Integer
-
-        y = CInt(2 ^ Bit)
-        Return (Value Or y)
+        Return (Value Or CInt(2 ^ Bit))
     End Function
 
     ''' <summary>
@@ -109,8 +100,7 @@ Public Class DeviceZone
         m_Values = New CANBusValues
 
         For i = 0 To clsMain.GetItemCountForValueTypeEnum - 1
-            Dim CANBusValue As New CANBusValue(CType(i, CANBusValue.eValueType), No)
-            m_Values.AddValue(CANBusValue)
+            m_Values.AddValue(New CANBusValue(CType(i, CANBusValue.eValueType), No))
         Next
     End Sub
     Friend Function CreateDriverValue(ByVal ValueKey As String) As CANBusValue

@@ -184,9 +184,9 @@ Public MustInherit Class Device
     ''' Handles the NVSCycleStarted event of m_NVSCtrl and forwards the flag to the DMS controller.
     ''' Without a DMSCtrl assigned, the event is dropped.
     ''' </summary>
-    Private Sub test(ByVal NVSCycleStarted As Boolean) Handles m_NVSCtrl.NVSCycleStarted
+    Private Sub m_NVSCtrl_NVSCycleStarted(ByVal NVSCycleStarted As Boolean) Handles m_NVSCtrl.NVSCycleStarted
         If Not (m_DMSCtrl Is Nothing) Then
-            m_DMSCtrl.ExternCylce(NVSCycleStarted)
+            m_DMSCtrl.ExternCycle(NVSCycleStarted)
         End If
     End Sub
 

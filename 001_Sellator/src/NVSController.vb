@@ -154,9 +154,9 @@ Public Class NVSController
         End Sub
     End Class
 
-    Public ReadOnly Property HastLimiContacts() As Boolean
+    Public ReadOnly Property HasLimitContacts() As Boolean
         Get
-            Return m_HastLimiContacts
+            Return m_HasLimitContacts
         End Get
     End Property
     Private m_MaxChannels As Integer
@@ -176,14 +176,14 @@ Public Class NVSController
     Private m_IsShutdown As Boolean = False
     Private m_UpdateFilePath As String
     Private m_UpdateVersion As Integer = 0
-    Private m_IsFPTRunning As Boolean = False
+    Private m_IsFTPRunning As Boolean = False
 #Region "Konstruktor - Verbindung verwalten"
     Private m_ConfigPending As Boolean = False
     Private WithEvents m_ConfigTimer As System.Windows.Forms.Timer
     Private m_Type As eControlType
     Private m_Sensor As Long = 0
     Dim m_CurrentChannelCount As Integer
-    Dim m_HastLimiContacts As Boolean
+    Dim m_HasLimitContacts As Boolean
     Private m_IpChanged = False
     Private m_LastConnectTry As Date = Date.Now
     Private m_RestartConfirmed As Boolean = False
@@ -397,7 +397,7 @@ Public Class NVSController
                 m_Connected = True
                 m_NVSCurrentStatus.currentState = b(3)   ' b[3] statusmeldung: 0=Initialisierung, 1 = auf "ready" warten, 2=bereit, 3=keine Konfig vorhanden/Fehler
                 m_NVSCurrentStatus.lastCommunication = Date.Now                                ' aktuelle zeit merken
-                m_HastLimiContacts = (b(2) <> 0)             ' Wago-limitcontacts vorhanden?
+                m_HasLimitContacts = (b(2) <> 0)             ' Wago-limitcontacts vorhanden?
                 ' Version auswerten
                 ' nach update prüfen
                 Dim NVSVersion As Integer = b(4) * 100 + b(5)
@@ -465,7 +465,7 @@ Public Class NVSController
                 ' 49 and 64, and the last byte read is 78, inside the 80-byte packet.
                 bytePos = 34
                 ' Components
-                For i As Integer = 0 To 2   ' Für den Moment 3 Komponentten ( bzw. später konfigurierbar)
+                For i As Integer = 0 To MaxComponents - 1   ' Für den Moment 3 Komponentten ( bzw. später konfigurierbar)
                     m_NVSCurrentStatus.Components(i).State = b(bytePos)
                     m_NVSCurrentStatus.Components(i).Time = GetWayOrTimeByHIandLOW(b(bytePos + 1), b(bytePos + 2))
                     m_NVSCurrentStatus.Components(i).Way = GetWayOrTimeByHIandLOW(b(bytePos + 3), b(bytePos + 4))
@@ -529,8 +529,7 @@ Public Class NVSController
 
     'Private 
     Private Function BitsToBool(ByVal b() As Byte) As BitArray
-        Dim bitArray As New BitArray(b)
-        Return bitArray
+        Return New BitArray(b)
     End Function
 
 #End Region
@@ -541,16 +540,16 @@ Public Class NVSController
         End Get
     End Property
 
-    Public ReadOnly Property IsFptRunningProperty() As Boolean
+    Public ReadOnly Property IsFtpRunningProperty() As Boolean
         Get
-            Return m_IsFPTRunning
+            Return m_IsFTPRunning
         End Get
     End Property
 
     'Public
-    Public ReadOnly Property IsFptRunning() As Boolean
+    Public ReadOnly Property IsFtpRunning() As Boolean
         Get
-            Return m_IsFPTRunning
+            Return m_IsFTPRunning
         End Get
     End Property
 
@@ -634,13 +633,13 @@ Public Class NVSController
     ' Sendefunktionen
     Public Sub SendConnected()
         Dim b(PacketSize - 1) As Byte
-        b(0) = 1   ' 1 für Verbindungsanfrage
+        b(0) = eCommandIdentifier.Connect   ' 1 für Verbindungsanfrage
         m_ToSend.Enqueue(b)
     End Sub
 
     Public Sub SendIsReady(ByVal setReady As Boolean)
         ' das ready muss gesenedt werden, um die anlage zu starten
-        If (m_IsFPTRunning = True) Then
+        If (m_IsFTPRunning = True) Then
             ' wenn der feldbusmaster aktualisiert wird, muss die anlage neutral und inaktiv sein
             setReady = False
         End If
@@ -650,7 +649,7 @@ Public Class NVSController
         If (m_LastReady <> setReady) Or (setReady And (m_NVSCurrentStatus.currentState = eNVSState.WaitForReady)) Then
             m_LastReady = setReady
             Dim b(PacketSize - 1) As Byte
-            b(0) = 3   ' 3 für is Ready
+            b(0) = eCommandIdentifier.SetReady   ' 3 für is Ready
             ' falls die konfiguration noch aussteht, die gesamte anlage laufen lassen
             If (m_ConfigPending = True) Then
                 b(1) = 0
@@ -666,7 +665,7 @@ Public Class NVSController
     Public Sub SendSetChannel(ByVal ChannelNo As Integer, ByVal open As Boolean)
         Dim b(PacketSize - 1) As Byte
 
-        b(0) = 4   ' 4 für Set Channel
+        b(0) = eCommandIdentifier.SetChannel   ' 4 für Set Channel
         b(1) = ChannelNo ' kanalnummer
         ' CByte(True) is 255, so "open" goes out as 255 and "close" as 0.
         b(2) = CByte(open)
@@ -675,7 +674,7 @@ Public Class NVSController
 
     Public Sub SendSetAllChannels(ByVal Component As Integer, ByVal open As Boolean)
         Dim b(PacketSize - 1) As Byte
-        b(0) = 6  ' 6 für set Komponente (alle KAnäle)
+        b(0) = eCommandIdentifier.SetAllChannels  ' 6 für set Komponente (alle KAnäle)
         b(1) = Component
         b(2) = CByte(open) ' öffnen oder schließen
         m_ToSend.Enqueue(b)
@@ -683,14 +682,14 @@ Public Class NVSController
 
     Public Sub SendPing()
         Dim b(PacketSize - 1) As Byte
-        b(0) = 9  ' 9 = Ping
+        b(0) = eCommandIdentifier.Ping  ' 9 = Ping
         m_ToSend.Enqueue(b)
     End Sub
 
 
     Public Sub SendRestart()
         Dim b(PacketSize - 1) As Byte
-        b(0) = 13 ' 13 für restart
+        b(0) = eCommandIdentifier.Restart ' 13 für restart
         m_ToSend.Enqueue(b)
     End Sub
 
@@ -701,7 +700,7 @@ Public Class NVSController
         Dim NewGW As System.Net.IPAddress = System.Net.IPAddress.Parse(NewDefaultGateway)
 
         ' change ip address
-        b(0) = 12 ' 12 für ipchangecode
+        b(0) = eCommandIdentifier.ChangeIP ' 12 für ipchangecode
         newIP.GetAddressBytes().CopyTo(b, 1)
         newSN.GetAddressBytes().CopyTo(b, 5)
         NewGW.GetAddressBytes().CopyTo(b, 9)
@@ -739,7 +738,7 @@ Public Class NVSController
                 ' The configuration packet is 4018 bytes, unlike the fixed 80-byte packets used
                 ' everywhere else.
                 Dim b(4017) As Byte
-                b(0) = 2     ' 2 für configuration
+                b(0) = eCommandIdentifier.Configuration     ' 2 für configuration
                 ' BitConverter is little-endian, so index 1 is the high byte. 500 goes out
                 ' big-endian as 0x01, 0xF4.
                 b(1) = BitConverter.GetBytes(500)(1)
@@ -800,7 +799,7 @@ Public Class NVSController
         Try
             m_FTP.BeginConnect("admin", "PASSWORD")
         Catch ex As Exception
-            m_IsFPTRunning = False
+            m_IsFTPRunning = False
         End Try
     End Sub
 
@@ -812,8 +811,8 @@ Public Class NVSController
         End If
         ' This guard keeps a second update from starting while one runs. The flag is cleared in
         ' FTP_Connected or when BeginConnect throws.
-        If (m_IsFPTRunning = False) Then
-            m_IsFPTRunning = True
+        If (m_IsFTPRunning = False) Then
+            m_IsFTPRunning = True
             SendIsReady(False)
             UpdateNVSProgram()
         End If
@@ -860,13 +859,13 @@ Public Class NVSController
             m_FTP.SendFile(fileToSend, "DEFAULT.PRG")
             fileToSend.Close()
             m_FTP.Disconnect()
-            m_IsFPTRunning = False
+            m_IsFTPRunning = False
             ' The restart makes the unit load the new program. The enum notes it must be sent at
             ' most once (flash memory).
             SendRestart()
 
         Catch ex As Exception
-            m_IsFPTRunning = False
+            m_IsFTPRunning = False
         End Try
     End Sub
 
@@ -875,12 +874,12 @@ Public Class NVSController
     Public Sub AcknowledgeError()
         m_ErrorType = eErrorCode.NoError
         Dim b(PacketSize - 1) As Byte
-        b(0) = 11   ' 11 für Error Acknowledged
+        b(0) = eCommandIdentifier.ResetError   ' 11 für Error Acknowledged
         m_ToSend.Enqueue(b)
         ' ready-aktualisierung, falls die anlage vorher in der 'Fehlerzeit' abgeschaltet wurde
         If (m_LastReady) Then
             Dim bR(PacketSize - 1) As Byte
-            bR(0) = 3   ' 3 für is Ready
+            bR(0) = eCommandIdentifier.SetReady   ' 3 für is Ready
             bR(1) = CByte(m_LastReady) ' toggleBit
             m_ToSend.Enqueue(bR)
         End If

@@ -6,8 +6,7 @@ Public Class NVSValves
     Friend Sub New(ByVal ChannelCount As Integer)
 
         For n As Integer = 1 To ChannelCount
-            Dim i As New NVSValve(n)
-            Me.Add(i)
+            Me.Add(New NVSValve(n))
         Next
     End Sub
 
@@ -82,7 +81,7 @@ Public Class NVSValves
         Return True
     End Function
 
-    Public Sub RsetEntries()
+    Public Sub ResetEntries()
         For Each i As NVSValve In Me
             For Each iOp As ValveOnOffDefinition In i.OnOffOperations
                 ' A WayTime of 0 is later sent as code 1 with no data.

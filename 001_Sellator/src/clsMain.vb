@@ -15,13 +15,7 @@ Friend Class clsMain
     ''' Every enum member is a public static field, so this counts the members: 40 at present.
     ''' </summary>
     Public Shared Function GetItemCountForValueTypeEnum() As Integer
-        Dim t As Type
-        Dim tarray() As System.Reflection.FieldInfo
-
-        t = GetType(Sellator.CANBusValue.eValueType)
-        tarray = t.GetFields(System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public)
-
-        Return tarray.Length
+        Return GetType(Sellator.CANBusValue.eValueType).GetFields(System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public).Length
     End Function
 
 End Class

@@ -102,7 +102,7 @@ Class DIOBase
     End Function
 
     Public Sub Close()
-        Dim int As Integer = CECloseHandle(hPort)
+        CECloseHandle(hPort)
     End Sub
 End Class
 #End Region

@@ -7,7 +7,7 @@ Imports FS.NetDCU.CanPort
 Friend Class clsMain
     Public Shared DeviceZoneCount As Integer
     Public Shared SlaveIP As String = ""
-    Public Shared ParingDisconnect As Boolean = False
+    Public Shared PairingDisconnect As Boolean = False
 End Class
 
 ''' <summary>
@@ -79,7 +79,7 @@ Public Class DRV_TR4_CB1
 
     Public Overrides ReadOnly Property PairingDisconnect() As Boolean
         Get
-            Return clsMain.ParingDisconnect
+            Return clsMain.PairingDisconnect
         End Get
     End Property
 
@@ -247,8 +247,7 @@ Public Class DRV_TR4_CB1
             ' Zone numbers start at 1, matching the numbering used when the zones were created in
             ' Init.
             For DevZoneIdx As Integer = 1 To Me.Zones.Count
-                Dim zone As DeviceBase.DeviceZone = CType(Me.Zones.GetZoneByNo(DevZoneIdx), DeviceBase.DeviceZone)
-                zone.Values.GetPublicValue(DeviceBase.CANBusValue.eValueType.vtSensorType).SendWriteRequest(SetSensorType)
+                Me.Zones.GetZoneByNo(DevZoneIdx).Values.GetPublicValue(DeviceBase.CANBusValue.eValueType.vtSensorType).SendWriteRequest(SetSensorType)
             Next
             m_SensorTyp = value
         End Set
@@ -577,7 +576,7 @@ Public Class DRV_TR4_CB1
 
     Private Sub SendWatchDogCmd()
         Dim sendata As Byte() = {1, 0, 0, 0, 0, 0, 0, 0}
-        Dim Ret = m_TR4CB1Driver.CanBus.WriteTransmitData(CanTransmitFormat.eSTANDART, 0, 0, sendata)
+        m_TR4CB1Driver.CanBus.WriteTransmitData(CanTransmitFormat.eSTANDART, 0, 0, sendata)
         m_WatchDogSendTime = Now
     End Sub
 

@@ -344,7 +344,7 @@ Public Class NetworkPairing
 #Region "CanBusDriver"
     Public Function WriteTransmitData(ByVal fmt As CanPort.CanTransmitFormat, ByVal id As UInt32, ByVal rtr As Byte, ByVal msg As Byte()) As Integer
         Dim TelIdCalc As Integer = id Mod 128
-        Dim LocalZone As Integer = (Me.LocalZoneCount + 3) \ 4
+        Dim LocalControllerCount As Integer = (Me.LocalZoneCount + 3) \ 4
 
         If id = 0 Then
             'Global Messages to all
@@ -356,11 +356,11 @@ Public Class NetworkPairing
             End If
             Return m_CanPort.WriteTransmitData(fmt, id, rtr, msg)
         Else
-            If TelIdCalc > LocalZone Then
+            If TelIdCalc > LocalControllerCount Then
                 If m_Connected Then
                     Dim netData As New NetworkData
                     netData.func = FunctionType.WriteTransmitData
-                    netData.can = New CanData(fmt, id - LocalZone, rtr, msg)
+                    netData.can = New CanData(fmt, id - LocalControllerCount, rtr, msg)
                     SendData(netData)
                     Return 0
                 Else
@@ -385,10 +385,10 @@ Public Class NetworkPairing
             End SyncLock
             If HasEvent Then
 
-                Dim LocalZone As Integer = (Me.LocalZoneCount + 3) \ 4
+                Dim LocalControllerCount As Integer = (Me.LocalZoneCount + 3) \ 4
                 Dim id As Integer = CanEvent.data.id Mod 128
                 If id > 0 Then
-                    CanEvent.data.id = CanEvent.data.id + LocalZone
+                    CanEvent.data.id = CanEvent.data.id + LocalControllerCount
                 End If
 
                 Return 0

@@ -85,7 +85,7 @@ Friend Class TR4CB1Driver
 
     Private Sub m_NetworkPairing_StatusChange(ByVal status As NetworkPairing.NetworkPairingStatus, ByVal RemoteZoneCount As Integer) Handles m_NetworkPairing.StatusChange
         If status = NetworkPairing.NetworkPairingStatus.Disconnected Then
-            clsMain.ParingDisconnect = True
+            clsMain.PairingDisconnect = True
         End If
     End Sub
 End Class

@@ -70,7 +70,7 @@ Public Module clsMain
                  clsPlattformDependent.Hardware.NVSController.isConnected = False Or _
                  (Base.Tools.ActiveTool.NVSChannels.Count > clsPlattformDependent.Hardware.NVSController.ChannelCount) Or _
                  clsPlattformDependent.Hardware.NVSController.ConfigPending = True Or _
-                 clsPlattformDependent.Hardware.NVSController.IsFptRunning = True)
+                 clsPlattformDependent.Hardware.NVSController.IsFtpRunning = True)
 
     End Function
 

@@ -63,7 +63,7 @@ Partial Public Class frmMain
         labNVSStatus.Visible = True
         labNVSStatusText.Visible = True
 
-        If clsMain.Hardware.NVSController.IsFptRunning Then
+        If clsMain.Hardware.NVSController.IsFtpRunning Then
           labNVSStatus.Text = clsMain.Base.Language.GetText("labUpdating", "Aktualisieren")
           labNVSStatus.ForeColor = Color.Yellow
         Else
@@ -76,7 +76,7 @@ Partial Public Class frmMain
             labNVSStatus.ForeColor = Color.Red
           ElseIf clsMain.Hardware.NVSController.isConnected Then
             If clsMain.Hardware.NVSController.ChannelCount <> 0 _
-                    And IIf(m_Tools.ActiveTool.NVSType = Tool.eNVSType.Time_WithEndContacts Or m_Tools.ActiveTool.NVSType = Tool.eNVSType.Way_WithEndContacts, clsMain.Hardware.NVSController.HastLimiContacts, True) _
+                    And IIf(m_Tools.ActiveTool.NVSType = Tool.eNVSType.Time_WithEndContacts Or m_Tools.ActiveTool.NVSType = Tool.eNVSType.Way_WithEndContacts, clsMain.Hardware.NVSController.HasLimitContacts, True) _
                     And m_Hardware.NVSController.NVSCurrentStatus.machineClearence _
                     And m_Hardware.NVSController.NVSCurrentStatus.currentState = NVSController.eNVSState.Ready Then
               labNVSStatus.Text = clsMain.Base.Language.GetText("labBereit", "Bereit")
@@ -109,7 +109,7 @@ Partial Public Class frmMain
           btnNVSAcknowledge.Enabled = m_Hardware.NVSController.ErrorType <> NVSController.eErrorCode.NoError
 
           If clsMain.Base.Tools.ActiveTool.isNVSChangesMade Then
-            m_Hardware.NVSController.NVSValves.RsetEntries()
+            m_Hardware.NVSController.NVSValves.ResetEntries()
             For Each myChannel As NVSChannel In clsMain.Base.Tools.ActiveTool.NVSChannels
               '------------
               'All live Update
