@@ -1,5 +1,5 @@
 ' Stand-in for the DMS controller, a pressure measuring device on the network with 16 sensor channels,
-' two inputs and two outputs, that 001's DMSCtrl reaches on TCP port 7360 at the setting DMSIPAddress
+' two inputs and two outputs, that DeviceBase's DMSCtrl reaches on TCP port 7360 at the setting DMSIPAddress
 ' (System\TelroZo.ini). It speaks ASCII lines "$CMD,args," ending in CR LF, exactly as DMSCtrl sends
 ' and reads them:
 '   $IHMVER,?,          -> $IHMVER,<hardware>,<software>,

@@ -8,7 +8,7 @@
 ' sets values in the text file $FSNETDCU_BOARDS (default CID1.txt in the working folder), one
 ' "node index sub value" a line (index as &H2005 or 8197, the value raw); the file is taken again at
 ' the next read request after each change.
-' Only the members 002 NetworkPairing and DRV_TR4_CB1 call.
+' Only the members DRV_TR4_CB1 NetworkPairing and DRV_TR4_CB1 call.
 Namespace FS.NetDCU
 
     Public Class CanPort

@@ -1,5 +1,5 @@
 ' Stand-in for the NVS needle-valve controller, a device on the network (a Wago 750-880 or 750-890 PLC, or
-' an Arduino) that 001's NVSController reaches on TCP port 7350 at the setting NVSIPAddress
+' an Arduino) that DeviceBase's NVSController reaches on TCP port 7350 at the setting NVSIPAddress
 ' (System\TelroZo.ini). It speaks the packets exactly as NVSController sends and reads them: 80 bytes each,
 ' byte 0 the command (eCommandIdentifier), except the configuration, which is 4018 bytes.
 '   1 connect       -> 1 (750-880), 30 (750-890) or 40 (Arduino); channel count, limit contacts, state,

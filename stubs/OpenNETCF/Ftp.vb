@@ -1,6 +1,6 @@
 ' Stand-in for OpenNETCF.Net.Ftp.FTP, the FTP client the panel used on Windows CE.
 ' A small working client on the framework's FtpWebRequest, with only the members that
-' 001 NVSController and 005 ProtocolModbus call.
+' DeviceBase NVSController and Protocols ProtocolModbus call.
 Imports System.IO
 Imports System.Net
 

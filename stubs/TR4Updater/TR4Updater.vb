@@ -1,4 +1,4 @@
-' Stand-in for TR4Updater.exe, the firmware updater of the TR4-CB1 heater boards that 008 Updater
+' Stand-in for TR4Updater.exe, the firmware updater of the TR4-CB1 heater boards that Updater
 ' starts with the quoted path of TR4.HEX and waits for. The boards can't be had here: it reads the
 ' HEX file it is given, tells its size and ends, so the Updater's call succeeds.
 Imports System.IO

@@ -1,5 +1,5 @@
 ' Stand-in for the tool server, the program on another machine that keeps the tools of all panels and
-' that 004's ToolClient reaches on TCP port 2600 (at the setting ToolServerIP, System\TelroZo.ini). None
+' that SellatorBase's ToolClient reaches on TCP port 2600 (at the setting ToolServerIP, System\TelroZo.ini). None
 ' is in the first commit. This one serves the .FTF files of one folder with the commands ToolClient
 ' sends, one command a connection, each an 8-byte header (command, payload length; Int32, low byte
 ' first) and its payload:

@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft.WindowsCE.Forms.InputPanel, the soft keyboard of Windows CE.
-' There is no soft keyboard here: it only keeps whether it is shown, with the members 007 uses.
+' There is no soft keyboard here: it only keeps whether it is shown, with the members SplashScreen uses.
 Namespace Microsoft.WindowsCE.Forms
 
     Public Class InputPanel

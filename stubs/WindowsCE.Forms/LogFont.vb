@@ -1,5 +1,5 @@
-' Stand-in for Microsoft.WindowsCE.Forms.LogFont, the Windows CE font description that 003 hands to
-' Font.FromLogFont for rotated text: the fields in the Win32 LOGFONT order, with the enums 003 uses.
+' Stand-in for Microsoft.WindowsCE.Forms.LogFont, the Windows CE font description that TelroZo hands to
+' Font.FromLogFont for rotated text: the fields in the Win32 LOGFONT order, with the enums TelroZo uses.
 Imports System.Runtime.InteropServices
 
 Namespace Microsoft.WindowsCE.Forms

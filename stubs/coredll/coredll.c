@@ -4,18 +4,18 @@
  * libtoolhelp.so beside each program and test. Only the calls the code makes, with the parameter
  * types the VB side marshals (strings as Ansi, i.e. UTF-8 char*, as Mono passes them):
  *
- * - DIO port "DIO1:" (002 DIOBase: CreateFileW, SetFilePointer, ReadFile, WriteFile, CloseHandle):
+ * - DIO port "DIO1:" (DRV_TR4_CB1 DIOBase: CreateFileW, SetFilePointer, ReadFile, WriteFile, CloseHandle):
  *   the bytes of a file, byte N = port N. The file is $COREDLL_DIO1, default DIO1.bin in the working
  *   folder; it is made when missing. SetFilePointer picks the port; reads and writes do not move it
- *   (002 reads a port, then writes it back); a port past the file's end reads 0. A try sets an input by writing
+ *   (DRV_TR4_CB1 reads a port, then writes it back); a port past the file's end reads 0. A try sets an input by writing
  *   the byte, e.g. START (port 1, bit &H40):  printf '\x40' | dd of=DIO1.bin bs=1 seek=1 conv=notrunc
- * - Clock (003 frmSystemDateTime: GetLocalTime, SetLocalTime, SetSystemTime): the machine's clock
+ * - Clock (TelroZo frmSystemDateTime: GetLocalTime, SetLocalTime, SetSystemTime): the machine's clock
  *   plus an offset in milliseconds, kept as text in $COREDLL_CLOCK, default coredll_clock.txt in the
  *   working folder, so a date set reads back, in another process too. The machine's clock is untouched.
- * - KernelIoControl with IOCTL_HAL_REBOOT (003, 006 RebootCEClass): ends the calling program (exit code 0).
- * - FindWindowW, ShowWindow (007, the taskbar) and BitBlt (003 screenshot): succeed and do nothing.
+ * - KernelIoControl with IOCTL_HAL_REBOOT (TelroZo, SlaveMode RebootCEClass): ends the calling program (exit code 0).
+ * - FindWindowW, ShowWindow (SplashScreen, the taskbar) and BitBlt (TelroZo screenshot): succeed and do nothing.
  * - toolhelp CreateToolhelp32Snapshot, Process32First, Process32Next, CloseToolhelp32Snapshot and
- *   GetModuleFileName (008 finds the launcher): processes from /proc; for a Mono process the program
+ *   GetModuleFileName (Updater finds the launcher): processes from /proc; for a Mono process the program
  *   is the first .exe on its command line.
  */
 #include <ctype.h>

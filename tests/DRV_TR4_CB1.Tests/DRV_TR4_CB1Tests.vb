@@ -2,7 +2,7 @@ Imports FS.NetDCU
 Imports Sellator
 Imports Xunit
 
-' The driver as 003 makes it (clsPlattformDependent.InitHardware): New DRV_TR4_CB1(slave IP), Init(zones, 0, 0, 0),
+' The driver as TelroZo makes it (clsPlattformDependent.InitHardware): New DRV_TR4_CB1(slave IP), Init(zones, 0, 0, 0),
 ' then SystemBeat on every pass of CANProcess. Board 1 holds zones 1-4 (sub-index = zone on the board).
 Public Class DRV_TR4_CB1Tests
 

@@ -4,7 +4,7 @@ Imports Xunit
 
 ''' <summary>
 ''' One program folder per test run, started the way TelroZo starts SellatorBase: OEM.DLL beside it and the
-''' shipped System data (003_Sellator/src/System) in its System folder.
+''' shipped System data (TelroZo/src/System) in its System folder.
 ''' </summary>
 Public Class ProgramFolder
     Implements IDisposable

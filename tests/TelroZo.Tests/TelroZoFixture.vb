@@ -26,7 +26,7 @@ Public Class TelroZoFixture
     Private ReadOnly m_DialogsSeen As New Dictionary(Of Form, Date)
     Private m_Closed As String
     Private m_Watching As Integer
-    ' 003 and 004 both hold a Public Sellator.clsMain; 003's is a Module, so its members are used unqualified here.
+    ' TelroZo and SellatorBase both hold a Public Sellator.clsMain; TelroZo's is a Module, so its members are used unqualified here.
 
     Public Sub New()
         Dim bin As String = Path.GetDirectoryName(GetType(TelroZoFixture).Assembly.Location)
