@@ -298,8 +298,11 @@ Public Class NetworkPairing
     Private Sub SendData(ByVal NetData As NetworkData)
         Try
             Dim Bytes() As Byte = NetData.GetBytes()
-            m_Client.GetStream().WriteByte(Bytes.Length)
-            m_Client.GetStream().Write(Bytes, 0, Bytes.Length)
+            ' The ping timer sends from the UI thread, so a frame's length and bytes go out together.
+            SyncLock m_Client
+                m_Client.GetStream().WriteByte(Bytes.Length)
+                m_Client.GetStream().Write(Bytes, 0, Bytes.Length)
+            End SyncLock
             RaiseEvent NewDataOut(Bytes.Length)
         Catch ex As Exception
             m_Connected = False
@@ -400,6 +403,11 @@ Public Class NetworkPairing
 #End Region
 
     Private Sub m_PingTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_PingTimer.Tick
+        If m_Connected Then
+            Dim netData As New NetworkData
+            netData.func = FunctionType.Ping
+            SendData(netData)
+        End If
         If m_Connected AndAlso m_LastCommunication.AddSeconds(10) < Date.Now Then
             RaiseEvent StatusChange(NetworkPairingStatus.Disconnected, 0)
         End If
@@ -410,6 +418,7 @@ Public Class NetworkPairing
         WriteTransmitData
         ReadEventData
         SendDO
+        Ping
     End Enum
 
     Private Class NetworkData

@@ -381,10 +381,10 @@ Public MustInherit Class Device
         For Each Controller As DeviceController In m_Controllers
             Select Case ValueTyp
                 Case CANBusValue.eValueType.vtBootLoaderVersion
-                    Controller.SoftwareVersionValue.DefineCANBusIdentifier(CobID, WriteCommand, ReadCommand, is16BitValue, Factor)
+                    Controller.BootloaderVersionValue.DefineCANBusIdentifier(CobID, WriteCommand, ReadCommand, is16BitValue, Factor)
 
                 Case CANBusValue.eValueType.vtSoftwareVersion
-                    Controller.BootloaderVersionValue.DefineCANBusIdentifier(CobID, WriteCommand, ReadCommand, is16BitValue, Factor)
+                    Controller.SoftwareVersionValue.DefineCANBusIdentifier(CobID, WriteCommand, ReadCommand, is16BitValue, Factor)
 
                 Case CANBusValue.eValueType.vtHardwareVersion
                     Controller.HardwareVersionValue.DefineCANBusIdentifier(CobID, WriteCommand, ReadCommand, is16BitValue, Factor)

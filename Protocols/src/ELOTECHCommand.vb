@@ -208,23 +208,23 @@ Public Class ELOTECHCommand
 
             ' These entries are only written to a frame for DEVICE_AnswerToGUI; a request
             ' sends just the group code. The order of Add is the order the entries appear in
-            ' the answer. Group codes without a Case (5, 9, above 10) leave the collection
+            ' the answer. Group codes without a Case (0, 9, above 10) leave the collection
             ' empty.
             Case eCommandCode.cmdSendParameters
                 'mit Value des Parameters zurückgeschickt
                 'Wert von Adr2 (Gruppencode) bestimmt die Gruppe der Parameter
                 Select Case Me.m_GroupCodeOrParameter
 
-                    ' Cases 0 to 4 and 8 are plain numbers, while 6, 7 and 10 use eGroupCode
+                    ' Cases 1 to 5 and 8 are plain numbers, while 6, 7 and 10 use eGroupCode
                     ' values. The same lists are repeated in the parsing constructor, so a
                     ' change to a group has to be made in both.
-                    Case 0
+                    Case 1
                         '{ptElotechSoftwareVersion, ptElotechDeviceID, ptElotechClampsTemp}
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechSoftwareVersion))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechDeviceID))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechClampsTemp))
 
-                    Case 1
+                    Case 2
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempOffset))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechSensor))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempActual))
@@ -232,7 +232,7 @@ Public Class ELOTECHCommand
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechCurrentActual))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechCurrentRest))
 
-                    Case 2
+                    Case 3
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPointActual))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPoint_1))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPoint_2_Reduction))
@@ -240,12 +240,12 @@ Public Class ELOTECHCommand
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPointMin))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPointMax))
 
-                    Case 3
+                    Case 4
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechCurrentBorder))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempALARM_Low))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechTempALARM_High))
 
-                    Case 4
+                    Case 5
                         'PID-Parameter
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotech_P_Parameter))
                         Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotech_I_Parameter))
@@ -373,13 +373,13 @@ Public Class ELOTECHCommand
                     Case eCommandDirection.DEVICE_RequestFromGUI
                         Select Case Me.m_GroupCodeOrParameter
 
-                            Case 0
+                            Case 1
                                 '{ptElotechSoftwareVersion, ptElotechDeviceID, ptElotechClampsTemp}
                                 Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechSoftwareVersion))
                                 Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechDeviceID))
                                 Me.m_Parameters.Add(New ELOTECHParameter(ZoneRequest.eParameterTyp.ptElotechClampsTemp))
 
-                            Case 1
+                            Case 2
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempOffset))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechSensor))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempActual))
@@ -387,7 +387,7 @@ Public Class ELOTECHCommand
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechCurrentActual))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechCurrentRest))
 
-                            Case 2
+                            Case 3
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPointActual))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPoint_1))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPoint_2_Reduction))
@@ -395,12 +395,12 @@ Public Class ELOTECHCommand
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPointMin))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempSetPointMax))
 
-                            Case 3
+                            Case 4
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechCurrentBorder))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempALARM_Low))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotechTempALARM_High))
 
-                            Case 4
+                            Case 5
                                 'PID-Parameter
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotech_P_Parameter))
                                 Me.m_Parameters.Add(New ELOTechParameter(ZoneRequest.eParameterTyp.ptElotech_I_Parameter))

@@ -481,6 +481,14 @@ Public Class OPCOverSerial
     Public Sub StartServer()
 
         m_Running = True
+        ' The port is opened here, so a caller learns of a port that fails to open. It is fixed at
+        ' COM2, 115200 baud, 8 data bits, even parity, one stop bit; the peer has to use the same
+        ' settings.
+        m_SerialPort = New IO.Ports.SerialPort("COM2", 115200, IO.Ports.Parity.Even, 8, IO.Ports.StopBits.One)
+        m_SerialPort.ReadBufferSize = 10000
+        m_SerialPort.WriteBufferSize = 10000
+
+        m_SerialPort.Open()
         WorkerThread = New Threading.Thread(AddressOf Worker)
         WorkerThread.Start()
     End Sub
@@ -510,13 +518,6 @@ Public Class OPCOverSerial
 
 
             Dim ReceiveBuffer As New List(Of Byte)
-            ' The port is fixed at COM2, 115200 baud, 8 data bits, even parity, one stop bit; the
-            ' peer has to use the same settings.
-            m_SerialPort = New IO.Ports.SerialPort("COM2", 115200, IO.Ports.Parity.Even, 8, IO.Ports.StopBits.One)
-            m_SerialPort.ReadBufferSize = 10000
-            m_SerialPort.WriteBufferSize = 10000
-
-            m_SerialPort.Open()
             Dim Stream As IO.Stream = m_SerialPort.BaseStream
 
             Dim UpdateMode As Boolean = True

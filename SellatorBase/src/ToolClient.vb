@@ -63,12 +63,12 @@ Public Class ToolClient
     Public Shared Function GetFileBytes(ByVal cmd As NetworkCommand, ByRef file As String) As Byte()
         Dim fi As FileInfo = New FileInfo(File)
         Dim fs As FileStream = fi.OpenRead()
-        Dim tmp(fs.Length) As Byte
+        Dim tmp(fs.Length - 1) As Byte
         fs.Read(tmp, 0, fs.Length)
-        Dim retVal(tmp.Length - 1) As Byte
+        Dim retVal(tmp.Length + 7) As Byte
         tmp.CopyTo(retVal, 8)
         System.BitConverter.GetBytes(cmd).CopyTo(retVal, 0)
-        System.BitConverter.GetBytes(retVal.Length).CopyTo(retVal, 4)
+        System.BitConverter.GetBytes(tmp.Length).CopyTo(retVal, 4)
         Return retVal
     End Function
 
@@ -79,6 +79,7 @@ Public Class ToolClient
 
     Friend Function GetListFromServer(Optional ByVal RFID As String = "") As String()
         m_param1 = ""
+        m_retValue = Nothing
         If RFID <> "" Then
             m_param1 = RFID
         End If
@@ -178,10 +179,10 @@ Public Class ToolClient
                 fs.Write(payload, 0, payload.Length)
                 fs.Flush()
                 fs.Close()
+                m_worked = True
             End If
             stream.Close()
             serverConnection.Close()
-            m_worked = True
         Catch ex As Exception
             Console.WriteLine(ex.Message)
             m_worked = False
@@ -269,6 +270,7 @@ Public Class ToolClient
         ReDim payload(length - 1)
         While length > 0
             Dim len As Integer = stream.Read(payload, pos, length)
+            If len = 0 Then Throw New IO.IOException()
             pos = pos + len
             length = length - len
         End While

@@ -752,7 +752,6 @@ Public Class SellatorModbus
                                             Else
                                                 ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrErrorSavingParameter
                                             End If
-                                            ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrNoError
                                         Else
                                             ZoneRequest.RequestResult = ZoneRequest.eRequestResult.rrOutOfRange
                                         End If

@@ -222,7 +222,7 @@ Public Class SellatorNVCCtrl
                     If EndValue <> MaxSize Then
                         If Not m_Tool.NVSChannels(ChNo - 1).IsActive Then
                             Gx.DrawLine(m_PenDeactivated, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
-                        ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingCloseValve) And (m_NVSCtrl.ErrorChannel = ChNo) And CInt(m_NVSCtrl.ErrorFlank / 2) = (FlankNo - 1) Then
+                        ElseIf (m_NVSCtrl.ErrorType = NVSController.eErrorCode.MissingCloseValve) And (m_NVSCtrl.ErrorChannel = ChNo) And m_NVSCtrl.ErrorFlank \ 2 = (FlankNo - 1) Then
                             Gx.DrawLine(m_PenValveOpenCloseError, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2), m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))
                         ElseIf WayPixel > EndValue Then
                             Gx.DrawLine(m_PenValveOpenCloseSETDone, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo) - CInt(m_MainChannelSeperatorHeight / 2) - 2, m_AxisStartLeft + EndValue, (m_MainChannelSeperatorHeight * ChNo))

@@ -416,9 +416,9 @@ Public Class SellatorPictureView
 
 
     ''' <summary>
-    ''' The zone is picked on the first move after MouseDown, using that move's position; later
-    ''' moves only update the drag position. The hit test matches OnMouseUp and subtracts 50
-    ''' from Y for the header band.
+    ''' The zone is picked on the first move after MouseDown, using that move's position, and
+    ''' keeps its place; later moves update the drag position. The hit test matches OnMouseUp and
+    ''' subtracts 50 from Y for the header band.
     ''' </summary>
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
         If m_EditMode = eEditMode.ViewEditInProcess Then
@@ -436,6 +436,8 @@ Public Class SellatorPictureView
 
                                 'Zone ist im Bereich -> kann verschoben werden
                                 m_ActualMovedZoneNo = Zone.No
+                                m_TempWidthPercent = ZonePictureLocation.WidthPercent
+                                m_TempHeightPercent = ZonePictureLocation.HeightPercent
                                 Exit For
                             End If
 

@@ -429,15 +429,15 @@ Public Class SellatorTempWriter
             If Not DrawingDone Then
 
                 ' Take the scroll position captured by the last OnPaint, so each frame is drawn
-                ' from one consistent value and window width.
+                ' from one consistent value and window width. The frame is drawn under m_Lock, so
+                ' OnPaint never copies a half-drawn buffer and a tap never changes the view mode
+                ' and focus zone in the middle of a frame.
                 SyncLock m_Lock
                     m_CopyTimeScollBarValue = m_PreCopyTimeScollBarValue
                     m_CopyTimeScollBarLargeChange = m_PreCopyTimeScollBarLargeChange
-                End SyncLock
 
-                PaintGraph(g, ClientRectangleCopy)
+                    PaintGraph(g, ClientRectangleCopy)
 
-                SyncLock m_Lock
                     DrawingDone = True
                 End SyncLock
 
@@ -1093,8 +1093,10 @@ Public Class SellatorTempWriter
                 ' Clicking the focused zone returns to the overview.
                 If m_FirstCurveZoneNo + Index = m_FocusZone Then
                     ' ZONENFOKUS AUFHEBEN
-                    m_GraphicMode = eGraphicMode.gmMultiZone
-                    m_FocusZone = 0
+                    SyncLock m_Lock
+                        m_GraphicMode = eGraphicMode.gmMultiZone
+                        m_FocusZone = 0
+                    End SyncLock
                     ToggleButtons()
                 ElseIf Index + 1 <= m_MaxCurves Then
                     ' FOKUS AUF ZONE
@@ -1108,8 +1110,10 @@ Public Class SellatorTempWriter
                 ' Paging always returns to the overview.
                 m_FirstCurveZoneNo -= 1
                 If m_FirstCurveZoneNo < 1 Then m_FirstCurveZoneNo = 1
-                m_GraphicMode = eGraphicMode.gmMultiZone
-                m_FocusZone = 0
+                SyncLock m_Lock
+                    m_GraphicMode = eGraphicMode.gmMultiZone
+                    m_FocusZone = 0
+                End SyncLock
             Case "RIGH"
                 m_FirstCurveZoneNo += 1
                 ' Keeps the last page full: the first zone is at most Zones.Count - m_MaxCurves +
@@ -1117,8 +1121,10 @@ Public Class SellatorTempWriter
                 If m_FirstCurveZoneNo >= m_Tool.Zones.Count - m_MaxCurves + 1 Then
                     m_FirstCurveZoneNo = m_Tool.Zones.Count - m_MaxCurves + 1
                 End If
-                m_GraphicMode = eGraphicMode.gmMultiZone
-                m_FocusZone = 0
+                SyncLock m_Lock
+                    m_GraphicMode = eGraphicMode.gmMultiZone
+                    m_FocusZone = 0
+                End SyncLock
         End Select
 
         CheckButtons()

@@ -40,14 +40,15 @@ Public Class frmDMSQuickSelect
         Location = New Point(Screen.PrimaryScreen.Bounds.Width / 2 - Me.Width / 2, Screen.PrimaryScreen.Bounds.Height / 2 - Me.Height / 2)
         SellatorHeader.Text = clsMain.Base.Language.GetText("txtDMSHeaderQuickSettings", "Kanal Einstellung")
 
-        ' History flags are only loaded in Details mode, but Enter writes the checkbox state to
-        ' every channel regardless.
+        ' History flags are only loaded in Details mode, and Enter writes them to every channel
+        ' only in that mode.
         If m_DMS.DisplayMode = SellatorDMS.eDisplayMode.Details Then
             chkHistory0.Checked = m_SelectedChannel.Settings.ShowHistoric(0)
             chkHistory1.Checked = m_SelectedChannel.Settings.ShowHistoric(1)
         End If
 
         chkGrid.Checked = clsMain.Base.Tools.ActiveTool.DmsData.ShowGrid
+        chkCrossHair.Checked = clsMain.Base.Tools.ActiveTool.DmsData.ShowCrosshair
 
         If isReadOnly Then
             txtGoodBadUpper.Enabled = False
@@ -81,7 +82,7 @@ Public Class frmDMSQuickSelect
 
         If m_DMS.DisplayMode = SellatorDMS.eDisplayMode.Details Then
 
-            btnSetRef.Enabled = clsMain.Base.UserLevel > eUserLevel.ulLevelZero
+            btnSetRef.Enabled = clsMain.Base.UserLevel > eUserLevel.ulLevelZero And Not m_isReadOnly
 
 
             If m_SelectedChannel.IsReferenceSet Then
@@ -198,10 +199,12 @@ Public Class frmDMSQuickSelect
             ' stored while stepping or by "apply to all".
             m_SelectedChannel.PrimaryDialogSettings.GoodBadUpperMaxPressureDifference = txtGoodBadUpper.Text
             m_SelectedChannel.PrimaryDialogSettings.GoodBadLowerMaxPressureDifference = txtGoodBadLower.Text
-            For Each channel In .AllChannels()
-                channel.PrimaryDialogSettings.ShowHistoric(0) = chkHistory0.Checked
-                channel.PrimaryDialogSettings.ShowHistoric(1) = chkHistory1.Checked
-            Next
+            If m_DMS.DisplayMode = SellatorDMS.eDisplayMode.Details Then
+                For Each channel In .AllChannels()
+                    channel.PrimaryDialogSettings.ShowHistoric(0) = chkHistory0.Checked
+                    channel.PrimaryDialogSettings.ShowHistoric(1) = chkHistory1.Checked
+                Next
+            End If
             .ShowGrid = chkGrid.Checked
             .ShowCrosshair = chkCrossHair.Checked
             .ApplyPrimaryToMainDialogDisplaySettings()

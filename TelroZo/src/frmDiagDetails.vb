@@ -135,20 +135,22 @@ Public Class frmDiagDetails
                     End If
 
                 Case SellatorBase.eZoneDiagStatus.zde6
-                    'Sollstrom errechnen lassen und anwenden
-                    m_Zone.CurrentSetPoint = m_Zone.CurrentInstalledValue
+                    If chkSwitchZoneOnOff.Checked Then
+                        'Sollstrom errechnen lassen und anwenden
+                        m_Zone.CurrentSetPoint = m_Zone.CurrentInstalledValue
 
-                    'Bei anderen Zonenboxen ebenfalls korrigieren? Es gibt mehrere Zonen mit diesem Problem. Bei allen Betroffenen korrigieren?
-                    Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde6).ToArray
+                        'Bei anderen Zonenboxen ebenfalls korrigieren? Es gibt mehrere Zonen mit diesem Problem. Bei allen Betroffenen korrigieren?
+                        Dim Zones As Zone() = (From zo As Zone In m_Zone.Parent.Zones Where zo.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde6).ToArray
 
-                    If (Zones.Any(Function(zo As Zone) zo.isActiv)) Then
-                        If clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgFixForAll", "Es gibt mehrere Zonen mit diesem Problem. Bei allen Betroffenen korrigieren?"), clsMain.Base.Language.GetText("msgHeaderOffForAll", "Auf mehrere Zonen anwenden?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
-                            For Each otherZone As Zone In m_Zone.Parent.Zones
-                                If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde6 Then
-                                    'Zone erfüllt gleiches Problem
-                                    otherZone.CurrentSetPoint = otherZone.CurrentInstalledValue
-                                End If
-                            Next
+                        If (Zones.Any(Function(zo As Zone) zo.isActiv)) Then
+                            If clsMain.ShowMessagebox(clsMain.Base.Language.GetText("msgFixForAll", "Es gibt mehrere Zonen mit diesem Problem. Bei allen Betroffenen korrigieren?"), clsMain.Base.Language.GetText("msgHeaderOffForAll", "Auf mehrere Zonen anwenden?"), MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
+                                For Each otherZone As Zone In m_Zone.Parent.Zones
+                                    If otherZone.Diagnostic.RawStatus = SellatorBase.eZoneDiagStatus.zde6 Then
+                                        'Zone erfüllt gleiches Problem
+                                        otherZone.CurrentSetPoint = otherZone.CurrentInstalledValue
+                                    End If
+                                Next
+                            End If
                         End If
                     End If
 

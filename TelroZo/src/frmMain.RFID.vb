@@ -279,9 +279,8 @@ Partial Public Class frmMain
                     End Select
                     End If
 
-                    ' This drops Buf.Length + 4 chars: 3 for "FE>", the payload and 1 for "#". For
-                    ' "FE>ST:?#" the payload "ST:?" has 4 chars, so 8 chars are removed.
-                    m_RFID_Buffer = m_RFID_Buffer.Substring(Buf.Length + 4)
+                    ' This drops the frame and anything before it, up to and including its "#".
+                    m_RFID_Buffer = m_RFID_Buffer.Substring(FoundEndPos + 1)
                     FoundHeaderPos = m_RFID_Buffer.IndexOf("FE>")
                     If FoundHeaderPos <> -1 Then
                         FoundEndPos = m_RFID_Buffer.IndexOf("#", FoundHeaderPos + 3)
@@ -338,7 +337,7 @@ Partial Public Class frmMain
             ' Tool im Moment: Wenn Rfid leer ist, LastReadRFID vom Benutzer abfragen
             Select Case clsMain.Base.SystemState.OperationMode
                 Case SellatorBase.eOperationMode.RegulationZonesOff, SellatorBase.eOperationMode.DiagnoseStopped
-                    If clsMain.Base.Tools.ActiveTool.RFID = "" Then
+                    If clsMain.Base.Tools.ActiveTool.RFID = "" And clsMain.LastReadRFID <> "" Then
                         If Not m_RFIDReaderVersion = 2 Then 'Bei Reader V2 wird die Abfrage von der Buchse gemacht
                             If clsMain.Base.UserLevel >= SellatorBase.eUserLevel.ulUser Then
                                 Dim msp As New frmMessageBox

@@ -323,14 +323,14 @@ Public Class frmToolManagement
                                     If msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYes Or msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYesWithAll Then
                                         If ToolFile.CopyTo(ExportTo, False) = True Then
                                             If Me.cmbExportRange.SelectedIndex = 0 Then
-                                                If ToolFile.Location = eToolLocation.tlServer Then
+                                                If ExportTo = eToolLocation.tlServer Then
                                                     ShowMessagebox(Base.Language.GetText("msgExportDoneServer", "Export zum Server abgeschlossen!"), "Export", MessageBoxButtons.AbortRetryIgnore)
                                                 Else
                                                     ShowMessagebox(Base.Language.GetText("msgExportDone", "Export abgeschlossen"), "Export", MessageBoxButtons.AbortRetryIgnore)
                                                 End If
                                             End If
                                         Else
-                                            If ToolFile.Location = eToolLocation.tlServer Then
+                                            If ExportTo = eToolLocation.tlServer Then
                                                 ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText, "Export", MessageBoxButtons.AbortRetryIgnore)
                                             End If
                                         End If
@@ -341,7 +341,7 @@ Public Class frmToolManagement
                                         Exit For
                                     End If
                                 Else
-                                    If ToolFile.CopyTo(ExportTo, False) = False AndAlso ToolFile.Location = eToolLocation.tlServer Then
+                                    If ToolFile.CopyTo(ExportTo, False) = False AndAlso ExportTo = eToolLocation.tlServer Then
                                         ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText & " - " & ToolFile.Toolname, "Export", MessageBoxButtons.AbortRetryIgnore)
                                     End If
                                 End If

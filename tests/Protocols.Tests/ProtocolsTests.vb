@@ -160,8 +160,18 @@ Public Class FrameCheckTests
                 Client.GetStream().Write(Frames, 0, Frames.Length)
                 Assert.Equal(vbLf & "01031002EA" & vbCr, Encoding.ASCII.GetString(ReadBytes(Client.GetStream(), 12)))
                 Assert.Equal(vbLf & "010210100901FFD4" & vbCr, Encoding.ASCII.GetString(ReadBytes(Client.GetStream(), 18)))
+                Assert.Equal(2, Assert.Single(Answer.Seen).ZoneNo)
+                ' group 01h of zone 2: software version, device id and clamp temperature
+                Frames = Encoding.ASCII.GetBytes(vbLf & "01021501E7" & vbCr)
+                Client.GetStream().Write(Frames, 0, Frames.Length)
+                While ReadBytes(Client.GetStream(), 1)(0) <> 13
+                End While
             End Using
-            Assert.Equal(2, Assert.Single(Answer.Seen).ZoneNo)
+            Dim Group1 = {ZoneRequest.eParameterTyp.ptElotechSoftwareVersion, ZoneRequest.eParameterTyp.ptElotechDeviceID, ZoneRequest.eParameterTyp.ptElotechClampsTemp}
+            Assert.Equal(Group1, Answer.Seen.Skip(1).Select(Function(z) z.ParameterTyp).ToArray())
+            ' and a request for that group built from values holds them alike
+            Dim Built = CType(Prot, ProtocolEloTech).ClientCreateCommand(1, 2, ELOTECHCommand.eCommandCode.cmdSendParameters, ELOTECHCommand.eGroupCode.gc01H)
+            Assert.Equal(Group1, Built.Parameters.Select(Function(p) p.ParameterCode).ToArray())
         Finally
             Prot.Close()
             Moxa.Stop()

@@ -95,6 +95,28 @@ Public Class SlaveModeTests
             Dim item As ToolFileItem = master.Tools.GetToolFileItems(SellatorBase.eToolLocation.tlLocal).Find(Function(t) t.Filename = "Mould 8.FTF")
             Assert.True(item.CopyTo(SellatorBase.eToolLocation.tlServer, False))
             Assert.Equal(File.ReadAllBytes(factory), File.ReadAllBytes(Path.Combine(serverFolder, "Mould 8.FTF")))
+            ' A tool gone from the server since the list was read does not load.
+            File.Delete(Path.Combine(serverFolder, "Mould 7.FTF"))
+            Assert.False(onServer(0).CopyTo(SellatorBase.eToolLocation.tlLocal, False))
+            ' A file as a frame: the header of its size, then its bytes.
+            Assert.Equal(ToolClient.GetCommandBytes(ToolClient.NetworkCommand.FileSend, CInt(New FileInfo(factory).Length)).Concat(File.ReadAllBytes(factory)).ToArray(),
+                         ToolClient.GetFileBytes(ToolClient.NetworkCommand.FileSend, factory))
+
+            ' A server that announces a list and closes before sending it: the client gives up at once.
+            server.Stop()
+            Dim cut As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, ToolServer.Server.Port)
+            cut.Start()
+            Threading.Tasks.Task.Run(Sub()
+                                         Using c As Net.Sockets.TcpClient = cut.AcceptTcpClient()
+                                             Dim request(7) As Byte
+                                             c.GetStream().Read(request, 0, 8)
+                                             c.GetStream().Write(ToolClient.GetCommandBytes(ToolClient.NetworkCommand.FileListResonse, 100), 0, 8)
+                                         End Using
+                                     End Sub)
+            Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+            Assert.Empty(master.Tools.GetToolFileItems(SellatorBase.eToolLocation.tlServer))
+            Assert.InRange(watch.Elapsed.TotalSeconds, 0, 10)
+            cut.Stop()
         Finally
             server.Stop()
             master.UdpDiscovery.stopRunning()
@@ -161,7 +183,10 @@ Public Class SlaveModeTests
             Assert.False(form.Button2.Visible)
             Assert.Equal(DiscoveryData.Features.Slave, clsMain.Base.UdpDiscovery.MyFeatures And (DiscoveryData.Features.Slave Or DiscoveryData.Features.SlaveSearching))
 
-            ' The master ends: after 10 s without a message the slave shows the lost connection.
+            ' Both ends ping each other, so a link with nothing to send for more than 10 s stays up.
+            Assert.False(Pump(Function() form.Panel1.Visible OrElse Not master.isConnected, 11))
+
+            ' The master ends: the slave's ping finds the link gone and the slave shows the lost connection.
             master.StopAll()
             Assert.False(form.Panel1.Visible)
             Assert.True(Pump(Function() form.Panel1.Visible, 15))

@@ -286,6 +286,14 @@ Public Class HeatingTests
             Assert.Equal(DialogResult.Cancel, New frmDiagDetails().ShowDiagDetailDialog(Tool.Zones(1)))
         End Using
         Assert.EndsWith(Tool.Zones(1).Caption, title)
+        ' A zone's installed current off its setpoint: Enter with the correction left unticked keeps the setpoint.
+        Board(2, INSTALLED, 500)
+        Tool.Zones(1).CurrentSetPoint = 2
+        Assert.True(TelroZoFixture.Pump(Function() Tool.Zones(1).Diagnostic.RawStatus = eZoneDiagStatus.zde6, 5))
+        Using TelroZoFixture.Answer(Of frmDiagDetails)(Sub(f) TelroZoFixture.Press(f.btnEnter))
+            Assert.Equal(DialogResult.OK, New frmDiagDetails().ShowDiagDetailDialog(Tool.Zones(1)))
+        End Using
+        Assert.Equal(2.0, Tool.Zones(1).CurrentSetPoint)
 
         ' Back to the grid; leaving an unfinished diagnosis asks first.
         Using TelroZoFixture.Answer(Of frmMessageBox)(Sub(f) TelroZoFixture.Press(f.btnYes))

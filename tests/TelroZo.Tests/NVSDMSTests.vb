@@ -117,6 +117,22 @@ Public Class NVSDMSTests
             Assert.True(TelroZoFixture.Pump(Function() peer.Received.Contains("reset error"), 3))
             TelroZoFixture.Pump(Function() False, 1)
             Assert.Equal(NVSController.eErrorCode.NoError, nvs.ErrorType)
+
+            ' a close valve missing at channel 1's second step (flank 3) is marked red at that step's close on the NVS
+            ' view, whose axis runs from 30 px to 30 px before its right edge
+            Dim tool As Tool = Base.Tools.ActiveTool
+            tool.NVSChannels(0).SetOpenValue(2, 0.5D)
+            tool.NVSChannels(0).SetCloseValue(2, 0.7D)
+            peer.SetError(NVSController.eErrorCode.MissingCloseValve, 1, 3)
+            Assert.True(TelroZoFixture.Pump(Function() nvs.ErrorType = NVSController.eErrorCode.MissingCloseValve, 3))
+            Dim view As Control = Fx.Main.Controls.Find("SellatorNVSCtrl", True)(0)
+            Dim row As Integer = CInt(view.GetType().GetField("m_MainChannelSeperatorHeight", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(view))
+            Dim x As Integer = 30 + CInt(0.7 * tool.NVSGetPixelPerWayOrTimeUnit(view.Width - 60))
+            Using bmp As New Bitmap(view.Width, view.Height)
+                view.DrawToBitmap(bmp, New Rectangle(0, 0, view.Width, view.Height))
+                Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(x, row * 3 \ 4).ToArgb())
+            End Using
+            Fx.Main.HandleActions(Fx.Main.btnNVSAcknowledge, EventArgs.Empty)
         Finally
             Base.Logoff()
             ZonesOff(setPoints)
@@ -203,6 +219,22 @@ Public Class NVSDMSTests
             Dim row() As String = lines(3 + 60).Split(";"c)
             Assert.Equal("1200", row(0))
             Assert.Equal(peer.Pressure(2, 60).ToString(), row(5))
+
+            ' A user opens channel 1's settings from its details, read only: stepping to channel 2 keeps the
+            ' reference button off.
+            Assert.True(Base.Logon(SellatorBase.eUserLevel.ulUser, Base.SystemSettings.GetPassword(SellatorBase.eUserLevel.ulUser)))
+            Dim channel1 As SellatorButton = view.Controls.OfType(Of SellatorButton)().First(Function(b) Equals(b.Tag, 0))
+            Touch(channel1)
+            Dim referenceOn As Boolean = True
+            Using TelroZoFixture.Answer(Of frmDMSQuickSelect)(Sub(q)
+                                                             TelroZoFixture.Press(q.btnForward)
+                                                             referenceOn = q.btnSetRef.Enabled
+                                                             TelroZoFixture.Press(q.btnExit)
+                                                         End Sub)
+                TelroZoFixture.Press(Fx.Main.btnDMSSelect)
+            End Using
+            Touch(channel1)
+            Assert.False(referenceOn)
         Finally
             data.ChannelCount = 0
             data.CycleTime = cycleTime

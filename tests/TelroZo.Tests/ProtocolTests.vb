@@ -298,7 +298,16 @@ Public Class ProtocolTests
     Public Sub SerialOpcUaAnswersAReadAndTakesAWholeZoneName()
         FS.NetDCU.CanPort.SetValue(1, &H2005, 1, 215)
         Assert.True(TelroZoFixture.Pump(Function() Base.Tools.ActiveTool.Zones(0).TempActualValue = 215, 10))
-        Dim prot As IProtocol = StartEthernet(5, "")
+        ' This machine has no COM2: the port does not open, and the program says so.
+        Dim shown As String = Nothing
+        Dim prot As IProtocol
+        Using TelroZoFixture.Answer(Of frmMessageBox)(Sub(f)
+                                                     shown = f.labMessage.Text
+                                                     TelroZoFixture.Press(f.btnOK)
+                                                 End Sub)
+            prot = StartEthernet(5, "")
+        End Using
+        Assert.Equal("Fail to INIT Ethernet protocol", shown)
         Assert.IsType(Of ProtocolSerielOPCUAModbus)(prot)
         Try
             ' What the serial line (COM2, 115200 8E1) would carry: a read of zone 1's actual temperature, then
@@ -330,10 +339,18 @@ Public Class ProtocolTests
             Assert.Equal(SellatorBase.eOperationMode.RegulationZonesOff, Base.SystemState.OperationMode)
 
             BackToDefaultTool()
+            ' The first part of a line asks nothing yet, the rest of it asks for its id.
+            CallPrivate(Fx.Main, "RFIDDataReciveAllPlatforms", Nothing, Encoding.UTF8.GetBytes("Sellator RFID:08" & " "))
             AnswerMessageBox("btnYes_Click")    ' "take the read id for the active tool?"
-            CallPrivate(Fx.Main, "RFIDDataReciveAllPlatforms", Nothing, Encoding.UTF8.GetBytes("Sellator RFID:0815" & vbCr & " "))
+            CallPrivate(Fx.Main, "RFIDDataReciveAllPlatforms", Nothing, Encoding.UTF8.GetBytes("15" & vbCr & " "))
             Assert.Equal("0815", Base.Tools.ActiveTool.RFID)
+
+            ' A reader V2 frame after a carriage return leaves nothing of itself in the buffer.
+            GetType(frmMain).GetField("m_RFIDReaderVersion", Any).SetValue(Fx.Main, 2)
+            CallPrivate(Fx.Main, "RFIDDataReciveAllPlatforms", Nothing, Encoding.UTF8.GetBytes(vbCr & "FE>ID:0816#" & " "))
+            Assert.Equal("", Member(Fx.Main, "m_RFID_Buffer"))
         Finally
+            GetType(frmMain).GetField("m_RFIDReaderVersion", Any).SetValue(Fx.Main, 1)
             Base.Tools.ActiveTool.RFID = ""
             BackToDefaultTool()
         End Try

@@ -25,6 +25,16 @@ Public Class ViewTests
         Next
     End Sub
 
+    ''' <summary>A finger pressed at the first point, moved through the others and lifted at the last.</summary>
+    Private Shared Sub Drag(ByVal c As Control, ParamArray points As Point())
+        Dim touch = Sub(name As String, p As Point) GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)})
+        touch("OnMouseDown", points(0))
+        For Each p As Point In points.Skip(1)
+            touch("OnMouseMove", p)
+        Next
+        touch("OnMouseUp", points.Last())
+    End Sub
+
     ''' <summary>Runs act on the first open form of type T once it shows (inside its modal loop).</summary>
     Private Shared Function WhenShown(Of T As Form)(ByVal act As Action(Of T)) As Windows.Forms.Timer
         Dim tm As New Windows.Forms.Timer With {.Interval = 300}
@@ -106,6 +116,19 @@ Public Class ViewTests
                 Assert.True(ShownViewPaints(), view)
             Next
             Assert.False(Fx.Main.btnDisplayRight.Enabled)
+
+            ' In the picture view's edit mode zone 1 is dragged elsewhere; zone 2, pressed, moved once and let go,
+            ' stays where it was.
+            tool.Zones(1).GetPictureLocation(1).SetisLocated(True, 20)
+            Dim pictures As SellatorPictureView = CType(Fx.Main.panMain.Controls(Shown), SellatorPictureView)
+            Dim at = Function(percent As Integer) New Point(pictures.Width * percent \ 100 + 5, 50 + (pictures.Height - 50) * percent \ 100 + 5)
+            pictures.EditMode = SellatorPictureView.eEditMode.ViewEdit
+            Drag(pictures, at(50), at(50), at(75))
+            Drag(pictures, at(20), at(20))
+            pictures.EditMode = SellatorPictureView.eEditMode.ViewOnly
+            Assert.True(tool.Zones(0).GetPictureLocation(1).WidthPercent > 50)
+            Assert.Equal(20, tool.Zones(1).GetPictureLocation(1).WidthPercent)
+            Assert.Equal(20, tool.Zones(1).GetPictureLocation(1).HeightPercent)
             For Each view As String In rightOrder.Reverse().Skip(1).Concat({"SellatorGridMain"})
                 Tap(Fx.Main.btnDisplayLeft)
                 Assert.Equal(view, Shown)
@@ -126,6 +149,7 @@ Public Class ViewTests
             tool.DmsData.ChannelCount = 0
             tool.DefinePicture("", 1)
             tool.Zones(0).GetPictureLocation(1).SetisLocated(False)
+            tool.Zones(1).GetPictureLocation(1).SetisLocated(False)
             Fx.Main.HandleToolSwitch()
             BackToTheGrid()
         End Try
