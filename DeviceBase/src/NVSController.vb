@@ -889,13 +889,17 @@ Public Class NVSController
     ''' <summary>
     ''' This runs every 5 s on the UI thread. m_ConfigPending is still True while SendKonfiguration
     ''' sends ready = False, so that packet carries 0. Only after the flag is cleared does
-    ''' SendIsReady(True) send the real ready byte. If SendKonfiguration throws, the flag stays set.
+    ''' SendIsReady(True) send the real ready byte. If SendKonfiguration throws, the flag stays set
+    ''' and the next tick tries again.
     ''' </summary>
     Private Sub m_ConfigTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_ConfigTimer.Tick
         If (m_ConfigPending = True) Then
-            SendKonfiguration()
-            m_ConfigPending = False
-            SendIsReady(True)
+            Try
+                SendKonfiguration()
+                m_ConfigPending = False
+                SendIsReady(True)
+            Catch ex As Exception
+            End Try
         End If
     End Sub
 #End Region

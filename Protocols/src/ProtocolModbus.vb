@@ -367,7 +367,7 @@ Public Class ProtocolModbus
                             End If
                             Dim UInt32_Value As UInt32
                             ' Two registers, high word first: 1 and 2 give 65538.
-                            UInt32_Value = Command.Data(0) * 65536 + Command.Data(1)
+                            UInt32_Value = CLng(Command.Data(0)) * 65536 + Command.Data(1)
                             Request.AddZoneRequest(Command.Unit, CType(Parameter, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, UInt32_Value)
                             Parameter += Command.Data.Length
                             Continue For
@@ -547,24 +547,25 @@ Public Class ProtocolModbus
                             Dim StringByte() As Byte = System.Text.Encoding.Unicode.GetBytes(ZoneRequest.StringValue)
                             Dim StringUInt16(99) As UInt16
                             ' Copies at most 200 bytes, and never more than Command.Data
-                            ' holds, starting at the first register. The text is UTF-16
+                            ' holds, starting at the string's own register. The text is UTF-16
                             ' little-endian, one character per register.
-                            Buffer.BlockCopy(StringByte, 0, Command.Data, 0, Math.Min(Math.Min(StringByte.Length, 200), Command.Data.Length * 2))
+                            Buffer.BlockCopy(StringByte, 0, Command.Data, (Parameter - Command.Offset + 1) * 2, Math.Min(Math.Min(StringByte.Length, 200), (Command.Data.Length - (Parameter - Command.Offset + 1)) * 2))
                             ' Keeps the 50-register string span in step with the skip used
                             ' when building the request.
                             ReqestIndex += 1
                             Parameter += 49
                             Continue For
                         Case ZoneRequest.eParameterTyp.ptModbusDeviceMappingNumber
-                            If Command.Data.Length < 2 Then
+                            If Command.Data.Length < Parameter - Command.Offset + 3 Then
                                 Command.ExceptionCode = 2        'illegal address
                                 Exit Sub
                             End If
-                            ' High word first: 65538 gives 1 and 2.
-                            Command.Data(0) = ZoneRequest.UInt32Value \ 65536
-                            Command.Data(1) = ZoneRequest.UInt32Value Mod 65536
-                            ReqestIndex += 2
-                            Parameter += 2
+                            ' High word first at its own registers: 65538 gives 1 and 2. Like a
+                            ' string, it spans 50 registers with one request.
+                            Command.Data(Parameter - Command.Offset + 1) = ZoneRequest.UInt32Value \ 65536
+                            Command.Data(Parameter - Command.Offset + 2) = ZoneRequest.UInt32Value Mod 65536
+                            ReqestIndex += 1
+                            Parameter += 49
                             Continue For
                     End Select
                     Command.Data(Parameter - Command.Offset + 1) = Value

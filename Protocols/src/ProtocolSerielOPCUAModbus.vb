@@ -177,7 +177,7 @@ Public Class ProtocolSerielOPCUAModbus
 
                             ' The mapping number is sent high word first. For example, Data(0) = 1
                             ' and Data(1) = 2 give 1 * 65536 + 2 = 65538.
-                            Dim DeviceMapping As UInt32 = CType(Command.Data(0) * 65536 + Command.Data(1), UInt32)
+                            Dim DeviceMapping As UInt32 = CType(CLng(Command.Data(0)) * 65536 + Command.Data(1), UInt32)
                             oDeviceRequest.AddZoneRequest(Command.Unit, CType(i, ZoneRequest.eParameterTyp), ZoneRequest.eRequestTyp.rtWriteParameterPermanent, DeviceMapping)
                             i += Command.Data.Length
 
@@ -424,10 +424,10 @@ Public Class ProtocolSerielOPCUAModbus
                             Dim byte_array As Byte() = System.Text.Encoding.Unicode.GetBytes(zr.StringValue)
 
                             Dim int_array(99) As UInt16
-                            ' The text is written from the first word of Data, limited to 200
-                            ' bytes (100 characters) and never more than Data can hold. Any words
-                            ' beyond the text keep their previous content.
-                            Buffer.BlockCopy(byte_array, 0, Command.Data, 0, Math.Min(Math.Min(byte_array.Length, 200), Buffer.ByteLength(Command.Data)))
+                            ' The text is written from its own register's word of Data, limited to
+                            ' 200 bytes (100 characters) and never more than Data can hold. Any
+                            ' words beyond the text keep their previous content.
+                            Buffer.BlockCopy(byte_array, 0, Command.Data, (i - Command.Offset + 1) * 2, Math.Min(Math.Min(byte_array.Length, 200), Buffer.ByteLength(Command.Data) - (i - Command.Offset + 1) * 2))
 
                             ' A text parameter fills a block of 50 registers with one request, so
                             ' i steps past the whole block and j to the next request.
@@ -438,16 +438,17 @@ Public Class ProtocolSerielOPCUAModbus
 
 
                         Case ZoneRequest.eParameterTyp.ptModbusDeviceMappingNumber
-                            If Command.Data.Length < 2 Then
+                            If Command.Data.Length < i - Command.Offset + 3 Then
                                 Command.ExceptionCode = 2
                                 Exit Sub
                             End If
                             ' The value is split back into the high word and the low word, in the
-                            ' same order the write path expects.
-                            Command.Data(0) = CType(zr.UInt32Value \ 65536, UInt16)
-                            Command.Data(1) = CType(zr.UInt32Value Mod 65536, UInt16)
-                            j += 2
-                            i += 2
+                            ' same order the write path expects, at its own registers. Like a text,
+                            ' it stands for a block of 50 registers with one request.
+                            Command.Data(i - Command.Offset + 1) = CType(zr.UInt32Value \ 65536, UInt16)
+                            Command.Data(i - Command.Offset + 2) = CType(zr.UInt32Value Mod 65536, UInt16)
+                            j += 1
+                            i += 49
 
                             Continue For
 

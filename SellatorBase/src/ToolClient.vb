@@ -175,7 +175,7 @@ Public Class ToolClient
             Dim payload(0) As Byte
             If GetResponse(stream, payload) = NetworkCommand.FileResponse Then
                 Dim fi As FileInfo = New FileInfo(destFilename)
-                Dim fs As FileStream = fi.OpenWrite()
+                Dim fs As FileStream = fi.Create()
                 fs.Write(payload, 0, payload.Length)
                 fs.Flush()
                 fs.Close()

@@ -59,10 +59,10 @@ Partial Public Class frmMain
 
         'Finden welcher Port... dieser ist erst bei paar ms mit 'sender' zugänglich--> Puffern
         Dim port As System.IO.Ports.SerialPort = CType(sender, System.IO.Ports.SerialPort)
-        ' The array bound is the upper index, so B holds BytesToRead + 1 bytes and its last byte
-        ' is never filled; the decoders use B.Length - 1 to leave it out.
+        ' The array bound is the upper index, so B holds the bytes read + 1 and its last byte is
+        ' never filled; the decoders use B.Length - 1 to leave it out.
         Dim B(port.BytesToRead) As Byte
-        port.Read(B, 0, port.BytesToRead)
+        ReDim Preserve B(port.Read(B, 0, B.Length - 1))
 
         ' Fuer alle Platformen
         RFIDDataReciveAllPlatforms(port, B)

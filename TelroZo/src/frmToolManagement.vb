@@ -260,6 +260,7 @@ Public Class frmToolManagement
                         End If
 
                         Dim AllreadyAskedForAll As Boolean = False
+                        Dim ExportFailed As Boolean = False
 
                         ' The total counts all local tools, so progress uses the same denominator
                         ' as the loop.
@@ -313,6 +314,7 @@ Public Class frmToolManagement
                                             End If
                                             Exit For
                                         End If
+                                        ExportFailed = True
                                     End If
                                     Continue For
                                 End If
@@ -330,6 +332,7 @@ Public Class frmToolManagement
                                                 End If
                                             End If
                                         Else
+                                            ExportFailed = True
                                             If ExportTo = eToolLocation.tlServer Then
                                                 ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText, "Export", MessageBoxButtons.AbortRetryIgnore)
                                             End If
@@ -338,11 +341,15 @@ Public Class frmToolManagement
                                     AllreadyAskedForAll = (msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrYesWithAll)
 
                                     If msgResult = frmCopyMessageBox.CopyMessageBoxResult.cmbrCancel Then
+                                        ExportFailed = True
                                         Exit For
                                     End If
                                 Else
-                                    If ToolFile.CopyTo(ExportTo, False) = False AndAlso ExportTo = eToolLocation.tlServer Then
-                                        ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText & " - " & ToolFile.Toolname, "Export", MessageBoxButtons.AbortRetryIgnore)
+                                    If ToolFile.CopyTo(ExportTo, False) = False Then
+                                        ExportFailed = True
+                                        If ExportTo = eToolLocation.tlServer Then
+                                            ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen") & " " & ToolFile.LastServerErrorText & " - " & ToolFile.Toolname, "Export", MessageBoxButtons.AbortRetryIgnore)
+                                        End If
                                     End If
                                 End If
                             End If
@@ -352,9 +359,12 @@ Public Class frmToolManagement
                         btnExit.Enabled = True
                         ShowLongTermMessagebox("", False)
                         ' The summary message is shown only for the all-tools range; the
-                        ' single-tool case already reported inside the loop.
+                        ' single-tool case already reported inside the loop. A failed copy or a
+                        ' cancel is reported as a failed export.
                         If Me.cmbExportRange.SelectedIndex = 1 Then
-                            If ExportTo = eToolLocation.tlServer Then
+                            If ExportFailed Then
+                                ShowMessagebox(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen"), "Export", MessageBoxButtons.AbortRetryIgnore)
+                            ElseIf ExportTo = eToolLocation.tlServer Then
                                 ShowMessagebox(Base.Language.GetText("msgExportDoneServer", "Export zum Server abgeschlossen!"), "Export", MessageBoxButtons.AbortRetryIgnore)
                             Else
                                 ShowMessagebox(Base.Language.GetText("msgExportDone", "Export abgeschlossen"), "Export", MessageBoxButtons.AbortRetryIgnore)

@@ -118,6 +118,24 @@ Public Class ModbusTcpTests
         Reply = F.Exchange(0, 9, 0, 0, 0, 6, 1, 6, 0, 2, &HFF, &HFF)
         Assert.Equal(New Byte() {0, 9, 0, 0, 0, 3, 1, &H86, 3}, Reply)
     End Sub
+
+    <Fact>
+    Public Sub MappingNumberAndTextAreWrittenAndReadAtTheirOwnRegisters()
+        F.Answer.Answer = Nothing
+        ' mapping number (10007) := 80000001h, high word first
+        Dim Reply = F.Exchange(0, 10, 0, 0, 0, 11, 1, 16, &H27, &H17, 0, 2, 4, &H80, 0, 0, 1)
+        Assert.Equal(New Byte() {0, 10, 0, 0, 0, 6, 1, 16, &H27, &H17, 0, 2}, Reply)
+        Assert.Equal(&H80000001UI, Assert.Single(F.Answer.Seen).UInt32Value)
+
+        ' 51 registers from 10006: the machine time (0), then the mapping number's block of 50
+        F.Answer.Answer = Sub(z) z.UInt32Value = &H80000001UI
+        Reply = F.Exchange(0, 11, 0, 0, 0, 6, 1, 3, &H27, &H16, 0, 51)
+        Assert.Equal(New Byte() {0, 0, &H80, 0, 0, 1, 0, 0}, Reply.Skip(9).Take(8).ToArray())
+        ' 51 registers from 10002: the model (0), then the machine name's block of 50, one character a register
+        F.Answer.Answer = Sub(z) z.StringValue = "Press"
+        Reply = F.Exchange(0, 12, 0, 0, 0, 6, 1, 3, &H27, &H12, 0, 51)
+        Assert.Equal(New Byte() {0, 0, 0, Asc("P"), 0, Asc("r")}, Reply.Skip(9).Take(6).ToArray())
+    End Sub
 End Class
 
 Public Class FrameCheckTests

@@ -91,6 +91,11 @@ Public Class SlaveModeTests
 
             Assert.True(onServer(0).CopyTo(SellatorBase.eToolLocation.tlLocal, False))
             Assert.Equal(File.ReadAllBytes(Path.Combine(serverFolder, "Mould 7.FTF")), File.ReadAllBytes(Path.Combine(local, "Mould 7.FTF")))
+            ' Loaded over a longer file, it leaves nothing of that file behind.
+            Dim longer As String = Path.Combine(folder.FullName, "Longer.FTF")
+            File.WriteAllBytes(longer, New Byte(999) {})
+            Assert.True(CBool(GetType(ToolClient).GetMethod("GetToolFromServer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(master.ToolClient, {"Mould 7.FTF", longer})))
+            Assert.Equal(File.ReadAllBytes(Path.Combine(serverFolder, "Mould 7.FTF")), File.ReadAllBytes(longer))
 
             Dim item As ToolFileItem = master.Tools.GetToolFileItems(SellatorBase.eToolLocation.tlLocal).Find(Function(t) t.Filename = "Mould 8.FTF")
             Assert.True(item.CopyTo(SellatorBase.eToolLocation.tlServer, False))

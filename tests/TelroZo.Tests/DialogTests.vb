@@ -395,14 +395,23 @@ Public Class DialogTests
             Assert.Equal(3, t91.DmsData.ChannelCount)
             Assert.Equal(2, t91.DmsData.Channels(1).Settings.RefZoneNo)
 
-            ' exported twice (the second time after the overwrite question), saved as T92, T91 deleted,
-            ' then loaded back from the stick through the search
+            ' exported twice (the second time after the overwrite question), all tools exported and cancelled at
+            ' that question, saved as T92, T91 deleted, then loaded back from the stick through the search
+            Dim summary As String = Nothing
             Using TelroZoFixture.Answer(Of frmToolManagement)(
                 Sub(m)
                     TelroZoFixture.Press(m.btnToolExport)
                     TelroZoFixture.Press(m.btnEnter)
                     TelroZoFixture.Press(m.btnToolExport)
                     Using TelroZoFixture.Answer(Of frmCopyMessageBox)(Sub(c) TelroZoFixture.Press(c.btnYes))
+                        TelroZoFixture.Press(m.btnEnter)
+                    End Using
+                    TelroZoFixture.Press(m.btnToolExport)
+                    m.cmbExportRange.SelectedIndex = 1
+                    Using TelroZoFixture.Answer(Of frmCopyMessageBox)(Sub(c)
+                                                                          TelroZoFixture.Answer(Of frmMessageBox)(Sub(b) summary = b.labMessage.Text)
+                                                                          TelroZoFixture.Press(c.btnCancel)
+                                                                      End Sub)
                         TelroZoFixture.Press(m.btnEnter)
                     End Using
                     Using TelroZoFixture.Answer(Of frmTextValueInput)(Sub(t) TypeName(t.KeyBoard, 4, "92"))
@@ -425,6 +434,7 @@ Public Class DialogTests
                 Main.HandleActions(Main.btnTool, Nothing)
             End Using
             Assert.True(File.Exists(Path.Combine(stick, "T91.FTF")))
+            Assert.Equal(Base.Language.GetText("msgExportFailed", "Export Fehlgeschlagen"), summary)
             Assert.True(File.Exists(Path.Combine(Fx.Folder.FullName, "Tools", "T92.FTF")))
             Assert.Equal("T91", Base.Tools.ActiveTool.Name)
             Assert.Equal(4, Base.Tools.ActiveTool.Zones.Count)

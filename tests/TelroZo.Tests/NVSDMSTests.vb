@@ -78,6 +78,10 @@ Public Class NVSDMSTests
         Dim type As Tool.eNVSType = Base.Tools.ActiveTool.NVSType
         Dim setPoints As Double() = Nothing
         Try
+            ' unconnected, a way control asked for without its sensor way is not sent: it stays pending while the
+            ' panel runs on
+            nvs.SendConfig(NVSController.eControlType.Way_WithEndContacts)
+            Assert.False(TelroZoFixture.Pump(Function() Not nvs.ConfigPending, 6))
             Base.SystemSettings.NVSAddress = "127.0.0.1"
             UseNVSChannels(2)
             setPoints = ZonesOnInTheirBand()

@@ -309,19 +309,30 @@ Public Class ProtocolTests
         End Using
         Assert.Equal("Fail to INIT Ethernet protocol", shown)
         Assert.IsType(Of ProtocolSerielOPCUAModbus)(prot)
+        Dim machine As String = Base.SystemSettings.UserMachineName
+        Dim mapping As UInteger = Base.SystemSettings.DeviceMappingNumber
         Try
             ' What the serial line (COM2, 115200 8E1) would carry: a read of zone 1's actual temperature, then
-            ' zone 1's name "Nozzle" written to register 10101, one UTF-16 character a register.
+            ' zone 1's name "Nozzle" written to register 10101, one UTF-16 character a register, the mapping number
+            ' 80000001h written to 10007 (high word first), and 51 registers read from 10006 and from 10002, each a
+            ' register and then a block of 50 (the mapping number's, the machine name's).
             Dim name As Integer() = "Nozzle".Select(Function(ch) AscW(ch)).ToArray()
             Dim frames As New List(Of Byte)(Mb(1, 3, 1, 1))
             frames.AddRange(Mb(1, 16, 10101, name))
+            frames.AddRange(Mb(1, 16, 10007, &H8000, 1).Concat(Mb(1, 3, 10006, 51)).Concat(Mb(1, 3, 10002, 51)))
+            Base.SystemSettings.UserMachineName = "Press"
             Dim line As New MemoryStream()
             CallPrivate(Member(prot, "m_ModbusServer"), "HandleUpdateMode", frames, line)
             Dim reply As Byte() = line.ToArray()
             Assert.Equal(New Byte() {0, 1, 0, 0, 0, 5, 1, 3, 2, 8, &H66}, reply.Take(11).ToArray())
-            Assert.Equal(New Byte() {0, 1, 0, 0, 0, 6, 1, 16, &H27, &H75, 0, 6}, reply.Skip(11).ToArray())
+            Assert.Equal(New Byte() {0, 1, 0, 0, 0, 6, 1, 16, &H27, &H75, 0, 6}, reply.Skip(11).Take(12).ToArray())
             Assert.Equal("Nozzle", Base.Tools.ActiveTool.Zones(0).Name)
+            Assert.Equal(New Byte() {0, 1, 0, 0, 0, 6, 1, 16, &H27, &H17, 0, 2}, reply.Skip(23).Take(12).ToArray())
+            Assert.Equal(New Byte() {0, 0, &H80, 0, 0, 1}, reply.Skip(35 + 9).Take(6).ToArray())
+            Assert.Equal(New Byte() {0, 0, 0, Asc("P")}, reply.Skip(146 + 9).Take(4).ToArray())
         Finally
+            Base.SystemSettings.UserMachineName = machine
+            Base.SystemSettings.DeviceMappingNumber = mapping
             Base.Tools.ActiveTool.Zones(0).Name = "Zone 1"
             StopProtocolsAndZones()
         End Try
